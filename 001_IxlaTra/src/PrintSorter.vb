@@ -1,0 +1,105 @@
+''' <summary>
+''' Orders strings so that runs of digits compare by numeric value, e.g. "Trace2" before "Trace10"
+''' because 2 &lt; 10.
+''' </summary>
+Public Class PrintSorter
+    Implements IComparer
+
+    Public Function Compare(x1 As Object, y1 As Object) As Integer Implements System.Collections.IComparer.Compare
+        Dim dot1 As String = x1
+        Dim dot2 As String = y1
+
+        Dim c1, c2 As Char
+        Dim i1, i2 As Integer
+        Dim num1, num2 As Integer
+        Dim digcnt1, digcnt2 As Char()
+
+        i1 = 0
+        i2 = 0
+
+        Do
+            ''# Reach end of both String then its equal
+            If i1 > dot1.Length - 1 And i2 > dot2.Length - 1 Then Return 0
+            ''# Reach end of s1
+            If i1 > dot1.Length - 1 Then Return 1
+            ''# Reach end of s2
+            If i2 > dot2.Length - 1 Then Return -1
+
+            c1 = dot1(i1)
+            c2 = dot2(i2)
+
+            i1 += 1
+            i2 += 1
+
+            ' Equal characters, digits included, are passed one at a time. Numbers are compared
+            ' only from the first character that differs.
+            If c1 = c2 Then
+                ''# Still equal - proceed to next char
+                Continue Do
+            ElseIf Char.IsDigit(c1) And Char.IsDigit(c2) Then
+                ''# Both char is digit
+
+                ''# handle c1
+                If digcnt1 Is Nothing Then digcnt1 = New Char() {}
+                Array.Resize(digcnt1, digcnt1.Length + 1)
+                digcnt1(digcnt1.Length - 1) = c1
+
+                Do
+                    ''# Store all follow digit for s1
+                    If i1 > dot1.Length - 1 Then Exit Do
+                    c1 = dot1(i1)
+                    i1 += 1
+
+                    If Not Char.IsDigit(c1) Then Exit Do
+
+                    ''# Store c1 into array
+                    Array.Resize(digcnt1, digcnt1.Length + 1)
+                    digcnt1(digcnt1.Length - 1) = c1
+                Loop
+
+                ''# handle c2
+                If digcnt2 Is Nothing Then digcnt2 = New Char() {}
+                Array.Resize(digcnt2, digcnt2.Length + 1)
+                digcnt2(digcnt2.Length - 1) = c2
+
+                Do
+                    ''# Store all follow digit for s2
+                    If i2 > dot2.Length - 1 Then Exit Do
+                    c2 = dot2(i2)
+                    i2 += 1
+
+                    If Not Char.IsDigit(c2) Then Exit Do
+
+                    ''# Store c2 into array
+                    Array.Resize(digcnt2, digcnt2.Length + 1)
+                    digcnt2(digcnt2.Length - 1) = c2
+                Loop
+
+                ''# Convert digit array to number
+                Integer.TryParse(New String(digcnt1), num1)
+                Integer.TryParse(New String(digcnt2), num2)
+
+                ''# Compare
+                If num1 = num2 Then
+                    Continue Do
+                ElseIf num1 > num2 Then
+                    Return 1
+                Else
+                    Return -1
+                End If
+            Else
+                ''# Is Non-numeric
+                num1 = AscW(c1)
+                num2 = AscW(c2)
+
+                If num1 > num2 Then
+                    Return 1
+                Else
+                    ' c1 and c2 differ here, so the two codes are never equal.
+                    Return -1
+                End If
+            End If
+        Loop
+
+    End Function
+End Class

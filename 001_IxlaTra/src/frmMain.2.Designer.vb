@@ -1,0 +1,49 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TLS_AddToScript_Button As System.Windows.Forms.Button
+    Friend WithEvents TLS_History_Label As System.Windows.Forms.Label
+    Friend WithEvents TLS_Script_Label As System.Windows.Forms.Label
+    Friend WithEvents TLS_Parameter4_Label As System.Windows.Forms.Label
+    Friend WithEvents TLS_Parameter2_Label As System.Windows.Forms.Label
+    Friend WithEvents TLS_Parameter3_Label As System.Windows.Forms.Label
+    Friend WithEvents TLS_Parameter1_Label As System.Windows.Forms.Label
+    Friend WithEvents TLS_SelectCommand_Label As System.Windows.Forms.Label
+    Friend WithEvents TLS_Command_ComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents LTS_Tab_Page As System.Windows.Forms.TabPage
+    Friend WithEvents c850 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents c1300 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents c1310 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents c1490 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents c1550 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents c1625 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents cComments As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ScopeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewScopeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Event_ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RefreshAnalysis_ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LTS_CM_AssociateWithFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewLinkedLTSDataMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectLinkedLTSDataMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainer5 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainer6 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainer7 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainer8 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainer9 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainer10 As System.Windows.Forms.SplitContainer
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents SerialPort2 As System.IO.Ports.SerialPort
+    Friend WithEvents ScopeConnectionCheckTimer As System.Windows.Forms.Timer
+    Friend WithEvents FolderBrowserDialog_ScopeSave As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents PrintDialog1 As System.Windows.Forms.PrintDialog
+    Public WithEvents SerialPort1 As System.IO.Ports.SerialPort
+    Friend WithEvents ImageListGreen As System.Windows.Forms.ImageList
+    Friend WithEvents FileListColumn_Name As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FileListColumn_Date As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FileListColumn_Range As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FileListColumn_Wavelength As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FileListColumn_PulseWidth As System.Windows.Forms.ColumnHeader
+End Class

@@ -1,0 +1,55 @@
+Partial Class Main
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents DelayInMicrosecondsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripTextBox1 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents PostCSDelayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DelayInMicrosecondsToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripTextBox2 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents PreTXDelayToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DelayInMicrosecondsToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripTextBox5 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents PostTXDelayToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DelayInMicrosecondsToolStripMenuItem5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripTextBox6 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents PreTxDelayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DelayInMicrosecondsToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripTextBox3 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents PostTxDelayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DelayInMicrosecondsToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripTextBox4 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Byte12CSToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EnableToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DisableToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Byte23CSToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EnableToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DisabledToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExecuteSingleSequenceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EventAnalysisToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EnableToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DisableToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BaudRateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents KToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents KToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents KToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LMBModeChangedToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents ClearAutoCalOffsetsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Km1ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Km4LRToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Km4HRToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Km16LRToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Km16HRToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Km64ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Km256ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ClearAllToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ClearInterlaceOffsetsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ZeroMeterOffsetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem21 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ZeroOffsetTextBox As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+End Class

@@ -1,0 +1,51 @@
+Partial Class Main
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Laser1ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Laser1ComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents Laser2ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Laser2ComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents Laser3ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Laser3ComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents Laser4ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Laser4ComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents AutocalAllRangesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AutoInterlaceCalThisRangeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AutoInterlaceCalAllRangesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowInitialSetupScreenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AutoCalAllDocumentToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents AutoSaveFilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LTSPanel As System.Windows.Forms.Panel
+    Friend WithEvents Button_LTS_Source850 As System.Windows.Forms.Button
+    Friend WithEvents Label_LTS_Source As System.Windows.Forms.Label
+    Friend WithEvents Button_LTS_DisableSource As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_EnableSource As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_Source1310 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_Source1300 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_Source1550 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_Source1490 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_PM1625 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_Source1625 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_PM1550 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_PM1490 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_PM1310 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_PM1300 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_PM850 As System.Windows.Forms.Button
+    Friend WithEvents LTSMeasurementLabel As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Button_LTS_MOD270 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_MODCW As System.Windows.Forms.Button
+    Friend WithEvents Label_LTS_MOD As System.Windows.Forms.Label
+    Friend WithEvents Button_LTS_MOD2000 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_MOD1000 As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_CalLowGain As System.Windows.Forms.Button
+    Friend WithEvents Button_LTS_CalHighGain As System.Windows.Forms.Button
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents TextBox_LTS_Offset As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+End Class

@@ -1,0 +1,307 @@
+Imports System.IO
+Imports System.IO.Ports
+Imports ZedGraph
+Imports System.Text
+
+Partial Public Class Main
+    Inherits System.Windows.Forms.Form
+
+  ''' <summary>
+  ''' Both dialogs must be confirmed before any state changes; cancelling either one leaves
+  ''' FullAutoMode and the command queue as they were.
+  ''' </summary>
+  Private Sub AutoSaveFilesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoSaveFilesToolStripMenuItem.Click
+    FolderBrowserDialog1.Description = "Please select a directory to save traces to."
+    Dim Result As DialogResult = FolderBrowserDialog1.ShowDialog()
+
+    If Result = DialogResult.Cancel Then
+      Exit Sub
+    Else
+      ' The dialog can return OK with a path that no longer exists, so it is checked again here.
+      If Not Directory.Exists(FolderBrowserDialog1.SelectedPath) Then
+        MessageBox.Show("Selected directory is not valid.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Exit Sub
+      End If
+    End If
+
+    '' DIRECTORY IS VALID SO GIVE USER LAST CHANCE TO CONNECT ONLY THE TRUSTED CABLES
+    Result = MessageBox.Show("Please make sure that ~1km (short) fibers that have been cleaned and tested are connected to both the SM and MM ports BEFORE clicking OK to continue." & _
+                             vbNewLine & vbNewLine & _
+                             "If you have not tested the connections please select cancel and do so before trying again.", _
+                             "Attention!", _
+                             MessageBoxButtons.OKCancel, _
+                             MessageBoxIcon.Exclamation)
+
+    ' Cancel here also returns before FullAutoMode or any command is set, so nothing is queued.
+    If Result = DialogResult.Cancel Then
+      Exit Sub
+    End If
+
+    '' START THE SEQUENCE
+    FullAutoMode = 6
+
+    ' Code 106 has the same value as Commands.ReadEvents.
+    NextCommand = New Command(106, 1)
+
+    ''  setup pulse width commands
+    CommandSequence(0) = New Command(108, 5)
+    CommandSequence(1) = New Command(115, 0)
+    CommandSequence(2) = New Command(107, 1310)
+    CommandSequence(3) = New Command(109, 800)
+    CommandSequence(4) = New Command(101)
+
+  End Sub
+
+  ''' <summary>
+  ''' The image is always written as JPEG, whatever extension Path carries.
+  ''' </summary>
+  Public Sub SaveScreenshot(ByVal Path As String)
+    Dim bm As New Bitmap(Width, Height, Imaging.PixelFormat.Format32bppArgb)
+    Dim gr As Graphics = Graphics.FromImage(bm)
+    ' This copies whatever is on screen at the form's bounds, so any window covering the form ends
+    ' up in the image.
+    gr.CopyFromScreen(Left, Top, 0, 0, Size, CopyPixelOperation.SourceCopy)
+    bm.Save(Path, Imaging.ImageFormat.Jpeg)
+  End Sub
+
+#Region " TYPES "
+  ''' <summary>
+  ''' A command code with eleven argument slots (indices 0 to 10); slots a constructor does not set
+  ''' stay 0.
+  ''' </summary>
+  Public Class Command
+    Public CommandCode As UInteger
+    Public CommandArgs(10) As Integer
+
+    Public Sub New(ByVal Code As UInteger)
+      CommandCode = Code
+    End Sub
+
+    Public Sub New(ByVal Code As UInteger, ByVal Arg1 As Integer)
+      CommandCode = Code
+      CommandArgs(0) = Arg1
+    End Sub
+
+    Public Sub New(ByVal Code As UInteger, ByVal Arg1 As Integer, ByVal Arg2 As Integer)
+      CommandCode = Code
+      CommandArgs(0) = Arg1
+      CommandArgs(1) = Arg2
+    End Sub
+
+    Public Sub New(ByVal Code As UInteger, ByVal Arg1 As Integer, ByVal Arg2 As Integer, ByVal Arg3 As Integer)
+      CommandCode = Code
+      CommandArgs(0) = Arg1
+      CommandArgs(1) = Arg2
+      CommandArgs(2) = Arg3
+    End Sub
+  End Class
+
+  Public Enum Commands As Integer
+    WriteStatus = 1
+    ReadID = 5
+    ReadFullUpdate = 100
+    ReadGraphUpdate = 103
+    ReadMeasurements = 104
+    ReadParameters = 105
+    ReadEvents = 106
+  End Enum
+
+  Public Structure CursorStruct
+    Public Index As Integer
+    Public Distance As Double
+    Public DistanceString As String
+    Public Coordinate As Integer
+  End Structure
+
+  Public Structure EventStruct
+    Public Index As UInteger
+    Public Pass As Boolean
+    Public Distance As String
+    Public Splice As String
+    Public TwoPoint As String
+    Public dBPerKm As String
+    Public [Type] As String
+    Public TypeID As UShort
+  End Structure
+
+  Public Structure InstrumentStruct
+    Public Measurements As MeasurementStruct
+    Public CursorA As CursorStruct
+    Public CursorB As CursorStruct
+    Public ActiveCursor As Integer
+    Public Zoom As Integer
+    Public TraceData() As Byte
+    Public MapData() As Byte
+    Public DualTraceData() As Byte
+    Public DualmapData() As Byte
+    Public DualTraceEnabled As Boolean
+    Public Events() As EventStruct
+    Public Scanning As Boolean
+    Public PulseWidth As Integer
+    Public Range As Integer
+    Public Averages As Integer
+    Public TotalAverages As Integer
+    Public Wavelength As Integer
+    Public IOR As Double
+    Public MapWindowRect As Rect
+    Public LTSMeasurement As Short
+    Public LTSSourceWL As Integer
+    Public LTSPMWL As Integer
+    Public LTSMod As Integer
+    Public HighRes As Boolean
+    Public LossMode As LossMode
+  End Structure
+
+  Public Structure LSALineStruct
+    Public Left As Point
+    Public Right As Point
+  End Structure
+
+  Public Enum LossMode As Integer
+    Disabled = 0
+    Average = 1
+    LSA = 2
+  End Enum
+
+  Public Structure MeasurementStruct
+    Public ALoss As Double
+    Public BLoss As Double
+    Public ALossString As String
+    Public BLossString As String
+    Public Attenuation As Double
+    Public AttenuationString As String
+    Public TwoPoint As Double
+    Public TwoPointLossString As String
+    Public TwoPointDistanceString As String
+    Public LSALine() As LSALineStruct
+    Public DistanceMode As Integer
+    Public LossMeasurementMode As Integer
+  End Structure
+
+  ''' <summary>
+  ''' Holds four edges, not a width and height; width is Right minus Left.
+  ''' </summary>
+  Public Structure Rect
+    Public Left As Integer
+    Public Top As Integer
+    Public Right As Integer
+    Public Bottom As Integer
+  End Structure
+#End Region
+
+#Region " DELEGATES "
+  Delegate Sub UpdateFWVersionLabel_Delegate()
+  Delegate Sub UpdateMeasurements_Delegate()
+  Delegate Sub UpdateParameters_Delegate()
+
+  Delegate Sub UpdateProgressBar_Delegate()
+  Delegate Sub UpdateZeroOffset_Delegate()
+  Delegate Sub UpdateAvgIntOffset_Delegate()
+  Delegate Sub DisableProgressBar_Delegate()
+  Delegate Sub ResetEnableProgressBar_Delegate()
+
+  Delegate Sub UpdateGraph_Delegate()
+  Delegate Sub UpdateLTSMeasurement_Delegate()
+
+  Delegate Sub EnableSiren_Delegate()
+  Delegate Sub DisableSiren_Delegate()
+
+
+  Delegate Sub SwitchProgressBar_Delegate()
+
+#End Region
+
+End Class
+
+''' <summary>
+''' Reads fields from data in order, each read advancing readPointer; reading past the end throws
+''' IndexOutOfRangeException.
+''' </summary>
+Public Class Packet
+
+#Region " LOCAL VARIABLES "
+  Public lengthInBytes As Integer
+  Public data() As Byte
+  Private readPointer As Integer
+#End Region
+
+#Region " CTOR "
+  Public Sub New(ByVal byteLength As Integer)
+    lengthInBytes = byteLength
+    readPointer = 0
+    ' Resizing an unallocated array creates a zero-filled array of byteLength bytes.
+    Array.Resize(data, byteLength)
+  End Sub
+#End Region
+
+#Region " READ FUNCTIONS "
+  Public Function ReadByte() As Byte
+    readPointer = readPointer + 1
+    Return data(readPointer - 1)
+  End Function
+
+  Public Sub ReadByteArray(ByRef arr() As Byte, ByVal length As Integer)
+    ' If length runs past the end of data, Array.Copy throws and readPointer is not advanced.
+    Array.Copy(data, readPointer, arr, 0, length)
+    readPointer += length
+  End Sub
+
+  ''' <summary>
+  ''' Cuts d at its first zero byte, and the caller sees the shorter array because d is ByRef; with
+  ''' no zero byte d is unchanged.
+  ''' </summary>
+  Private Function TrimCharArray(ByRef d() As Byte)
+
+    For i As Integer = 0 To d.Length - 1
+      If d(i) = 0 Then
+        Array.Resize(d, i)
+        Exit For
+      End If
+    Next
+
+  End Function
+
+  Public Function ReadString(ByVal length As Integer) As String
+    ' str(length) holds length + 1 bytes and the last one is never written, so a terminator is
+    ' always found; length 4 with bytes "AB", 0, "C" gives "AB".
+    Dim str(length) As Byte
+    ReadByteArray(str, length)
+
+    TrimCharArray(str)
+    ' Trim also strips leading and trailing spaces from the field.
+    Return System.Text.Encoding.ASCII.GetString(str).Trim
+  End Function
+
+
+  ''' <summary>
+  ''' Big-endian: bytes 0x12, 0x34 give 0x1234 (4660).
+  ''' </summary>
+  Public Function ReadU16() As UInt16
+    Dim temp As UInt16
+    temp = data(readPointer)
+    temp = temp << 8
+    temp = temp Or data(readPointer + 1)
+    readPointer += 2
+    Return temp
+  End Function
+
+  ''' <summary>
+  ''' Big-endian: bytes 0x00, 0x00, 0x01, 0x02 give 258.
+  ''' </summary>
+  Public Function ReadU32() As UInt32
+    Dim temp As UInt32
+    temp = data(readPointer)
+    temp <<= 8
+    temp = temp Or data(readPointer + 1)
+    temp <<= 8
+    temp = temp Or data(readPointer + 2)
+    temp <<= 8
+    temp = temp Or data(readPointer + 3)
+    readPointer += 4
+    Return temp
+  End Function
+
+
+#End Region
+
+End Class
