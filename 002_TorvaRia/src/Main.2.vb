@@ -55,8 +55,6 @@ Partial Public Class Main
 
     Public LTS_PMWL As String = "Power Meter: ???"
 
-    Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Long)
-
     Public Sub New()
         InitializeComponent()
     End Sub

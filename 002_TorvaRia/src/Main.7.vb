@@ -187,6 +187,18 @@ Partial Public Class Main
     Public Right As Integer
     Public Bottom As Integer
   End Structure
+
+  ''' <summary>
+  ''' Payload length in bytes of each packet the instrument pushes, after its code byte.
+  ''' </summary>
+  Public Structure PacketLengthStruct
+    Public ID As Integer
+    Public FullUpdate As Integer
+    Public GraphUpdate As Integer
+    Public Measurements As Integer
+    Public Parameters As Integer
+    Public Events As Integer
+  End Structure
 #End Region
 
 #Region " DELEGATES "
@@ -209,6 +221,26 @@ Partial Public Class Main
 
   Delegate Sub SwitchProgressBar_Delegate()
 
+#End Region
+
+#Region " PACKET READERS "
+  Private Sub ReadID()
+  End Sub
+
+  Private Sub ReadFullUpdate()
+  End Sub
+
+  Private Sub ReadGraphUpdate()
+  End Sub
+
+  Private Sub ReadMeasurements()
+  End Sub
+
+  Private Sub ReadParameters()
+  End Sub
+
+  Private Sub ReadEvents()
+  End Sub
 #End Region
 
 End Class

@@ -133,8 +133,8 @@ Partial Public Class Main
     Friend WithEvents SetOTDRModeToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
     Friend WithEvents AutocalThisRangeToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents KmPerDiv As Label
-    Friend WithEvents dBPerDiv As Label
+    Friend WithEvents KmPerDiv As System.Windows.Forms.Label
+    Friend WithEvents dBPerDiv As System.Windows.Forms.Label
     Friend WithEvents ToolStripMenuItem22 As ToolStripMenuItem
     Friend WithEvents EnterIORForCurrentRangeToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents IORTextBox As ToolStripTextBox
@@ -164,8 +164,8 @@ Partial Public Class Main
     Friend WithEvents EnterOffsetToolStripMenuItem2 As ToolStripMenuItem
     Friend WithEvents LSAP2OffsetTextBox As ToolStripTextBox
     Friend WithEvents AutoRangeToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents SimVersionLabel As Label
-    Friend WithEvents FirmwareVersionLabel As Label
+    Friend WithEvents SimVersionLabel As System.Windows.Forms.Label
+    Friend WithEvents FirmwareVersionLabel As System.Windows.Forms.Label
     Friend WithEvents ToolStripMenuItem23 As ToolStripMenuItem
     Friend WithEvents SPIDebugToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents SPIDebugDisableToolStripMenuItem As ToolStripMenuItem
@@ -209,11 +209,13 @@ Partial Public Class Main
     ''' <summary>
     ''' Declared as a class member, this Sleep hides the Thread.Sleep brought in by Imports
     ''' System.Threading.Thread, so an unqualified Sleep call in this class binds to the
-    ''' kernel32 function instead. Either way the calling thread is blocked for the whole wait;
+    ''' member instead, which waits through Thread.Sleep. Either way the calling thread is blocked for the whole wait;
     ''' on the UI thread the form stops repainting and no Windows Forms timer ticks until it
     ''' returns.
     ''' </summary>
-    Public Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Long)
+    Public Sub Sleep(ByVal dwMilliseconds As Long)
+        System.Threading.Thread.Sleep(CInt(dwMilliseconds))
+    End Sub
 
     ''' <summary>
     ''' Unsigned, 0 to 65535. Under Option Strict a signed value needs an explicit conversion,
