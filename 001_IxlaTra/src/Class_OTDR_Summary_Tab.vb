@@ -211,7 +211,7 @@ Public Class Class_OTDR_Summary_Tab
             ' at 0.150 km gives 2.350 km. The limit checks below compare this kilometre value, not
             ' the converted display value.
             SpanLength = t.Link.DistanceInKilometers - t.GetLaunchLocationInKm
-            UpdateCell(Cells.SpanLength, Convert_FromKilometers_ToCurrent(SpanLength).ToString("f3") & " " & Get_Printable_Suffix(GetCurrent))
+            UpdateCell(Cells.SpanLength, UoM.Convert_FromKilometers_ToCurrent(SpanLength).ToString("f3") & " " & UoM.Get_Printable_Suffix(UoM.GetCurrent))
             If t.TestStandard IsNot Nothing Then
                 If t.TestStandard.maxLength.Enabled Then
                     If SpanLength > t.TestStandard.maxLength.Value Then

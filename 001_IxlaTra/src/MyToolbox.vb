@@ -52,3 +52,13 @@ Public Class MyToolbox
         End Class
     End Class
 End Class
+
+Public Module MyBitmapExtensions
+    ''' <summary>
+    ''' Lets a bitmap be written as bmp.ToByteArray(); see MyToolbox.MyBitmap.Convert.FromBitmap.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension()>
+    Public Function ToByteArray(ByVal bmp As Drawing.Bitmap) As Byte()
+        Return MyToolbox.MyBitmap.Convert.FromBitmap.ToByteArray(bmp)
+    End Function
+End Module

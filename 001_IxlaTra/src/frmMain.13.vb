@@ -7,14 +7,6 @@ Imports Ionic.Zip
 Partial Public Class frmMain
     Inherits Form
 
-#Region "Component Declarations"
-
-    Public WithEvents ScaleMinTextBox As ToolStripTextBox, ScaleMaxTextBox As ToolStripTextBox
-    Public WithEvents PassMinTextBox As ToolStripTextBox, PassMaxTextBox As ToolStripTextBox
-    Public WithEvents SpanBeginTextBox As ToolStripTextBox, SpanEndTextBox As ToolStripTextBox
-
-#End Region
-
 #Region "Visual"
     ''' <summary>
     ''' Startup order matters: the OTDR object must exist before its cursors and event table are
@@ -23,7 +15,7 @@ Partial Public Class frmMain
     Public Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'Branding of the program
         Text = BrandedTitle
-        Icon = BrandedIcon
+        Icon = Icon.FromHandle(BrandedIcon.GetHicon())
 
         'Initialize OTDR object
         OTDR = New Class_OTDR(OTDR_Graph, OTDR_Map, OTDR_Preview)

@@ -10,17 +10,6 @@ Partial Public Class frmMain
 
 #Region "Public Object Declarations"
 
-    Private Const ModelName_0 As String = "TTI FTE-7500 (OTDR)"
-    Private Const ModelName_0a As String = "TTI FTE-7500-A (OTDR)"
-    Private Const ModelName_1 As String = "TTI FTE-7000 (OTDR)"
-    Private Const ModelName_2 As String = "TTI FTE-6000 (TLS)"
-    Private Const ModelName_3 As String = "TTI FTE-8000 (OSA)"
-    Private Const ModelName_10 As String = "TTI FTE-8000-CWDM (OSA)"
-    Private Const ModelName_11 As String = "TTI FTE-1700 (OTDR)"
-    Private Const ModelName_12 As String = "TTI FTE-7000-A (OTDR)"
-    Private Const ModelName_13 As String = "TTI FTE-8100 (OSA)"
-    Private Const ModelName_20 As String = "TTI FTE-5100-A (Scope)"
-    Private Const ModelName_25 As String = "TTI FTE-5000-A (LTS)"
 #End Region
 
 #Region "Communication Methods"

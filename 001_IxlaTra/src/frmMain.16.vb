@@ -47,7 +47,7 @@ Partial Public Class frmMain
 
         For FileCount = 0 To NumFiles - 1 'loop controlled by NumFiles
 
-            frmMain.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {"Downloading trace " & (FileCount + 1).ToString & " of " & NumFiles.ToString, Me.TSB_ConnectionStatus.Bounds.X, Me.TSB_ConnectionStatus.Bounds.Y + 30})
+            Me.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {"Downloading trace " & (FileCount + 1).ToString & " of " & NumFiles.ToString, Me.TSB_ConnectionStatus.Bounds.X, Me.TSB_ConnectionStatus.Bounds.Y + 30})
 
             ' The loop returns only when at least one full 8448-byte record past index has
             ' arrived. DoEvents keeps the form responding while GetNewBytes pulls more data.
@@ -133,7 +133,7 @@ Partial Public Class frmMain
             End Try
         Next
 
-        frmMain.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {My.Resources.str_Download_Complete, Me.TSB_ConnectionStatus.Bounds.X - 110, Me.TSB_ConnectionStatus.Bounds.Y + 30})
+        Me.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {My.Resources.str_Download_Complete, Me.TSB_ConnectionStatus.Bounds.X - 110, Me.TSB_ConnectionStatus.Bounds.Y + 30})
     End Sub
 
     Public Sub ConvertTRCToSOR(ByVal TRCPath As String)
@@ -174,7 +174,7 @@ Partial Public Class frmMain
         Me.SerialPortData.Remove(0)
 
         For a As Integer = 0 To 99
-            frmMain.Invoke(New UpdateConnectionToolTip_Delegate2(AddressOf UpdateConnectionToolTip2), {My.Resources.str_Downloading_scope_file & " " & (a + 1).ToString & " " & My.Resources.str_of & " " & FileCount.ToString & " to " & DestDirect, Me.TSB_ConnectionStatus.Bounds.X - 50, Me.TSB_ConnectionStatus.Bounds.Y + 30, 20000})
+            Me.Invoke(New UpdateConnectionToolTip_Delegate2(AddressOf UpdateConnectionToolTip2), {My.Resources.str_Downloading_scope_file & " " & (a + 1).ToString & " " & My.Resources.str_of & " " & FileCount.ToString & " to " & DestDirect, Me.TSB_ConnectionStatus.Bounds.X - 50, Me.TSB_ConnectionStatus.Bounds.Y + 30, 20000})
 
             ' Waits for one full 54912-byte record at the buffer start.
             Do Until Me.SerialPortData.GetWriteIndex >= 54912
@@ -353,7 +353,7 @@ Partial Public Class frmMain
             ' files of the same name.
             Filename = "SCOPE" & Convert.ToString(FileCount) & ".bmp"
 
-            frmMain.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {My.Resources.str_Downloading_scope_file & " " & FileCount.ToString & " " & My.Resources.str_of & " " & TempData.ToString & " to " & DestDirect, Me.TSB_ConnectionStatus.Bounds.X - 50, Me.TSB_ConnectionStatus.Bounds.Y + 30})
+            Me.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {My.Resources.str_Downloading_scope_file & " " & FileCount.ToString & " " & My.Resources.str_of & " " & TempData.ToString & " to " & DestDirect, Me.TSB_ConnectionStatus.Bounds.X - 50, Me.TSB_ConnectionStatus.Bounds.Y + 30})
 
             ' Waits for one full 65120-byte image at the buffer start.
             Do Until Me.SerialPortData.GetWriteIndex >= 65120
@@ -462,7 +462,7 @@ Partial Public Class frmMain
             bw.Close()
         Next
 
-        frmMain.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {My.Resources.str_Download_Complete, Me.TSB_ConnectionStatus.Bounds.X, Me.TSB_ConnectionStatus.Bounds.Y + 30})
+        Me.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {My.Resources.str_Download_Complete, Me.TSB_ConnectionStatus.Bounds.X, Me.TSB_ConnectionStatus.Bounds.Y + 30})
     End Sub
 
     ''' <summary>
@@ -492,7 +492,7 @@ Partial Public Class frmMain
         FileCount = FileCount + 4
         For i As Integer = 0 To NumFiles - 1
             Dim Name(13) As Byte
-            frmMain.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {"Downloading OSA file " & (i + 1).ToString & " of " & NumFiles.ToString, Me.TSB_ConnectionStatus.Bounds.X, Me.TSB_ConnectionStatus.Bounds.Y + 30})
+            Me.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {"Downloading OSA file " & (i + 1).ToString & " of " & NumFiles.ToString, Me.TSB_ConnectionStatus.Bounds.X, Me.TSB_ConnectionStatus.Bounds.Y + 30})
 
             Do Until (Me.SerialPortData.GetWriteIndex - FileCount >= 1056)
                 Me.GetNewBytes(False)
@@ -551,7 +551,7 @@ Partial Public Class frmMain
         FileCount = FileCount + 4
         For i As Integer = 0 To NumFiles - 1
             Dim Name(13) As Byte
-            frmMain.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {"Downloading OSA file " & (i + 1).ToString & " of " & NumFiles.ToString, Me.TSB_ConnectionStatus.Bounds.X, Me.TSB_ConnectionStatus.Bounds.Y + 30})
+            Me.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {"Downloading OSA file " & (i + 1).ToString & " of " & NumFiles.ToString, Me.TSB_ConnectionStatus.Bounds.X, Me.TSB_ConnectionStatus.Bounds.Y + 30})
 
 
             Do Until (Me.SerialPortData.GetWriteIndex - FileCount >= 320)

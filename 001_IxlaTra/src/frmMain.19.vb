@@ -42,22 +42,22 @@ Partial Public Class frmMain
 '--------------------------------------------------------------------------------------------------------
     Function GetLSALossAt(Index As Integer) As Double
         Dim OldIndex As Object
-        OldIndex = OTDR.Graph.Cursors.Item(0).Index
+        OldIndex = OTDR.Graph.Cursors(0).Index
         ' The cursor is moved so that Refresh rebuilds its splice-zone fit curves at Index. The
         ' old position is restored afterwards.
-        OTDR.Graph.Cursors.Item(0).Index = Index
-        OTDR.Graph.Cursors.Item(0).Refresh(OTDR.Graph)
+        OTDR.Graph.Cursors(0).Index = Index
+        OTDR.Graph.Cursors(0).Refresh(OTDR.Graph)
         Dim LSAPower1 As Double
         Dim LSAPower2 As Double
         Dim LSAPowerLoss As Double
 
         ' Level at the end of the fit before the event, compared with the start of the fit after
         ' it.
-        LSAPower1 = CType(OTDR.Graph.Cursors.Item(0).SpliceZones(0).MyCurve.Points(OTDR.Graph.Cursors.Item(0).SpliceZones(0).MyCurve.NPts - 1), ZedGraph.PointPairBase).Y
-        LSAPower2 = CType(OTDR.Graph.Cursors.Item(0).SpliceZones(1).MyCurve.Points(0), ZedGraph.PointPairBase).Y
+        LSAPower1 = CType(OTDR.Graph.Cursors(0).SpliceZones(0).MyCurve.Points(OTDR.Graph.Cursors(0).SpliceZones(0).MyCurve.NPts - 1), ZedGraph.PointPairBase).Y
+        LSAPower2 = CType(OTDR.Graph.Cursors(0).SpliceZones(1).MyCurve.Points(0), ZedGraph.PointPairBase).Y
 
-        OTDR.Graph.Cursors.Item(0).Index = OldIndex
-        OTDR.Graph.Cursors.Item(0).Refresh(OTDR.Graph)
+        OTDR.Graph.Cursors(0).Index = OldIndex
+        OTDR.Graph.Cursors(0).Refresh(OTDR.Graph)
 
         LSAPowerLoss = LSAPower1 - LSAPower2
 
@@ -169,12 +169,12 @@ Partial Public Class frmMain
     Sub MoveToIndex(IndexOfEvent As Integer)
         Dim active As Boolean
         If OTDR.Graph.LoadedTraces.Count = 0 Then Return
-        active = OTDR.Graph.Cursors.Item(0).Active
+        active = OTDR.Graph.Cursors(0).Active
         ' Cursor 1 moves unless cursor 0 is the active one.
         If active = False Then
-            OTDR.Graph.Cursors.Item(1).Index = IndexOfEvent
+            OTDR.Graph.Cursors(1).Index = IndexOfEvent
         ElseIf active = True Then
-            OTDR.Graph.Cursors.Item(0).Index = IndexOfEvent
+            OTDR.Graph.Cursors(0).Index = IndexOfEvent
         End If
         ' The cursor index is set first so that ActiveCursorIndex reads the new position. The
         ' scroll bar throws if the value lies outside its Minimum to Maximum.
@@ -328,7 +328,7 @@ Partial Public Class frmMain
         Dim itu As Double
         ' With Frequency in THz, 193.1 gives channel 31. The result is a Double, so frequencies
         ' off the grid give fractional channels.
-        itu = OSAFileData.Frequency.Item(channel) * 10 - 1900
+        itu = OSAFileData.Frequency(channel) * 10 - 1900
         Return itu
     End Function
 '--------------------------------------------------------------------------------------------------------

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.IO.Ports
-Imports File_Selection_Interface
+Imports IxlaTra.File_Selection_Interface
 Imports ZedGraph
 
 Partial Public Class frmMain
@@ -177,7 +177,7 @@ Partial Public Class frmMain
     Private WithEvents Menu_Help_LoadResourceFiles As New ToolStripMenuItem
     Private WithEvents Menu_Help_About As New ToolStripMenuItem
     Private WithEvents Menu_Help_Help As New ToolStripMenuItem
-    Private WithEvents Menu_Help_Tutorial As New ToolStripMenuItem
+    Public WithEvents Menu_Help_Tutorial As New ToolStripMenuItem
 
 #End Region
 
@@ -185,62 +185,62 @@ Partial Public Class frmMain
     ''' <summary>
     ''' There is one TestStandardClass per standard offered in the three Set test standard menus.
     ''' </summary>
-    Private STANDARD_ANSI_TIA_568_3_E_2022 As New TestStandardClass
-    Private STANDARD_ISO_IEC_14763_3_2014 As New TestStandardClass
-    Private STANDARD_ISO_IEC_11801_2017 As New TestStandardClass
-    Private STANDARD_EN_50173_2018 As New TestStandardClass
-    Private STANDARD_1G_SX_OM1 As New TestStandardClass
-    Private STANDARD_1G_SX_OM2 As New TestStandardClass
-    Private STANDARD_1G_LX_OMX As New TestStandardClass
-    Private STANDARD_10G_S_OM3 As New TestStandardClass
-    Private STANDARD_10G_S_OM4 As New TestStandardClass
-    Private STANDARD_10G_LX4_OMX As New TestStandardClass
-    Private STANDARD_40G_SR4_OM3 As New TestStandardClass
-    Private STANDARD_40G_SR4_OM4 As New TestStandardClass
-    Private STANDARD_100G_SR4_OM3 As New TestStandardClass
-    Private STANDARD_100G_SR4_OM4 As New TestStandardClass
-    Private STANDARD_100G_SR10_OM3 As New TestStandardClass
-    Private STANDARD_100G_SR10_OM4 As New TestStandardClass
-    Private STANDARD_1G_LX_SM As New TestStandardClass
-    Private STANDARD_10G_LX4_SM As New TestStandardClass
-    Private STANDARD_10G_E_SM As New TestStandardClass
-    Private STANDARD_10G_L_SM As New TestStandardClass
-    Private STANDARD_40G_LR4_SM As New TestStandardClass
-    Private STANDARD_100G_LR4_SM As New TestStandardClass
+    Public STANDARD_ANSI_TIA_568_3_E_2022 As New TestStandardClass
+    Public STANDARD_ISO_IEC_14763_3_2014 As New TestStandardClass
+    Public STANDARD_ISO_IEC_11801_2017 As New TestStandardClass
+    Public STANDARD_EN_50173_2018 As New TestStandardClass
+    Public STANDARD_1G_SX_OM1 As New TestStandardClass
+    Public STANDARD_1G_SX_OM2 As New TestStandardClass
+    Public STANDARD_1G_LX_OMX As New TestStandardClass
+    Public STANDARD_10G_S_OM3 As New TestStandardClass
+    Public STANDARD_10G_S_OM4 As New TestStandardClass
+    Public STANDARD_10G_LX4_OMX As New TestStandardClass
+    Public STANDARD_40G_SR4_OM3 As New TestStandardClass
+    Public STANDARD_40G_SR4_OM4 As New TestStandardClass
+    Public STANDARD_100G_SR4_OM3 As New TestStandardClass
+    Public STANDARD_100G_SR4_OM4 As New TestStandardClass
+    Public STANDARD_100G_SR10_OM3 As New TestStandardClass
+    Public STANDARD_100G_SR10_OM4 As New TestStandardClass
+    Public STANDARD_1G_LX_SM As New TestStandardClass
+    Public STANDARD_10G_LX4_SM As New TestStandardClass
+    Public STANDARD_10G_E_SM As New TestStandardClass
+    Public STANDARD_10G_L_SM As New TestStandardClass
+    Public STANDARD_40G_LR4_SM As New TestStandardClass
+    Public STANDARD_100G_LR4_SM As New TestStandardClass
 
 #End Region
 
 #Region " TOOLSTRIP Buttons "
-    Private TSB_Open As New ToolStripButton
-    Private TSB_Print As New ToolStripButton
-    Private TSB_PrintPreview As New ToolStripButton
-    Private TSB_Header As New ToolStripButton
-    Private TSB_Connect As New ToolStripButton
+    Public TSB_Open As New ToolStripButton
+    Public WithEvents TSB_Print As New ToolStripButton
+    Public WithEvents TSB_PrintPreview As New ToolStripButton
+    Public TSB_Header As New ToolStripButton
+    Public TSB_Connect As New ToolStripButton
     Private TSB_Download As New ToolStripButton
-    Private TSB_DownloadLTS As New ToolStripButton
+    Public TSB_DownloadLTS As New ToolStripButton
 
     Private TSB_Upload As New ToolStripButton
-    Private TSB_IOR As New ToolStripDropDownButton
-    Private TSB_IOR_Box As New ToolStripTextBox
-    Private TSB_LossMode As New ToolStripDropDownButton
+    Public WithEvents TSB_IOR As New ToolStripDropDownButton
+    Public WithEvents TSB_IOR_Box As New ToolStripTextBox
+    Public TSB_LossMode As New ToolStripDropDownButton
     Private WithEvents TSB_LossMode_Hide As New ToolStripMenuItem
     Private WithEvents TSB_LossMode_Splice As New ToolStripMenuItem
     Private WithEvents TSB_LossMode_LSA As New ToolStripMenuItem
 
 
-    Private TSB_DBOffset As New ToolStripDropDownButton
-    Private TSB_DBOffset_Box As New ToolStripTextBox
-    Private TSB_Unit As New ToolStripDropDownButton
-    Private TSB_Unit_Km As New ToolStripMenuItem
-    Private TSB_Unit_Kf As New ToolStripMenuItem
-    Private TSB_Unit_Mi As New ToolStripMenuItem
-    Private TSB_Zoom As New ToolStripDropDownButton
-    Private TSB_Zoom_1x As New ToolStripMenuItem
-    Private TSB_Zoom_2x As New ToolStripMenuItem
-    Private TSB_Zoom_4x As New ToolStripMenuItem
-    Private TSB_Zoom_8x As New ToolStripMenuItem
-    Private TSB_Zoom_16x As New ToolStripMenuItem
-    Private TSB_ConnectionStatus As New ToolStripLabel
+    Public WithEvents TSB_DBOffset As New ToolStripDropDownButton
+    Public WithEvents TSB_DBOffset_Box As New ToolStripTextBox
+    Public TSB_Unit As New ToolStripDropDownButton
+    Public WithEvents TSB_Unit_Km As New ToolStripMenuItem
+    Public WithEvents TSB_Unit_Kf As New ToolStripMenuItem
+    Public WithEvents TSB_Unit_Mi As New ToolStripMenuItem
+    Public TSB_Zoom As New ToolStripDropDownButton
+    Public WithEvents TSB_Zoom_1x As New ToolStripMenuItem
+    Public WithEvents TSB_Zoom_2x As New ToolStripMenuItem
+    Public WithEvents TSB_Zoom_4x As New ToolStripMenuItem
+    Public WithEvents TSB_Zoom_8x As New ToolStripMenuItem
+    Public WithEvents TSB_Zoom_16x As New ToolStripMenuItem
+    Public WithEvents TSB_ConnectionStatus As New ToolStripLabel
 #End Region
 
 #Region " CONNECTION Variables "
@@ -262,7 +262,7 @@ Partial Public Class frmMain
     Private VI_8100 As New frm8100VI
 
     Private ChangingSpliceZones As Boolean = False
-    Private CursorOnSplicePoint As Integer = -1
+    Public CursorOnSplicePoint As Integer = -1
 #End Region
 
 #Region " GRAPH Variables "
@@ -272,21 +272,21 @@ Partial Public Class frmMain
 
     Public OSAFileData As New OSA_File_Class 'user is able to store data as it is shown on screen
 
-    Private ScaleLabel As New ToolStripLabel("Scale =")
-    Private ScaleMinTextBox As New ToolStripTextBox
+    Public ScaleLabel As New ToolStripLabel("Scale =")
+    Public WithEvents ScaleMinTextBox As New ToolStripTextBox
     Private DashLabel As New ToolStripLabel("-")
-    Private ScaleMaxTextBox As New ToolStripTextBox
+    Public WithEvents ScaleMaxTextBox As New ToolStripTextBox
 
-    Private PassLabel As New ToolStripLabel("Pass Area =")
-    Private PassMinTextBox As New ToolStripTextBox
-    Private PassMaxTextBox As New ToolStripTextBox
+    Public PassLabel As New ToolStripLabel("Pass Area =")
+    Public WithEvents PassMinTextBox As New ToolStripTextBox
+    Public WithEvents PassMaxTextBox As New ToolStripTextBox
 
-    Private SpanLabel As New ToolStripLabel("Span =")
-    Private SpanBeginTextBox As New ToolStripTextBox
-    Private SpanEndTextBox As New ToolStripTextBox
+    Public SpanLabel As New ToolStripLabel("Span =")
+    Public WithEvents SpanBeginTextBox As New ToolStripTextBox
+    Public WithEvents SpanEndTextBox As New ToolStripTextBox
 
-    Private AutoSizeButton As New ToolStripButton("Auto Scale")
-    Private PowerTilt As New ToolStripButton("Power Tilt")
+    Public WithEvents AutoSizeButton As New ToolStripButton("Auto Scale")
+    Public WithEvents PowerTilt As New ToolStripButton("Power Tilt")
     Private Seperator As New ToolStripSeparator
 
     ''' <summary>
@@ -307,10 +307,15 @@ Partial Public Class frmMain
 
 #Region " PRINTING Variables "
 
-    Private OSA_PrintDocument As New System.Drawing.Printing.PrintDocument
-    Private OSA_PrintDialog As New PrintDialog
-    Private OSA_PrintPreviewControl As New PrintPreviewControl
-    Private OSA_PrintPreviewDialog As New PrintPreviewDialog
+    ''' <summary>
+    ''' PrintDocument calls PrintPage once per page for as long as the handler sets HasMorePages to
+    ''' True. BeginPrint runs once per job, before the first page, so it is where row and page
+    ''' counters can start over.
+    ''' </summary>
+    Public WithEvents OSA_PrintDocument As New System.Drawing.Printing.PrintDocument
+    Public WithEvents OSA_PrintDialog As New PrintDialog
+    Public WithEvents OSA_PrintPreviewControl As New PrintPreviewControl
+    Public WithEvents OSA_PrintPreviewDialog As New PrintPreviewDialog
 
 #End Region
 
@@ -324,21 +329,21 @@ Partial Public Class frmMain
 #End Region
 
 #Region " TOOLSTRIP Buttons "
-    Private TSB_TLS_SaveAsButton As New ToolStripButton
-    Private TSB_TLS_LoadButton As New ToolStripButton
-    Private TSB_TLS_ClearButton As New ToolStripButton
+    Public WithEvents TSB_TLS_SaveAsButton As New ToolStripButton
+    Public WithEvents TSB_TLS_LoadButton As New ToolStripButton
+    Public WithEvents TSB_TLS_ClearButton As New ToolStripButton
 
     Private TSB_LTS_JumpToLabel As New ToolStripLabel("Jump To File:")
-    Private TSB_LTS_JumpToTextBox As New ToolStripTextBox
+    Public WithEvents TSB_LTS_JumpToTextBox As New ToolStripTextBox
     Private TSB_LTS_ShowWavelengthsLabel As New ToolStripLabel("Show Wavelengths:")
-    Private TSB_LTS_chk850 As New ToolStripButton
-    Private TSB_LTS_chk1300 As New ToolStripButton
-    Private TSB_LTS_chk1310 As New ToolStripButton
-    Private TSB_LTS_chk1490 As New ToolStripButton
-    Private TSB_LTS_chk1550 As New ToolStripButton
-    Private TSB_LTS_chk1625 As New ToolStripButton
+    Public WithEvents TSB_LTS_chk850 As New ToolStripButton
+    Public WithEvents TSB_LTS_chk1300 As New ToolStripButton
+    Public WithEvents TSB_LTS_chk1310 As New ToolStripButton
+    Public WithEvents TSB_LTS_chk1490 As New ToolStripButton
+    Public WithEvents TSB_LTS_chk1550 As New ToolStripButton
+    Public WithEvents TSB_LTS_chk1625 As New ToolStripButton
     Private TSB_LTS_ViewLabel As New ToolStripLabel("View:")
-    Private TSB_LTS_ViewButton As New ToolStripButton
+    Public WithEvents TSB_LTS_ViewButton As New ToolStripButton
 
 #End Region
 

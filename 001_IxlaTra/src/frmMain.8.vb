@@ -111,7 +111,7 @@ Partial Public Class frmMain
         Dim absP As String = ""
         Dim relP As String = ""
         Dim ref As String = ""
-        For Each val As Global.LTS.LTS_Row In printVars.file.measurements
+        For Each val As LTS.LTS_Row In printVars.file.measurements
             If val.wavelength = 850 Then
                 absP = val.value.ToString & " dBm"
                 relP = val.relative.ToString("F3") & " dB"
@@ -126,7 +126,7 @@ Partial Public Class frmMain
         absP = ""
         relP = ""
         ref = ""
-        For Each val As Global.LTS.LTS_Row In printVars.file.measurements
+        For Each val As LTS.LTS_Row In printVars.file.measurements
             If val.wavelength = 1300 Then
                 absP = val.value.ToString & " dBm"
                 relP = val.relative.ToString("F3") & " dB"
@@ -141,7 +141,7 @@ Partial Public Class frmMain
         absP = ""
         relP = ""
         ref = ""
-        For Each val As Global.LTS.LTS_Row In printVars.file.measurements
+        For Each val As LTS.LTS_Row In printVars.file.measurements
             If val.wavelength = 1310 Then
                 absP = val.value.ToString & " dBm"
                 relP = val.relative.ToString("F3") & " dB"
@@ -156,7 +156,7 @@ Partial Public Class frmMain
         absP = ""
         relP = ""
         ref = ""
-        For Each val As Global.LTS.LTS_Row In printVars.file.measurements
+        For Each val As LTS.LTS_Row In printVars.file.measurements
             If val.wavelength = 1490 Then
                 absP = val.value.ToString & " dBm"
                 relP = val.relative.ToString("F3") & " dB"
@@ -171,7 +171,7 @@ Partial Public Class frmMain
         absP = ""
         relP = ""
         ref = ""
-        For Each val As Global.LTS.LTS_Row In printVars.file.measurements
+        For Each val As LTS.LTS_Row In printVars.file.measurements
             If val.wavelength = 1550 Then
                 absP = val.value.ToString & " dBm"
                 relP = val.relative.ToString("F3") & " dB"
@@ -186,7 +186,7 @@ Partial Public Class frmMain
         absP = ""
         relP = ""
         ref = ""
-        For Each val As Global.LTS.LTS_Row In printVars.file.measurements
+        For Each val As LTS.LTS_Row In printVars.file.measurements
             If val.wavelength = 1625 Then
                 absP = val.value.ToString & " dBm"
                 relP = val.relative.ToString("F3") & " dB"

@@ -48,7 +48,7 @@ Partial Public Class frmMain
     Public WithEvents Table As DataGridView
     Public WithEvents OSA_Graph As ZedGraphControl
     Public WithEvents DataGridView1 As DataGridView
-    Private WithEvents ImageListRed As ImageList
+    Public WithEvents ImageListRed As ImageList
     Public WithEvents ListView_FileList As ListView
     Public WithEvents FileList_ContextMenuStrip As ContextMenuStrip
     Public WithEvents FileList_ContextMenuStrip_Refresh As ToolStripMenuItem
@@ -69,23 +69,23 @@ Partial Public Class frmMain
     Public WithEvents ColumnHeader_PassFaill As ColumnHeader
     Public WithEvents ColumnHeader_Reflectance As ColumnHeader
     Public WithEvents ListView_ProjectList As ListView
-    Public WithEvents Label_ProjectWavelength As Label
-    Public WithEvents Label_ProjectRange As Label
-    Public WithEvents Label_ProjectPulsewidth As Label
-    Public WithEvents Label_ProjectAverages As Label
-    Public WithEvents Label_ProjectThresholds As Label
-    Public WithEvents Label_ProjectSystemOLRThresh As Label
-    Public WithEvents Label_ProjectLinkLossThresh As Label
-    Public WithEvents Label_ProjectEventLossThresh As Label
-    Public WithEvents Label_ProjectEventLossReflectivity As Label
-    Public WithEvents Label_ProjectFrom As Label
-    Public WithEvents Label_ProjectDate As Label
-    Public WithEvents Label_ProjectOperator As Label
-    Public WithEvents Label_ProjectCustomer As Label
-    Public WithEvents Label_ProjectTo As Label
+    Public WithEvents Label_ProjectWavelength As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectRange As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectPulsewidth As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectAverages As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectThresholds As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectSystemOLRThresh As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectLinkLossThresh As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectEventLossThresh As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectEventLossReflectivity As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectFrom As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectDate As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectOperator As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectCustomer As System.Windows.Forms.Label
+    Public WithEvents Label_ProjectTo As System.Windows.Forms.Label
     Public WithEvents Button_LTS_Measurement_Link As Button
-    Public WithEvents Label_CursorB As Label
-    Public WithEvents Label_CursorA As Label
+    Public WithEvents Label_CursorB As System.Windows.Forms.Label
+    Public WithEvents Label_CursorA As System.Windows.Forms.Label
     Public WithEvents SetReceive_ToolStripMenuItem As ToolStripMenuItem
     Public WithEvents Button_ZoomScrollbarControl As Button
     Public WithEvents LTS_DataGridView As DataGridView
@@ -109,7 +109,7 @@ Partial Public Class frmMain
     Public WithEvents ColumnHeader_CumulativeLoss As ColumnHeader
     Public WithEvents Button_EventSetReceive As Button
     Public WithEvents Button_EventSetLaunch As Button
-    Public WithEvents Label_ScopeImage1Filename As Label
+    Public WithEvents Label_ScopeImage1Filename As System.Windows.Forms.Label
 
     ''' <summary>
     ''' A plain Thread gets no marshalling, so code it runs reaches controls only through Invoke or
@@ -121,10 +121,6 @@ Partial Public Class frmMain
     'Add new Standards here
     'If a new standard sets new rules for documentation (a new parameter) these must be added in a new function, and called in the Standard Comments function.
 
-    Public WithEvents TSB_Zoom_8x As ToolStripMenuItem
-    Public WithEvents TSB_Zoom_16x As ToolStripMenuItem
-    Public WithEvents TSB_ConnectionStatus As ToolStripLabel
-
     Public PortNamesListSave() As String
 
     Public SafeBaseStream As IO.Stream
@@ -135,11 +131,6 @@ Partial Public Class frmMain
     Public SpliceSlopeAdjust As Single
     Public ScopeImageFromBitmap As Drawing.Bitmap
     Public OTDR As Class_OTDR 'The class that contains the OTDR data and associated classes
-    Public WithEvents ScaleMaxTextBox As ToolStripTextBox
-    Public WithEvents PassMaxTextBox As ToolStripTextBox
-    Public WithEvents SpanEndTextBox As ToolStripTextBox
-    Public WithEvents AutoSizeButton As ToolStripButton
-    Public WithEvents PowerTilt As ToolStripButton
     ''' <summary>
     ''' These printing fields live on the form, so their values carry over between PrintPage calls
     ''' and between print jobs. A print preview runs the same page code, so whatever it leaves in
@@ -154,15 +145,6 @@ Partial Public Class frmMain
     Public nRowPos As Short
     Public NewPage As Boolean
     Public nPageNo As Short
-    ''' <summary>
-    ''' PrintDocument calls PrintPage once per page for as long as the handler sets HasMorePages to
-    ''' True. BeginPrint runs once per job, before the first page, so it is where row and page
-    ''' counters can start over.
-    ''' </summary>
-    Public WithEvents OSA_PrintDocument As Printing.PrintDocument
-    Public WithEvents OSA_PrintDialog As PrintDialog
-    Public WithEvents OSA_PrintPreviewControl As PrintPreviewControl
-    Public WithEvents OSA_PrintPreviewDialog As PrintPreviewDialog
 
     ''' <summary>
     ''' This is the Windows virtual-key code of the Print Screen key. Sending it through keybd_event
@@ -183,17 +165,6 @@ Partial Public Class frmMain
     ''' </summary>
     Public RunScriptThread As Thread
     Public LastScriptPath As String
-    Public WithEvents TSB_TLS_SaveAsButton As ToolStripButton
-    Public WithEvents TSB_TLS_LoadButton As ToolStripButton
-    Public WithEvents TSB_TLS_ClearButton As ToolStripButton
-    Public WithEvents TSB_LTS_JumpToTextBox As ToolStripTextBox
-    Public WithEvents TSB_LTS_chk850 As ToolStripButton
-    Public WithEvents TSB_LTS_chk1300 As ToolStripButton
-    Public WithEvents TSB_LTS_chk1310 As ToolStripButton
-    Public WithEvents TSB_LTS_chk1490 As ToolStripButton
-    Public WithEvents TSB_LTS_chk1550 As ToolStripButton
-    Public WithEvents TSB_LTS_chk1625 As ToolStripButton
-    Public WithEvents TSB_LTS_ViewButton As ToolStripButton
     Public LTSDumpFileName As String
 
     Public LTS_LoadedFile As LTS
