@@ -81,6 +81,16 @@ Public Class OTDR_Trace_Class
     Public SpliceOffset(8) As Integer
     Public ScopeImage As Bitmap
     Public ScopeImage2 As Bitmap
+    ''' <summary>
+    ''' ScopeImage as the bytes it was loaded from, for the printers that read it with
+    ''' Image.FromStream; Nothing when the trace has no scope image.
+    ''' </summary>
+    Public ReadOnly Property ScopeImageStream As MemoryStream
+        Get
+            If Me.ScopeImage Is Nothing Then Return Nothing
+            Return New MemoryStream(MyToolbox.MyBitmap.Convert.FromBitmap.ToByteArray(Me.ScopeImage))
+        End Get
+    End Property
     Public LTSFile As Class_LTS_File
 
     Public Sub Clear()

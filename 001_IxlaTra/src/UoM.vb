@@ -19,6 +19,9 @@ Partial Public Class UoM
         Call SetTo(Unit.MILES)
     End Sub
 
+    Public Shared Sub SetTo(ByVal u As Unit)
+        My.Settings.Units = u
+    End Sub
     Public Shared Function GetCurrent() As Unit
         Return My.Settings.Units
     End Function

@@ -546,8 +546,27 @@ End Class
 
 Public Module MyTest
     ' Test module for array matching
-    Public Function HasBytePattern(ByVal data As Byte(), ByVal pattern As Byte()) As Boolean
-        Return True
+    ''' <summary>
+    ''' True when pattern occurs in data, with index set to the offset of its first match; False
+    ''' leaves index as it was.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function HasBytePattern(ByVal data As Byte(), ByVal pattern As Byte(), ByRef index As UInt32) As Boolean
+        For i As Integer = 0 To data.Length - pattern.Length
+            Dim j As Integer = 0
+            Do While j < pattern.Length AndAlso data(i + j) = pattern(j)
+                j += 1
+            Loop
+            If j = pattern.Length Then
+                index = i
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+    <System.Runtime.CompilerServices.Extension>
+    Public Function ToByteArray_ASCII(ByVal s As String) As Byte()
+        Return Encoding.ASCII.GetBytes(s)
     End Function
 End Module
 

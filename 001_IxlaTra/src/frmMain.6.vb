@@ -401,6 +401,31 @@ Partial Public Class frmMain
         ChangeDistanceUnit(prestate, UoM.Unit.MILES)
     End Sub
 
+    ''' <summary>
+    ''' Trace X values are held in the display unit, so each loaded trace is rescaled from prestate
+    ''' to newUnit, and its DistanceUnit follows so that making it primary keeps the new unit.
+    ''' Event distances stay in km; the menus, graph, map and tabs are then redrawn in newUnit.
+    ''' </summary>
+    Public Sub ChangeDistanceUnit(ByVal prestate As UoM.Unit, ByVal newUnit As UoM.Unit)
+        Dim Factor As Double = UoM.GetScaleFactor(prestate, newUnit)
+        UoM.SetTo(newUnit)
+        TSB_Unit_Km.Checked = (newUnit = UoM.Unit.KILOMETERS)
+        TSB_Unit_Kf.Checked = (newUnit = UoM.Unit.KILOFEET)
+        TSB_Unit_Mi.Checked = (newUnit = UoM.Unit.MILES)
+        For Each Trace As OTDR_Trace_Class In OTDR.Graph.LoadedTraces
+            For Each Point As PointPair In Trace.ZedGraph.PointList
+                Point.X *= Factor
+            Next
+            ' "km", "kf" or "mi", as Telcordia files name the unit.
+            Trace.DistanceUnit = UoM.Get_Printable_Suffix(newUnit).ToLower
+        Next
+        If OTDR.Graph.PrimaryTrace Is Nothing Then Exit Sub
+        ' The graph rebuilds its event markers itself only while one trace is loaded.
+        OTDR.Graph.AddEventMarkers(OTDR.Graph.PrimaryTrace)
+        OTDR.MeasurementTab.UpdateFromTrace(OTDR.Graph.PrimaryTrace)
+        OTDR.Refresh()
+    End Sub
+
     Public Sub OTDR_ToolBarClick_Zoom1x(ByVal sender As Object, ByVal e As EventArgs) Handles TSB_Zoom_1x.Click
         ChangeZoom(1, 1)
     End Sub

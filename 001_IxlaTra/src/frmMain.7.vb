@@ -174,6 +174,57 @@ Partial Public Class frmMain
 	End Sub
 
 	''' <summary>
+	''' The trend report's overview, in the layout of OTDR_PrintOverview: the trace parameters, the
+	''' trend file's pass/fail limits ("N/A" where the file leaves one off) and the results. It sets
+	''' printed.overview, which the LTS, event table, graph and schematic sections wait for.
+	''' </summary>
+	Public Sub OTDR_PrintOverview_Trend(e As System.Drawing.Printing.PrintPageEventArgs, ByRef printVars As Struct_PrintVars)
+		Dim t As OTDR_Trace_Class = printVars.trace
+		Dim colWidth As Integer = Convert.ToInt32(e.MarginBounds.Width / 5)
+		Dim x4 As Integer = e.MarginBounds.Left + colWidth * 3
+		Dim format As New StringFormat()
+		format.Alignment = StringAlignment.Far
+		Dim wavelength As String = t.WavelengthString
+		If Not Util.isStandardWavelength(t.WavelengthInPicometers) Then wavelength = Util.DWDMWavelengthInPicometersToChannelAsString(t.WavelengthInPicometers) & " (" & wavelength & ")"
+		' Each row is a label cell and a value cell, 20 high, counted down from the table top y.
+		Dim y As Integer = printVars.cursor.Y + 30
+		Dim font As Font = printVars.printFont
+		Dim Row As Action(Of Integer, Integer, String, String) = Sub(x As Integer, r As Integer, label As String, value As String)
+			e.Graphics.DrawRectangle(Pens.Black, x, y + r * 20, colWidth, 20)
+			e.Graphics.DrawRectangle(Pens.Black, x + colWidth, y + r * 20, colWidth, 20)
+			e.Graphics.DrawString(label, font, Brushes.Black, x + 5, y + r * 20 + 3)
+			e.Graphics.DrawString(value, font, Brushes.Black, x + colWidth + 5, y + r * 20 + 3)
+		End Sub
+
+		e.Graphics.DrawString("Trace Parameters", printVars.subtitleFont, Brushes.Black, e.MarginBounds.Left, printVars.cursor.Y)
+		e.Graphics.DrawString("Pass/Fail Parameters", printVars.subtitleFont, Brushes.Black, e.MarginBounds.Right, printVars.cursor.Y, format)
+		Row(e.MarginBounds.Left, 0, If(Util.isStandardWavelength(t.WavelengthInPicometers), "Wavelength", "Channel"), wavelength)
+		Row(e.MarginBounds.Left, 1, "Pulse Width", t.PulseWidthString)
+		Row(e.MarginBounds.Left, 2, "Range", t.RangeString)
+		Row(e.MarginBounds.Left, 3, "Averages", t.CurrentAverage)
+		With t.TrendData
+			Row(x4, 0, "Link Loss Max", If(.LinkLossEnabled, "< " & .LinkLossMax.ToString("f2") & " dB", "N/A"))
+			Row(x4, 1, "System ORL Min", If(.SystemORLEnabled, "> " & .SystemORLMax.ToString("f2") & " dB", "N/A"))
+			Row(x4, 2, "Splice Loss Max", If(.SpliceLossEnabled, "< " & .SpliceLossMax.ToString("f2") & " dB", "N/A"))
+			Row(x4, 3, "Connector Loss Max", If(.ConnectorLossEnabled, "< " & .ConnectorLossMax.ToString("f2") & " dB", "N/A"))
+			Row(x4, 4, "Length Max", If(.LengthEnabled, "< " & .LengthMax.ToString("f2") & " Km", "N/A"))
+			Row(x4, 5, "Attenuation Max", If(.AttenuationEnabled, "< " & .AttenuationMax.ToString("f2") & " dB/Km", "N/A"))
+		End With
+		' Steps past the six-row limits table plus a 20-unit gap.
+		y += 140
+
+		e.Graphics.DrawString("Results Overview", printVars.subtitleFont, Brushes.Black, e.MarginBounds.Left, y)
+		y += 30
+		' Total length leaves out the launch section, as in OTDR_PrintOverview.
+		Row(e.MarginBounds.Left, 0, "Total Length", UoM.Convert_FromKilometers_ToCurrent(t.Link.DistanceInKilometers - t.GetLaunchLocationInKm).ToString("f3") + UoM.Get_Printable_Suffix(UoM.GetCurrent()))
+		Row(e.MarginBounds.Left, 1, "Link Loss", t.Link.Loss.ToString("f3") + "dB")
+		Row(e.MarginBounds.Left, 2, "System ORL", t.Link.ORL.ToString("f2") + "dB")
+
+		printVars.cursor.Y = y + 80
+		printVars.printed.overview = True
+	End Sub
+
+	''' <summary>
 	''' Prints the logo, the pass/fail mark, the report title, the property grid and the notes box,
 	''' then moves printVars.cursor.Y below them and sets printed.header.
 	''' </summary>
