@@ -33,6 +33,13 @@ Partial Public Class Main
         Array.Resize(OTDR.DualmapData, 128)
         Array.Resize(OTDR.Measurements.LSALine, 2)
         Array.Resize(OTDR.Events, 0)
+        ' Payload bytes after each packet's code byte; the readers lay them out.
+        PacketLength.ID = 30
+        PacketLength.Parameters = 19
+        PacketLength.Measurements = 23
+        PacketLength.GraphUpdate = 240 + 128 + 30
+        PacketLength.Events = 1 + 50 * 14
+        PacketLength.FullUpdate = PacketLength.Parameters + PacketLength.Measurements + PacketLength.GraphUpdate + PacketLength.Events + 4
         ' Fills slots 0 to 20, 21 entries, so none is Nothing.
         For index = 0 To 20
             CommandSequence(index) = New Command(0)
@@ -262,6 +269,147 @@ Partial Public Class Main
         End If
         LTSMeasurementLabel.Refresh()
     End Sub
+
+    Private Sub UpdateParameters()
+        Dim km As Double
+
+        Wavelength_Label.Text = "Wavelength: " & OTDR.Wavelength.ToString
+        IOR_Label.Text = "IOR: " & OTDR.IOR.ToString("0.00000")
+        ' Range 0 stands for 500 m and 255 for 256 km.
+        If OTDR.Range = 0 Then
+            km = 0.5
+        ElseIf OTDR.Range = 255 Then
+            km = 256
+        Else
+            km = OTDR.Range
+        End If
+        If km < 1 Then
+            Range_Label.Text = "Range: " & (km * 1000).ToString & "m"
+        Else
+            Range_Label.Text = "Range: " & km.ToString & "km"
+        End If
+        Resolution_Label.Text = "Resolution: " & If(OTDR.HighRes, "High", "Low")
+        If OTDR.PulseWidth >= 1000 Then
+            Pulse_Label.Text = "Pulse: " & (OTDR.PulseWidth / 1000).ToString & "us"
+        Else
+            Pulse_Label.Text = "Pulse: " & OTDR.PulseWidth.ToString & "ns"
+        End If
+        ' A total of 0 averages means real time: the trace is never averaged.
+        If OTDR.TotalAverages = 0 Then
+            Average_Label.Text = "Avg: Real Time"
+        Else
+            Average_Label.Text = "Avg: " & OTDR.Averages.ToString & " (" & (OTDR.Averages * 100 \ OTDR.TotalAverages).ToString & "%)"
+        End If
+        ' The graph is ten divisions wide and ten high.
+        KmPerDiv.Text = (km / 10).ToString & "Km/Div"
+        dBPerDiv.Text = OTDR.DBPerDivision.ToString & "dB/Div"
+        ScanButton.BackgroundImage = If(OTDR.Scanning, My.Resources.StopButton, My.Resources.StartButton)
+    End Sub
+
+    Private Sub UpdateMeasurements()
+        Label_CursorAPosition.Text = OTDR.CursorA.DistanceString
+        Label_CursorBPosition.Text = OTDR.CursorB.DistanceString
+        Label_CursorAToB.Text = OTDR.Measurements.TwoPointDistanceString
+        Label_ALoss.Text = OTDR.Measurements.ALossString
+        Label_BLoss.Text = OTDR.Measurements.BLossString
+        Label_2Point.Text = OTDR.Measurements.TwoPointLossString
+        Label_dBPerKm.Text = OTDR.Measurements.AttenuationString
+        CursorButton.BackgroundImage = If(OTDR.ActiveCursor = 0, My.Resources.CursorAButton, My.Resources.CursorBButton)
+    End Sub
+
+    ''' <summary>
+    ''' Redraws both panes from OTDR: the trace (and the dual trace when loaded), cursor A in blue
+    ''' and B in red, and the LSA lines in LSA loss mode; the map shows the whole fiber.
+    ''' </summary>
+    Private Sub UpdateGraph()
+        Dim trace As New ZedGraph.PointPairList
+        Dim overview As New ZedGraph.PointPairList
+        Dim index As Integer
+
+        Graph.GraphPane.CurveList.Clear()
+        For index = 0 To OTDR.TraceData.Length - 1
+            trace.Add(index, OTDR.TraceData(index))
+        Next
+        Graph.GraphPane.AddCurve("", trace, Color.Black, ZedGraph.SymbolType.None)
+        If OTDR.DualTraceEnabled Then
+            Dim dual As New ZedGraph.PointPairList
+            For index = 0 To OTDR.DualTraceData.Length - 1
+                dual.Add(index, OTDR.DualTraceData(index))
+            Next
+            Graph.GraphPane.AddCurve("", dual, Color.Gray, ZedGraph.SymbolType.None)
+        End If
+        Graph.GraphPane.AddCurve("", New Double() {OTDR.CursorA.Coordinate, OTDR.CursorA.Coordinate}, New Double() {0, 190}, Color.Blue, ZedGraph.SymbolType.None)
+        Graph.GraphPane.AddCurve("", New Double() {OTDR.CursorB.Coordinate, OTDR.CursorB.Coordinate}, New Double() {0, 190}, Color.Red, ZedGraph.SymbolType.None)
+        If OTDR.LossMode = LossMode.LSA Then
+            For index = 0 To OTDR.Measurements.LSALine.Length - 1
+                With OTDR.Measurements.LSALine(index)
+                    Graph.GraphPane.AddCurve("", New Double() {.Left.X, .Right.X}, New Double() {.Left.Y, .Right.Y}, Color.Green, ZedGraph.SymbolType.None)
+                End With
+            Next
+        End If
+        Graph.AxisChange()
+        Graph.Invalidate()
+
+        Map.GraphPane.CurveList.Clear()
+        For index = 0 To OTDR.MapData.Length - 1
+            overview.Add(index, OTDR.MapData(index))
+        Next
+        Map.GraphPane.AddCurve("", overview, Color.Black, ZedGraph.SymbolType.None)
+        With OTDR.MapWindowRect
+            Map.GraphPane.AddCurve("", New Double() {.Left, .Right, .Right, .Left, .Left}, New Double() {.Bottom, .Bottom, .Top, .Top, .Bottom}, Color.Blue, ZedGraph.SymbolType.None)
+        End With
+        Map.AxisChange()
+        Map.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Fills the first rows of the fixed 50-row table from OTDR.Events and blanks the rest.
+    ''' </summary>
+    Private Sub UpdateEvents()
+        Dim index As Integer
+        Dim row As DataGridViewRow
+
+        For index = 0 To EventTable.Rows.Count - 1
+            row = EventTable.Rows(index)
+            If index < OTDR.Events.Length Then
+                With OTDR.Events(index)
+                    row.Cells(0).Value = .Index.ToString
+                    Select Case .TypeID
+                        Case 1 : row.Cells(1).Value = My.Resources.Loss
+                        Case 2 : row.Cells(1).Value = My.Resources.Gain
+                        Case 3 : row.Cells(1).Value = My.Resources.Reflection
+                        Case 4 : row.Cells(1).Value = My.Resources.EOF
+                        Case Else : row.Cells(1).Value = My.Resources.EventTypeBlank
+                    End Select
+                    row.Cells(2).Value = .Distance
+                    row.Cells(3).Value = .Splice
+                    row.Cells(4).Value = .TwoPoint
+                    row.Cells(5).Value = .dBPerKm
+                    row.Cells(6).Value = .Type
+                End With
+            Else
+                row.Cells(0).Value = ""
+                row.Cells(1).Value = My.Resources.EventTypeBlank
+                row.Cells(2).Value = ""
+                row.Cells(3).Value = ""
+                row.Cells(4).Value = ""
+                row.Cells(5).Value = ""
+                row.Cells(6).Value = ""
+            End If
+        Next
+    End Sub
+
+    Private Sub UpdateAvgIntOffset()
+        AutoInterlaceCalThisRangeToolStripMenuItem.ToolTipText = "Interlace " & Interlace.ToString & ", average offset " & InterlaceOffset.ToString
+    End Sub
+
+    Private Sub EnableSiren()
+        FirmwareVersionLabel.Image = My.Resources.Siren
+    End Sub
+
+    Private Sub DisableSiren()
+        FirmwareVersionLabel.Image = Nothing
+    End Sub
     Private Sub ReadZeroOffset()
         Dim ZeroOffsetHolder As UShort
 
@@ -306,12 +454,12 @@ Partial Public Class Main
 
     Private Sub ReadDualUpdate()
 
-        ' Both parts, 640 bytes, are buffered before reading, so neither Read starts on partial
+        ' Both parts, 368 bytes, are buffered before reading, so neither Read starts on partial
         ' data.
-        While (SerialPort1.BytesToRead < 512 + 128)
+        While (SerialPort1.BytesToRead < 240 + 128)
             Sleep(1)
         End While
-        SerialPort1.Read(OTDR.DualTraceData, 0, 512)
+        SerialPort1.Read(OTDR.DualTraceData, 0, 240)
         SerialPort1.Read(OTDR.DualmapData, 0, 128)
 
         ' Set only after both the trace and the map have been read.
@@ -410,13 +558,13 @@ Partial Public Class Main
         FileInterface.Close()
     End Sub
 
-    Private Sub ClockUpdateTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ClockUpdateTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClockUpdateTimer.Tick
 
         DateTimeLabel.Text = Now.ToString
 
     End Sub
 
-    Private Sub ScrollTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ScrollTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScrollTimer.Tick
         Dim horizontal_position As Integer
 
         ' Only positions left of the graph are dropped. Positions past the right edge are still
@@ -428,7 +576,7 @@ Partial Public Class Main
 
     End Sub
 
-    Private Sub Graph_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Graph_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Graph.MouseEnter
         Graph.Focus()
 
     End Sub

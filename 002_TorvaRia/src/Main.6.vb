@@ -324,7 +324,7 @@ Partial Public Class Main
         End If
     End Sub
 
-    Private Sub LSAOffsetTextBox_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub LSAOffsetTextBox_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles LSAP0OffsetTextBox.KeyDown, LSAP1OffsetTextBox.KeyDown, LSAP2OffsetTextBox.KeyDown
 
         If e.KeyCode = Keys.Enter Then
             Try
@@ -528,7 +528,7 @@ Partial Public Class Main
         Me.NextCommand = New Command(212)
     End Sub
 
-    Private Sub SetPulseWidthToolStripMenuItem_DropDownOpening(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SetPulseWidthToolStripMenuItem_DropDownOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetPulseWidthToolStripMenuItem.DropDownOpening
         ' Every branch sets all nine items explicitly because visibility persists between openings
         ' of the menu. A skipped item would keep whatever the previous range showed.
         If Me.OTDR.Range = 1 Then

@@ -150,6 +150,7 @@ Partial Public Class Main
     Public LTSMod As Integer
     Public HighRes As Boolean
     Public LossMode As LossMode
+    Public DBPerDivision As Double
   End Structure
 
   Public Structure LSALineStruct
@@ -215,6 +216,7 @@ Partial Public Class Main
   Delegate Sub UpdateGraph_Delegate()
   Delegate Sub UpdateLTSMeasurement_Delegate()
 
+  Delegate Sub UpdateEvents_Delegate()
   Delegate Sub EnableSiren_Delegate()
   Delegate Sub DisableSiren_Delegate()
 
@@ -224,22 +226,194 @@ Partial Public Class Main
 #End Region
 
 #Region " PACKET READERS "
+  ' Every packet is its code byte followed by a payload of PacketLength bytes, big-endian, with no
+  ' header or checksum. Signed values travel with 8000h added, as command 113 sends them; losses are
+  ' in thousandths of a dB and distances in millimetres.
+
+  ''' <summary>
+  ''' Waits until the whole payload is buffered, then takes it in one Read. A pty reports at most
+  ''' 4095 bytes waiting, so no payload is longer than that.
+  ''' </summary>
+  Private Function ReadPacket(ByVal length As Integer) As Packet
+    Dim p As New Packet(length)
+    While (SerialPort1.BytesToRead < length)
+      Sleep(1)
+    End While
+    SerialPort1.Read(p.data, 0, length)
+    Return p
+  End Function
+
+  ' ID: version (10 chars), four laser wavelengths (U16 nm, 0 = none), SW version (12 chars).
   Private Sub ReadID()
+    Dim p As Packet = ReadPacket(PacketLength.ID)
+    Dim index As Integer
+
+    Version = p.ReadString(10)
+    For index = 0 To 3
+      Wavelength(index) = p.ReadU16()
+    Next
+    Dim sw As String = p.ReadString(12)
+    Array.Clear(SWVer, 0, SWVer.Length)
+    sw.CopyTo(0, SWVer, 0, Math.Min(sw.Length, SWVer.Length))
+    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
+    Invoke(New UpdateFWVersionLabel_Delegate(AddressOf UpdateFWVersionLabel))
   End Sub
 
+  ' Full update: parameters, measurements, graph and events in that order, then the averaged
+  ' interlace offset (U16 signed) and the interlace count (U16).
   Private Sub ReadFullUpdate()
+    Dim p As Packet = ReadPacket(PacketLength.FullUpdate)
+
+    ParseParameters(p)
+    ParseMeasurements(p)
+    ParseGraph(p)
+    ParseEvents(p)
+    InterlaceOffset = CInt(p.ReadU16()) - &H8000
+    Interlace = p.ReadU16()
+    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
+    Invoke(New UpdateParameters_Delegate(AddressOf UpdateParameters))
+    Invoke(New UpdateMeasurements_Delegate(AddressOf UpdateMeasurements))
+    Invoke(New UpdateGraph_Delegate(AddressOf UpdateGraph))
+    UpdateEventsAndSiren()
+    Invoke(New UpdateAvgIntOffset_Delegate(AddressOf UpdateAvgIntOffset))
   End Sub
 
   Private Sub ReadGraphUpdate()
+    Dim p As Packet = ReadPacket(PacketLength.GraphUpdate)
+
+    ParseGraph(p)
+    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
+    Invoke(New UpdateGraph_Delegate(AddressOf UpdateGraph))
   End Sub
 
   Private Sub ReadMeasurements()
+    Dim p As Packet = ReadPacket(PacketLength.Measurements)
+
+    ParseMeasurements(p)
+    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
+    Invoke(New UpdateMeasurements_Delegate(AddressOf UpdateMeasurements))
   End Sub
 
   Private Sub ReadParameters()
+    Dim p As Packet = ReadPacket(PacketLength.Parameters)
+
+    ParseParameters(p)
+    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
+    Invoke(New UpdateParameters_Delegate(AddressOf UpdateParameters))
   End Sub
 
   Private Sub ReadEvents()
+    Dim p As Packet = ReadPacket(PacketLength.Events)
+
+    ParseEvents(p)
+    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
+    UpdateEventsAndSiren()
+  End Sub
+
+  ' A failed event raises the siren; a table without one clears it.
+  Private Sub UpdateEventsAndSiren()
+    Dim index As Integer
+    Dim failed As Boolean = False
+
+    For index = 0 To OTDR.Events.Length - 1
+      If OTDR.Events(index).Pass = False Then failed = True
+    Next
+    Invoke(New UpdateEvents_Delegate(AddressOf UpdateEvents))
+    If failed Then
+      Invoke(New EnableSiren_Delegate(AddressOf EnableSiren))
+    Else
+      Invoke(New DisableSiren_Delegate(AddressOf DisableSiren))
+    End If
+  End Sub
+
+  ' Parameters: range (U16 km, 0 = 500 m, 255 = 256 km), pulse (U16 ns), wavelength (U16 nm),
+  ' IOR (U32, 1/100000), averages done and total (U16 each, total 0 = real time), high
+  ' resolution, loss mode and scanning (a byte each), dB per division (U16, 1/10 dB).
+  Private Sub ParseParameters(ByVal p As Packet)
+    OTDR.Range = p.ReadU16()
+    OTDR.PulseWidth = p.ReadU16()
+    OTDR.Wavelength = p.ReadU16()
+    OTDR.IOR = p.ReadU32() / 100000.0
+    OTDR.Averages = p.ReadU16()
+    OTDR.TotalAverages = p.ReadU16()
+    OTDR.HighRes = (p.ReadByte() <> 0)
+    OTDR.LossMode = p.ReadByte()
+    OTDR.Scanning = (p.ReadByte() <> 0)
+    OTDR.DBPerDivision = p.ReadU16() / 10.0
+  End Sub
+
+  ' Measurements: cursor A then B (U16 trace index, U32 distance in mm), active cursor (byte, 0 =
+  ' A), A loss, B loss, attenuation (dB/km) and 2-point loss (U16 signed each), distance mode and
+  ' loss measurement mode (a byte each).
+  Private Sub ParseMeasurements(ByVal p As Packet)
+    OTDR.CursorA.Index = p.ReadU16()
+    OTDR.CursorA.Distance = p.ReadU32() / 1000000.0
+    OTDR.CursorA.DistanceString = OTDR.CursorA.Distance.ToString("0.0000") & " Km"
+    OTDR.CursorB.Index = p.ReadU16()
+    OTDR.CursorB.Distance = p.ReadU32() / 1000000.0
+    OTDR.CursorB.DistanceString = OTDR.CursorB.Distance.ToString("0.0000") & " Km"
+    OTDR.ActiveCursor = p.ReadByte()
+    With OTDR.Measurements
+      .ALoss = (CInt(p.ReadU16()) - &H8000) / 1000.0
+      .BLoss = (CInt(p.ReadU16()) - &H8000) / 1000.0
+      .Attenuation = (CInt(p.ReadU16()) - &H8000) / 1000.0
+      .TwoPoint = (CInt(p.ReadU16()) - &H8000) / 1000.0
+      .ALossString = .ALoss.ToString("0.0000") & " dB"
+      .BLossString = .BLoss.ToString("0.0000") & " dB"
+      .AttenuationString = .Attenuation.ToString("0.000") & " dB/Km"
+      .TwoPointLossString = .TwoPoint.ToString("0.0000") & " dB"
+      .TwoPointDistanceString = Math.Abs(OTDR.CursorB.Distance - OTDR.CursorA.Distance).ToString("0.0000") & " Km"
+      .DistanceMode = p.ReadByte()
+      .LossMeasurementMode = p.ReadByte()
+    End With
+  End Sub
+
+  ' Graph: 240 trace pixels (0 to 190), 128 map pixels (0 to 128), cursor A and B X (U16), zoom
+  ' (U16), map window rect (4 x U16), then the two LSA lines (left X, Y, right X, Y as U16 each).
+  Private Sub ParseGraph(ByVal p As Packet)
+    Dim index As Integer
+
+    p.ReadByteArray(OTDR.TraceData, 240)
+    p.ReadByteArray(OTDR.MapData, 128)
+    OTDR.CursorA.Coordinate = p.ReadU16()
+    OTDR.CursorB.Coordinate = p.ReadU16()
+    OTDR.Zoom = p.ReadU16()
+    OTDR.MapWindowRect.Left = p.ReadU16()
+    OTDR.MapWindowRect.Top = p.ReadU16()
+    OTDR.MapWindowRect.Right = p.ReadU16()
+    OTDR.MapWindowRect.Bottom = p.ReadU16()
+    For index = 0 To 1
+      OTDR.Measurements.LSALine(index).Left = New Point(p.ReadU16(), p.ReadU16())
+      OTDR.Measurements.LSALine(index).Right = New Point(p.ReadU16(), p.ReadU16())
+    Next
+  End Sub
+
+  ' Events: a count (byte), then 50 records of index (U16), pass (byte), type (byte: 1 loss, 2
+  ' gain, 3 reflection, 4 fiber end), distance (U32 mm), splice loss and 2-point loss (U16 signed
+  ' each) and attenuation (U16, 1/1000 dB/km); records past the count are padding.
+  Private Sub ParseEvents(ByVal p As Packet)
+    Dim count As Integer = p.ReadByte()
+    Dim index As Integer
+    Dim ev As EventStruct
+
+    Array.Resize(OTDR.Events, count)
+    For index = 0 To 49
+      ev.Index = p.ReadU16()
+      ev.Pass = (p.ReadByte() <> 0)
+      ev.TypeID = p.ReadByte()
+      ev.Distance = (p.ReadU32() / 1000000.0).ToString("0.0000") & " Km"
+      ev.Splice = ((CInt(p.ReadU16()) - &H8000) / 1000.0).ToString("0.000") & " dB"
+      ev.TwoPoint = ((CInt(p.ReadU16()) - &H8000) / 1000.0).ToString("0.000") & " dB"
+      ev.dBPerKm = (p.ReadU16() / 1000.0).ToString("0.000") & " dB/Km"
+      Select Case ev.TypeID
+        Case 1 : ev.Type = "Loss"
+        Case 2 : ev.Type = "Gain"
+        Case 3 : ev.Type = "Reflective"
+        Case 4 : ev.Type = "Fiber End"
+        Case Else : ev.Type = ""
+      End Select
+      If index < count Then OTDR.Events(index) = ev
+    Next
   End Sub
 #End Region
 
