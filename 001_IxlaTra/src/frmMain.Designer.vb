@@ -1351,6 +1351,7 @@ Partial Class frmMain
         Me.Button_ZoomScrollbarControl.Name = "Button_ZoomScrollbarControl"
         Me.Button_ZoomScrollbarControl.Size = New System.Drawing.Size(90, 22)
         Me.Button_ZoomScrollbarControl.TabIndex = 3
+        Me.Button_ZoomScrollbarControl.Text = "Zoom: X/Y"
         Me.Button_ZoomScrollbarControl.UseVisualStyleBackColor = True
         '
         'OSA_Tab_Page
@@ -2382,7 +2383,7 @@ Partial Class frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(1100, 750)
+        Me.ClientSize = New System.Drawing.Size(1084, 711)
         Me.Controls.Add(Me.StatsCollapseButton)
         Me.Controls.Add(Me.ScreenshotPictureBox)
         Me.Controls.Add(Me.SplitContainer1)
