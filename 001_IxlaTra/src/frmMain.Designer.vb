@@ -2183,7 +2183,6 @@ Partial Class frmMain
         Me.LTS_DataGridView.AllowUserToDeleteRows = False
         Me.LTS_DataGridView.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.LTS_DataGridView.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Column_Wavelength, Me.Column_Absolute, Me.Column_Relative, Me.Column_Reference})
-        Me.LTS_DataGridView.ContextMenuStrip = Me.LTSContextMenuStrip
         Me.LTS_DataGridView.Dock = System.Windows.Forms.DockStyle.Top
         Me.LTS_DataGridView.Enabled = False
         Me.LTS_DataGridView.Location = New System.Drawing.Point(3, 16)
