@@ -30,10 +30,10 @@ Partial Public Class frmMain
         If Table.Columns.Count > 0 Then
             ' These are late-bound Object values. Each fractional result is rounded when assigned
             ' to an Integer Width or Height, so totals can drift by a pixel or two.
-            Dim TableLength As Object = SplitContainer6.Panel2.Width
+            Dim TableLength As Object = SplitContainer6.Panel2.Size.Width
             ' Four pixels are held back before splitting the height into 10 rows. A panel 404 high
             ' gives rows of 40.
-            Dim TableHeight As Object = (SplitContainer6.Panel2.Height - 4) / 10
+            Dim TableHeight As Object = (SplitContainer6.Panel2.Size.Height - 4) / 10
             ' Each even/odd column pair shares one ninth of the panel, so the 18 columns fill it
             ' exactly. At a width of 900, the columns alternate 35 and 65, totalling 900.
             Dim CellWidth1 As Object = (TableLength * 0.35) / 9
@@ -70,8 +70,8 @@ Partial Public Class frmMain
             Table.Rows(9).Height = TableHeight
 
             'Stats
-            TableLength = SplitContainer6.Panel1.Width / 2
-            TableHeight = SplitContainer6.Panel1.Height / 8
+            TableLength = SplitContainer6.Panel1.Size.Width / 2
+            TableHeight = SplitContainer6.Panel1.Size.Height / 8
             Stats.Columns(0).Width = TableLength
             Stats.Columns(1).Width = TableLength
             Stats.Rows(0).Height = TableHeight
