@@ -1,0 +1,134 @@
+Imports System.Drawing
+Imports System.IO
+Imports System.Threading
+Imports IxlaTra
+Imports OtdrStandIn
+
+''' <summary>
+''' The stand-in instrument (stubs/OtdrStandIn, IxlaTraLink) as one model on a virtual port the
+''' program lists (/dev/ttyUSB7, a socat pty), with what it logs.
+''' </summary>
+Public Class Instrument
+    Implements IDisposable
+
+    Public Const PortPath As String = "/dev/ttyUSB7"
+    Public ReadOnly Port As New VirtualPort(PortPath)
+    Public ReadOnly Link As IxlaTraLink
+    Private ReadOnly log As New StringWriter
+    Private ReadOnly worker As Thread
+
+    Public Sub New(model As String)
+        Port.Open()
+        Link = New IxlaTraLink(Port, New Otdr(New Fiber()), TextWriter.Synchronized(log), model)
+        worker = New Thread(AddressOf Link.Run) With {.IsBackground = True}
+        worker.Start()
+    End Sub
+
+    Public ReadOnly Property Logged As String
+        Get
+            Return log.ToString()
+        End Get
+    End Property
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Link.Stopping = True
+        worker.Join(3000)
+        Port.Dispose()
+    End Sub
+End Class
+
+''' <summary>
+''' The instrument jobs of frmMain as a user runs them, against the stand-in: each test plugs in
+''' one model, waits until the program has identified it, does the job and unplugs by clicking the
+''' status icon (answering its message) and removing the device.
+''' </summary>
+<Collection("frmMain")>
+Public Class InstrumentTests
+    Implements IDisposable
+
+    Private ReadOnly app As ProgramHarness
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "ixlatra-instrument-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly savedDir As String
+    Private inst As Instrument
+
+    Public Sub New(app As ProgramHarness)
+        Me.app = app
+        Directory.CreateDirectory(dir)
+        savedDir = app.Run(Function() IxlaTra.My.MySettings.Default.FileDirectory)
+        app.Run(Sub() IxlaTra.My.MySettings.Default.FileDirectory = dir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If inst IsNot Nothing Then Unplug()
+        app.Run(Sub() IxlaTra.My.MySettings.Default.FileDirectory = savedDir)
+        Directory.Delete(dir, True)
+    End Sub
+
+    Private Function Status() As String
+        Return app.Run(Function() app.Form.TSB_ConnectionStatus.Text & "|" & app.Form.TSB_ConnectionStatus.ToolTipText & "|" & app.Form.TSB_Connect.ToolTipText)
+    End Function
+
+    ''' <summary>Plugs the model in and waits until the program shows it connected.</summary>
+    Private Sub Plug(model As String, modelName As String)
+        inst = New Instrument(model)
+        ProgramHarness.WaitFor(Function() Status().StartsWith("Connected|") AndAlso Status().EndsWith(modelName), 40)
+    End Sub
+
+    ''' <summary>Clicks the status icon (which asks to unplug the cable) and unplugs the stand-in.</summary>
+    Private Sub Unplug()
+        Answer(DialogResult.OK)
+        app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
+        ProgramHarness.WaitFor(Function() Status().StartsWith("Disconnected"))
+        inst.Dispose()
+        inst = Nothing
+    End Sub
+
+    ''' <summary>Answers the next message box (on whichever thread shows it) with result.</summary>
+    Private Sub Answer(result As DialogResult, Optional prepare As Action(Of Form) = Nothing)
+        Dim before As List(Of Form) = app.Run(Function() Application.OpenForms.Cast(Of Form).ToList())
+        Dim t As New Thread(Sub()
+                                Dim f As Form = Nothing
+                                ProgramHarness.WaitFor(Function()
+                                                           f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not before.Contains(x) AndAlso x.Visible))
+                                                           Return f IsNot Nothing
+                                                       End Function, 60)
+                                Thread.Sleep(200)
+                                f.Invoke(Sub()
+                                             If prepare IsNot Nothing Then prepare(f)
+                                             f.DialogResult = result
+                                         End Sub)
+                            End Sub)
+        t.IsBackground = True
+        t.Start()
+    End Sub
+
+    ''' <summary>Where the program writes a file it names Folder & "\" & name.</summary>
+    Private Function Landed(name As String) As String
+        Return dir & "\" & name
+    End Function
+
+    <Fact>
+    Public Sub ConnectsIdentifiesTheModelAndDisconnectsOnTheIconClick()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Assert.Equal("Connected|" & IxlaTra.My.Resources.Resources.str_Connected_to_Instrument & "|Start VI Contoso FTE-7000-A (OTDR)", Status())
+        Assert.Contains("got 0xCB", inst.Logged)
+        Assert.True(inst.Link.Connected)
+        Unplug()
+        Assert.StartsWith("Disconnected|Disconnected" & vbCr, Status())
+    End Sub
+
+    <Fact>
+    Public Sub ReceivesTheScopeImageThe7000APushes()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Assert.Contains("pushing scp", inst.Link.Command("scp"))
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("FACE-1.bmp")))
+        Thread.Sleep(500)
+        Dim expected As Byte() = inst.Link.Gray(240, 200, 1, 0, 255)
+        Using bmp As New Bitmap(Landed("FACE-1.bmp"))
+            Assert.Equal(New Size(240, 200), bmp.Size)
+            Assert.Equal(expected(100 * 240 + 120), bmp.GetPixel(120, 100).G)
+            Assert.Equal(expected(10 * 240 + 5), bmp.GetPixel(5, 10).G)
+        End Using
+    End Sub
+
+End Class
