@@ -98,6 +98,28 @@ Public Class clsPrintOTDRNew
     End Sub
 
     Private Sub PrintDocument_PrintPage(sender As Object, e As PrintPageEventArgs) Handles PrintDocument.PrintPage
+        PrintPageAsBitmap(e, Sub(pageArgs) PrintPage(sender, pageArgs))
+    End Sub
+
+    ''' <summary>
+    ''' Mono's printer graphics place text in points but lines in page units, so a page is drawn on
+    ''' a bitmap of 300 dots per inch (3 dots to the hundredth of an inch) and the bitmap is printed.
+    ''' </summary>
+    Public Shared Sub PrintPageAsBitmap(e As PrintPageEventArgs, printPage As Action(Of PrintPageEventArgs))
+        Using page As New Bitmap(e.PageBounds.Width * 3, e.PageBounds.Height * 3)
+            page.SetResolution(100, 100)
+            Using g As Graphics = Graphics.FromImage(page)
+                Dim pageArgs As New PrintPageEventArgs(g, e.MarginBounds, e.PageBounds, e.PageSettings)
+                g.Clear(Color.White)
+                g.ScaleTransform(3, 3)
+                printPage(pageArgs)
+                e.HasMorePages = pageArgs.HasMorePages
+            End Using
+            e.Graphics.DrawImage(page, e.PageBounds)
+        End Using
+    End Sub
+
+    Private Sub PrintPage(sender As Object, e As PrintPageEventArgs)
         ' With no traces left, the job ends without drawing anything.
         If printVars.traceCollection.Count = 0 Then
             e.HasMorePages = False

@@ -99,6 +99,10 @@ Public Class clsPrintTrend
     End Sub
 
     Private Sub PrintDocument_PrintPage(sender As Object, e As PrintPageEventArgs) Handles PrintDocument.PrintPage
+        clsPrintOTDRNew.PrintPageAsBitmap(e, Sub(pageArgs) PrintPage(sender, pageArgs))
+    End Sub
+
+    Private Sub PrintPage(sender As Object, e As PrintPageEventArgs)
         'Do the header
         If printVars.traceCollection.Count = 0 Then
             e.HasMorePages = False

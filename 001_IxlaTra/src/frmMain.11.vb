@@ -284,14 +284,9 @@ Partial Public Class frmMain
         printVars.cursor.Y += 30
 
         Dim graph_image As Image 'Stores the graph image to be printed
-        ' Copy puts the rendered graph on the system clipboard, replacing whatever the user had
-        ' copied. Clearing first keeps an older clipboard image from being printed in place of
-        ' this graph.
-        Clipboard.Clear()
-        OTDR.Graph.GraphControl.Copy(False)
-        ' GetImage returns Nothing when the clipboard holds no image, and DrawImage then throws
-        ' ArgumentNullException.
-        graph_image = Clipboard.GetImage
+        ' The rendered graph, the image the control's Copy would put on the clipboard; Mono's
+        ' clipboard gives no image back.
+        graph_image = OTDR.Graph.GraphControl.GetImage()
 
         e.Graphics.DrawImage(graph_image, e.MarginBounds.Left, printVars.cursor.Y, printVars.pageWidth, graphHeight)
         e.Graphics.DrawRectangle(Pens.Black, e.MarginBounds.Left, printVars.cursor.Y, printVars.pageWidth, graphHeight) 'Draw a rectangle around the graph image
