@@ -243,6 +243,19 @@ Partial Public Class Main
     Return p
   End Function
 
+  ''' <summary>
+  ''' Runs a screen update on the UI thread and waits for it, as Invoke does, but stops waiting once
+  ''' a close is requested: FormClosing then busy-waits for this thread and runs no update.
+  ''' </summary>
+  Private Sub ShowOnScreen(ByVal update As [Delegate])
+    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
+    Dim result As IAsyncResult = BeginInvoke(update)
+    While Not result.IsCompleted
+      If COMThreadRequestClose Then Exit Sub
+      Sleep(1)
+    End While
+  End Sub
+
   ' ID: version (10 chars), four laser wavelengths (U16 nm, 0 = none), SW version (12 chars).
   Private Sub ReadID()
     Dim p As Packet = ReadPacket(PacketLength.ID)
@@ -255,8 +268,7 @@ Partial Public Class Main
     Dim sw As String = p.ReadString(12)
     Array.Clear(SWVer, 0, SWVer.Length)
     sw.CopyTo(0, SWVer, 0, Math.Min(sw.Length, SWVer.Length))
-    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
-    Invoke(New UpdateFWVersionLabel_Delegate(AddressOf UpdateFWVersionLabel))
+    ShowOnScreen(New UpdateFWVersionLabel_Delegate(AddressOf UpdateFWVersionLabel))
   End Sub
 
   ' Full update: parameters, measurements, graph and events in that order, then the averaged
@@ -270,43 +282,38 @@ Partial Public Class Main
     ParseEvents(p)
     InterlaceOffset = CInt(p.ReadU16()) - &H8000
     Interlace = p.ReadU16()
-    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
-    Invoke(New UpdateParameters_Delegate(AddressOf UpdateParameters))
-    Invoke(New UpdateMeasurements_Delegate(AddressOf UpdateMeasurements))
-    Invoke(New UpdateGraph_Delegate(AddressOf UpdateGraph))
+    ShowOnScreen(New UpdateParameters_Delegate(AddressOf UpdateParameters))
+    ShowOnScreen(New UpdateMeasurements_Delegate(AddressOf UpdateMeasurements))
+    ShowOnScreen(New UpdateGraph_Delegate(AddressOf UpdateGraph))
     UpdateEventsAndSiren()
-    Invoke(New UpdateAvgIntOffset_Delegate(AddressOf UpdateAvgIntOffset))
+    ShowOnScreen(New UpdateAvgIntOffset_Delegate(AddressOf UpdateAvgIntOffset))
   End Sub
 
   Private Sub ReadGraphUpdate()
     Dim p As Packet = ReadPacket(PacketLength.GraphUpdate)
 
     ParseGraph(p)
-    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
-    Invoke(New UpdateGraph_Delegate(AddressOf UpdateGraph))
+    ShowOnScreen(New UpdateGraph_Delegate(AddressOf UpdateGraph))
   End Sub
 
   Private Sub ReadMeasurements()
     Dim p As Packet = ReadPacket(PacketLength.Measurements)
 
     ParseMeasurements(p)
-    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
-    Invoke(New UpdateMeasurements_Delegate(AddressOf UpdateMeasurements))
+    ShowOnScreen(New UpdateMeasurements_Delegate(AddressOf UpdateMeasurements))
   End Sub
 
   Private Sub ReadParameters()
     Dim p As Packet = ReadPacket(PacketLength.Parameters)
 
     ParseParameters(p)
-    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
-    Invoke(New UpdateParameters_Delegate(AddressOf UpdateParameters))
+    ShowOnScreen(New UpdateParameters_Delegate(AddressOf UpdateParameters))
   End Sub
 
   Private Sub ReadEvents()
     Dim p As Packet = ReadPacket(PacketLength.Events)
 
     ParseEvents(p)
-    If COMThreadRequestClose Or COMThreadClose2 Then Exit Sub
     UpdateEventsAndSiren()
   End Sub
 
@@ -318,11 +325,11 @@ Partial Public Class Main
     For index = 0 To OTDR.Events.Length - 1
       If OTDR.Events(index).Pass = False Then failed = True
     Next
-    Invoke(New UpdateEvents_Delegate(AddressOf UpdateEvents))
+    ShowOnScreen(New UpdateEvents_Delegate(AddressOf UpdateEvents))
     If failed Then
-      Invoke(New EnableSiren_Delegate(AddressOf EnableSiren))
+      ShowOnScreen(New EnableSiren_Delegate(AddressOf EnableSiren))
     Else
-      Invoke(New DisableSiren_Delegate(AddressOf DisableSiren))
+      ShowOnScreen(New DisableSiren_Delegate(AddressOf DisableSiren))
     End If
   End Sub
 

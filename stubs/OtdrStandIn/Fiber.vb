@@ -257,18 +257,23 @@ Public Class Otdr
 
     ''' <summary>
     ''' Event analysis on the acquired trace: every fiber event inside the range that stands above the
-    ''' noise is measured by fitting the backscatter on both sides of it.
+    ''' noise is measured by fitting the backscatter of the sections before and after it.
     ''' </summary>
     Public Function FindEvents() As List(Of FoundEvent)
         Dim found As New List(Of FoundEvent)
         Dim floor As Double = EffectiveNoiseFloorDb + 3
         Dim pulseSamples As Integer = CInt(Math.Ceiling(PulseKm / SpacingKm))
-        Dim window As Integer = Math.Max(8, 2 * pulseSamples)
+        Dim starts As New List(Of Integer) From {0}
         For Each ev As FiberEvent In Fiber.Events
+            starts.Add(CInt(ev.DistanceKm / SpacingKm))
+        Next
+        starts.Add(Samples)
+        For k As Integer = 0 To Fiber.Events.Count - 1
+            Dim ev As FiberEvent = Fiber.Events(k)
             If ev.DistanceKm >= RangeKm Then Exit For
-            Dim ie As Integer = CInt(ev.DistanceKm / SpacingKm)
+            Dim ie As Integer = starts(k + 1)
             Dim a0, b0, a1, b1 As Double
-            If Not Fit(ie - 2 - window, ie - 2, a0, b0) Then Continue For
+            If Not Fit(starts(k) + pulseSamples + 2, ie - 2, a0, b0) Then Continue For
             Dim before As Double = a0 + b0 * ie
             If before < floor Then Exit For
             Dim fe As New FoundEvent With {.DistanceKm = ev.DistanceKm, .Kind = ev.Kind, .Reflective = ev.ReflectanceDb <> 0}
@@ -278,7 +283,7 @@ Public Class Otdr
                 fe.CumulativeDb = -before
                 fe.Pass = True
             Else
-                If Not Fit(ie + pulseSamples + 2, ie + pulseSamples + 2 + window, a1, b1) Then Continue For
+                If Not Fit(ie + pulseSamples + 2, starts(k + 2) - 2, a1, b1) Then Continue For
                 fe.LossDb = before - (a1 + b1 * ie)
                 If Not fe.Reflective AndAlso Math.Abs(fe.LossDb) < 0.03 Then Continue For
                 fe.CumulativeDb = -(a1 + b1 * ie)
