@@ -20,7 +20,7 @@ Partial Public Class frmMain
 		Dim Trace As New NXGNTrace8k
 		' Passing False overwrites any existing file at NewFilePath. The file is created here,
 		' before FileData is read.
-		Dim OutputStream As New StreamWriter(NewFilePath, False)
+		Dim OutputStream As New StreamWriter(NewFilePath, False) With {.NewLine = vbCrLf} ' the reader (MyGetParam) skips CR LF after each key
 		Dim Counter_1 As UInt16
 		Dim Counter_2 As UInt16
 		Dim NameBuffer(15) As Byte 'probably should be one bigger, last char=char(0)

@@ -62,6 +62,9 @@ Public Class InstrumentTests
         If inst IsNot Nothing Then Unplug()
         app.Run(Sub() IxlaTra.My.MySettings.Default.FileDirectory = savedDir)
         Directory.Delete(dir, True)
+        For Each f As String In Directory.GetFiles(Path.GetTempPath()).Where(Function(n) n.StartsWith(dir & "\"))
+            File.Delete(f)
+        Next
     End Sub
 
     Private Function Status() As String
@@ -71,36 +74,47 @@ Public Class InstrumentTests
     ''' <summary>Plugs the model in and waits until the program shows it connected.</summary>
     Private Sub Plug(model As String, modelName As String)
         inst = New Instrument(model)
-        ProgramHarness.WaitFor(Function() Status().StartsWith("Connected|") AndAlso Status().EndsWith(modelName), 40)
+        Try
+            ProgramHarness.WaitFor(Function() Status().StartsWith("Connected|") AndAlso Status().EndsWith(modelName), 40)
+        Catch ex As TimeoutException
+            Throw New TimeoutException(Status() & " / stand-in: " & inst.Logged)
+        End Try
     End Sub
 
     ''' <summary>Clicks the status icon (which asks to unplug the cable) and unplugs the stand-in.</summary>
     Private Sub Unplug()
-        Answer(DialogResult.OK)
+        Answer(Result(DialogResult.OK))
         app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
         ProgramHarness.WaitFor(Function() Status().StartsWith("Disconnected"))
         inst.Dispose()
         inst = Nothing
     End Sub
 
-    ''' <summary>Answers the next message box (on whichever thread shows it) with result.</summary>
-    Private Sub Answer(result As DialogResult, Optional prepare As Action(Of Form) = Nothing)
-        Dim before As List(Of Form) = app.Run(Function() Application.OpenForms.Cast(Of Form).ToList())
+    ''' <summary>
+    ''' Answers the next dialogs (message boxes and file dialogs, on whichever thread shows them)
+    ''' in turn: each step gets the dialog and sets its DialogResult.
+    ''' </summary>
+    Private Sub Answer(ParamArray steps As Action(Of Form)())
+        Dim seen As List(Of Form) = app.Run(Function() Application.OpenForms.Cast(Of Form).ToList())
         Dim t As New Thread(Sub()
-                                Dim f As Form = Nothing
-                                ProgramHarness.WaitFor(Function()
-                                                           f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not before.Contains(x) AndAlso x.Visible))
-                                                           Return f IsNot Nothing
-                                                       End Function, 60)
-                                Thread.Sleep(200)
-                                f.Invoke(Sub()
-                                             If prepare IsNot Nothing Then prepare(f)
-                                             f.DialogResult = result
-                                         End Sub)
+                                For Each [step] As Action(Of Form) In steps
+                                    Dim f As Form = Nothing
+                                    ProgramHarness.WaitFor(Function()
+                                                               f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not seen.Contains(x) AndAlso x.Visible))
+                                                               Return f IsNot Nothing
+                                                           End Function, 120)
+                                    seen.Add(f)
+                                    Thread.Sleep(200)
+                                    f.Invoke([step], f)
+                                Next
                             End Sub)
         t.IsBackground = True
         t.Start()
     End Sub
+
+    Private Shared Function Result(r As DialogResult) As Action(Of Form)
+        Return Sub(f) f.DialogResult = r
+    End Function
 
     ''' <summary>Where the program writes a file it names Folder & "\" & name.</summary>
     Private Function Landed(name As String) As String
@@ -118,17 +132,55 @@ Public Class InstrumentTests
     End Sub
 
     <Fact>
-    Public Sub ReceivesTheScopeImageThe7000APushes()
+    Public Sub ReceivesTheProjectAndFilesThe7000APushes()
         Plug("7000a", "FTE-7000-A (OTDR)")
-        Assert.Contains("pushing scp", inst.Link.Command("scp"))
-        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("FACE-1.bmp")))
+        Assert.Equal("pushing pjt RING-NORTH", inst.Link.Command("pjt RING-NORTH"))
+        Dim project As String = dir & "\RING-NORTH\"
+        ProgramHarness.WaitFor(Function() app.Run(Function() IxlaTra.My.MySettings.Default.FileDirectory) = project)
+        Assert.True(Directory.Exists(project))
+        inst.Link.Command("scp")
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(project & "\FACE-1.bmp"))
         Thread.Sleep(500)
         Dim expected As Byte() = inst.Link.Gray(240, 200, 1, 0, 255)
-        Using bmp As New Bitmap(Landed("FACE-1.bmp"))
+        Using bmp As New Bitmap(project & "\FACE-1.bmp")
             Assert.Equal(New Size(240, 200), bmp.Size)
             Assert.Equal(expected(100 * 240 + 120), bmp.GetPixel(120, 100).G)
             Assert.Equal(expected(10 * 240 + 5), bmp.GetPixel(5, 10).G)
         End Using
+        Directory.Delete(project, True)
+        File.Delete(project & "\FACE-1.bmp")
+    End Sub
+
+    Private Function OpenDialogs() As String
+        Return app.Run(Function() String.Join(",", Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot app.Form AndAlso f.Visible).Select(Function(f) f.GetType().Name & ":" & f.Text)))
+    End Function
+
+    <Fact>
+    Public Sub ReceivesThe7500TraceRecords()
+        Plug("7500", "FTE-7500 (OTDR)")
+        inst.Link.Command("start")
+        ProgramHarness.WaitFor(Function() File.Exists(Landed("FIBER02.155.TRC")) OrElse OpenDialogs() <> "", 60)
+        Thread.Sleep(2000)
+        Assert.Equal("", OpenDialogs())
+        Dim trc As String = File.ReadAllText(Landed("FIBER01.131.TRC"))
+        Assert.Contains("[Wavelength]" & vbCrLf & "1310" & vbCrLf, trc)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadsTheVideoScopesImagesWhenAskedAndTakesItsScpPush()
+        Answer(Result(DialogResult.Yes), Sub(f)
+                                             app.Form.FolderBrowserDialog_ScopeSave.SelectedPath = dir
+                                             f.DialogResult = DialogResult.OK
+                                         End Sub)
+        Plug("scope", "Video Scope")
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scope") AndAlso File.Exists(Landed("PORT-3.bmp")), 120)
+        Thread.Sleep(500)
+        Dim bmp As Byte() = File.ReadAllBytes(Landed("PORT-2.bmp"))
+        Dim gray As Byte() = inst.Link.Gray(240, 229, 2, 160, 255)
+        Assert.Equal(54 + 3 * 54889, bmp.Length)
+        Assert.Equal(app.Form.ScopeToRGBConvert(gray(5000)), bmp(54 + 3 * 5000))
+        inst.Link.Command("scp")
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("SCOPE2.bmp")), 60)
     End Sub
 
 End Class
