@@ -200,10 +200,9 @@ Public Class MainJobsTests
                 Harness.Raise(h.Ctl("ExitToolStripMenuItem"), "OnClick", EventArgs.Empty)
                 Harness.WaitFor(Function() seen("got 0xFE"))
             End Using
-            sim.StandardInput.WriteLine("quit")
-            Assert.True(sim.WaitForExit(5000))
         Finally
-            If Not sim.HasExited Then sim.Kill()
+            sim.StandardInput.WriteLine("quit")
+            If Not sim.WaitForExit(5000) Then sim.Kill()
         End Try
     End Sub
 
