@@ -2,7 +2,7 @@
 # Builds every project in the build and runs all tests under Mono and Xvfb.
 set -e -o pipefail
 cd "$(dirname "$0")"
-TESTS="002_TorvaRia/tests/TorvaRia.Tests"
+TESTS="002_TorvaRia/tests/TorvaRia.Tests 001_IxlaTra/tests/IxlaTra.Tests"
 runner=$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 # Mono's SerialPort opens the tests' virtual ports (ptys) only with the ioctl shim of stubs/.
 [ -f stubs/ptyshim.so ] || gcc -shared -fPIC -O2 -o stubs/ptyshim.so stubs/ptyshim.c -ldl
