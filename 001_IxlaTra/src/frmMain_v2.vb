@@ -582,7 +582,8 @@ Partial Public Class frmMain
             Dim e As OTDR_Event_Class = OTDR.Graph.PrimaryTrace.Events.Collection(1)
             If e.Flags.Span Then e.SetLaunch()
 
-            Dim lastEvent As OTDR_Event_Class = OTDR.Graph.PrimaryTrace.Events.Collection(OTDR.Graph.PrimaryTrace.Events.Collection.Count)
+            ' The last span sits before the last event, as SetLastEventAsReceive takes it.
+            Dim lastEvent As OTDR_Event_Class = OTDR.Graph.PrimaryTrace.Events.Collection(OTDR.Graph.PrimaryTrace.Events.Collection.Count - 1)
             If lastEvent.Flags.Span Then lastEvent.SetReceive()
         End If
     End Sub

@@ -1,7 +1,8 @@
 ' Stands in for the OTDR instrument's file store: it saves an acquisition of the simulated fiber
 ' (Fiber.vb) as a Telcordia SR-4731 .sor file with the blocks and fields IxlaTra's reader reads
-' (Map, GenParams, SupParams, FxdParams, KeyEvents, DataPts and the custom TTI, TT2, TT3, TT4
-' blocks, in the order its Save writes them; the reader checks no checksum). The supplier name is
+' (Map, GenParams, SupParams, FxdParams, KeyEvents, DataPts and the custom TTI, TT2, TT3, TT4 and,
+' for a certification, TREND blocks, in the order its Save writes them; the reader checks no
+' checksum). The supplier name is
 ' the one that reader takes for the instrument maker's own layout (events with a fixed tail).
 '   SorWriter.SorBytes(otdr)          the bytes of a .sor for the last acquisition of an Otdr
 '   mono OtdrStandIn.exe write-sor DIR  writes the sample set listed in WriteSamples
@@ -23,6 +24,8 @@ Public Class SorHeader
     Public LinkThresholdDb As Double = 12
     Public OrlThresholdDb As Double = 27.5
     Public TestTime As Date = New Date(2026, 12, 1, 9, 30, 0)
+    Public Trend As Boolean              ' adds the TREND block: a certification with these limits
+    Public ConnectorThresholdDb As Double = 0.75
 End Class
 
 Public Class SorWriter
@@ -52,6 +55,7 @@ Public Class SorWriter
                                                                                Next
                                                                                w.I32(otdr.ActiveCursor).I32(1000).I32(0).I32(0).I32(1000)
                                                                            End Sub)))
+        If header.Trend Then blocks.Add(New KeyValuePair(Of String, Byte())("TREND", Trend(header)))
         ' The Map block: its own entry first, then one entry (name, revision, length) per block.
         Dim mapLength As Integer = 2
         For Each b In blocks
@@ -92,6 +96,22 @@ Public Class SorWriter
                          .Str("ST").I32(0).I32(0).I32(0).I32(0))
     End Function
 
+    ''' <summary>
+    ''' Fixed-width texts (model, serial, version, test standard, calibration date; no standard is
+    ''' manual limits) and six limits, each an enabled byte and the value x 10000: link loss,
+    ''' splice loss, connector loss, system ORL, length and attenuation.
+    ''' </summary>
+    Private Shared Function Trend(h As SorHeader) As Byte()
+        Return Block("TREND", Sub(w)
+                                  For Each f In {Tuple.Create("OTDR stand-in", 32), Tuple.Create("SN-0001", 16), Tuple.Create("1.0", 16), Tuple.Create("", 32), Tuple.Create("01/01/2026", 16)}
+                                      w.Chars(f.Item1.PadRight(f.Item2, ChrW(0)))
+                                  Next
+                                  For Each limit In {h.LinkThresholdDb, h.SpliceThresholdDb, h.ConnectorThresholdDb, h.OrlThresholdDb, 0, 0}
+                                      w.Chars(If(limit > 0, ChrW(1), ChrW(0))).I32(CInt(limit * 10000))
+                                  Next
+                              End Sub)
+    End Function
+
     ''' <summary>One sample per point of the acquisition, clipped to the 0 .. 65.535 dB span below the top.</summary>
     Private Shared Function DataPts(otdr As Otdr) As Byte()
         Return Block("DataPts", Sub(w)
@@ -112,14 +132,15 @@ Public Class SorWriter
                                       w.I16(found.Count)
                                       For n As Integer = 0 To found.Count - 1
                                           Dim fe As FoundEvent = found(n)
-                                          ' The event's point is the last sample before its step or reflection starts.
+                                          ' The event's point is the last sample before its step or reflection starts; its
+                                          ' propagation time is counted as IxlaTra counts an event it adds (0.1 ns per 2.998 cm).
                                           Dim index As Integer = CInt(Math.Ceiling(fe.DistanceKm / otdr.SpacingKm - 0.5)) - 1
                                           Dim refl As Double = ReflectanceAt(otdr, fe)
                                           Dim isEnd As Boolean = fe.Kind = EventKind.FiberEnd
                                           If refl <> 0 Then reflected += 10 ^ ((refl - 2 * fe.CumulativeDb) / 10)
                                           If isEnd Then linkLoss = fe.CumulativeDb
                                           Dim loss As Double = If(isEnd, 0, fe.LossDb)
-                                          w.I16(n + 1).I32(CInt(fe.DistanceKm * 1000 * otdr.IOR / 0.0299792458)).I16(CInt(fe.AttenuationDbKm * 1000)) _
+                                          w.I16(n + 1).I32(CInt(index * otdr.SpacingKm * 1000 / 0.0299792458)).I16(CInt(fe.AttenuationDbKm * 1000)) _
                                            .I16(CInt(loss * 1000)).I32(CInt(refl * 1000)) _
                                            .Chars(If(fe.Reflective, "1", "0") & If(isEnd, "E", "F") & "9999").Chars("LS").I32(0).I32(0).I32(0).I32(0).I32(0) _
                                            .Chars(If(fe.Pass, "P", "F")).I16(CInt(loss * 1000)).I16(CInt(fe.AttenuationDbKm * 1000)).I32(index).I32(CInt(fe.DistanceKm * 1000))
@@ -210,7 +231,7 @@ Public Class SorWriter
     ''' The sample set: the default fiber at 1310 and 1550 nm, the same fiber at 1550 nm from its far
     ''' end (the bidirectional pair), a drop fiber with a macrobend at 1310 and 1550 nm (its bend
     ''' loses 0.2 dB at 1310 nm and about 0.55 dB at 1550 nm) and a multimode campus fiber at 850 nm
-    ''' with a splice over the loss threshold.
+    ''' with a splice over the loss threshold; the drop and campus files are certifications (TREND).
     ''' </summary>
     Public Shared Function WriteSamples(dir As String) As Integer
         Directory.CreateDirectory(dir)
@@ -221,9 +242,9 @@ Public Class SorWriter
             Tuple.Create("feeder_1310.sor", Acquired(feeder, 1310, 64000, 1000), New SorHeader),
             Tuple.Create("feeder_1550.sor", Acquired(feeder, 1550, 64000, 1000), New SorHeader),
             Tuple.Create("feeder_1550_BA.sor", Acquired(Reversed(feeder, feeder.LengthKm), 1550, 64000, 1000), New SorHeader With {.FromLocation = "Cabinet 7", .ToLocation = "Central Office"}),
-            Tuple.Create("drop_1310.sor", Acquired(drop, 1310, 16000, 100), New SorHeader With {.CableId = "DROP-12", .FiberId = "F012", .ToLocation = "Building 3"}),
-            Tuple.Create("drop_1550.sor", Acquired(drop, 1550, 16000, 100), New SorHeader With {.CableId = "DROP-12", .FiberId = "F012", .ToLocation = "Building 3"}),
-            Tuple.Create("campus_850.sor", Acquired(campus, 850, 4000, 30), New SorHeader With {.CableId = "MM-CAMPUS", .FiberId = "F004", .FromLocation = "Hall A", .ToLocation = "Hall B", .LinkThresholdDb = 3})}
+            Tuple.Create("drop_1310.sor", Acquired(drop, 1310, 16000, 100), New SorHeader With {.CableId = "DROP-12", .FiberId = "F012", .ToLocation = "Building 3", .Trend = True}),
+            Tuple.Create("drop_1550.sor", Acquired(drop, 1550, 16000, 100), New SorHeader With {.CableId = "DROP-12", .FiberId = "F012", .ToLocation = "Building 3", .Trend = True}),
+            Tuple.Create("campus_850.sor", Acquired(campus, 850, 4000, 30), New SorHeader With {.CableId = "MM-CAMPUS", .FiberId = "F004", .FromLocation = "Hall A", .ToLocation = "Hall B", .LinkThresholdDb = 3, .Trend = True})}
         For Each f In files
             File.WriteAllBytes(Path.Combine(dir, f.Item1), SorBytes(f.Item2, f.Item3))
             Console.WriteLine("{0}: {1} nm, {2} events", f.Item1, f.Item2.WavelengthNm, f.Item2.FindEvents().Count)

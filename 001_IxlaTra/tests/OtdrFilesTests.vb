@@ -1,0 +1,641 @@
+Imports System.Drawing
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports IxlaTra
+Imports OtdrStandIn
+
+''' <summary>
+''' The OTDR tab's file, graph, analysis and print jobs, run in the program's own window on .sor
+''' files the stand-in instrument writes (SorWriter: feeder 1310/1550 nm and its far-end 1550 nm
+''' trace, a drop fiber with a macrobend at 1310/1550 nm, a multimode campus fiber at 850 nm; the
+''' drop and campus files are certifications with a TREND block).
+''' </summary>
+<Collection("frmMain")>
+Public Class OtdrFilesTests
+    Implements IDisposable
+
+    Private ReadOnly app As ProgramHarness
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "otdr-files-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly saved As New Dictionary(Of String, Object)
+    Private Shared ReadOnly SettingNames() As String = {"FileDirectory", "GraphLeftClickSnap", "AnalysisMode_Certification", "LossMode", "ColumnEnabled_Range"}
+
+    Public Sub New(app As ProgramHarness)
+        Me.app = app
+        SorWriter.WriteSamples(dir)
+        For Each n In SettingNames
+            saved(n) = IxlaTra.My.MySettings.Default(n)
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        app.Run(Sub()
+                    app.Form.ClearTraces()
+                    If UoM.GetCurrent() <> UoM.Unit.KILOMETERS Then app.Form.OTDR_ToolBarClick_UnitKM(Nothing, Nothing)
+                    For Each n In SettingNames
+                        IxlaTra.My.MySettings.Default(n) = saved(n)
+                    Next
+                    IxlaTra.My.MySettings.Default.Save()
+                    app.Form.ListView_FileList.ListViewItemSorter = Nothing
+                    app.Form.ListView_FileList.Sorting = SortOrder.None
+                    app.Form.Tab_Control.SelectedIndex = 0
+                    app.Form.FileList_Refresh()
+                End Sub)
+        ProgramHarness.WaitFor(Function() app.Run(Function() Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
+    End Sub
+
+#Region "Driving the window"
+    ''' <summary>Runs a Private member of frmMain (a handler) on the UI thread.</summary>
+    Private Function Handler(name As String, ParamArray args() As Object) As Object
+        Return app.Run(Function() GetType(frmMain).GetMethod(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(app.Form, args))
+    End Function
+
+    ''' <summary>
+    ''' Answers the next window the program opens (a dialog or message box, which blocks the call
+    ''' that opened it): act runs on it once it shows; its text (or a message box's) is kept.
+    ''' </summary>
+    Private Function Answer(act As Action(Of Form)) As Func(Of String)
+        Dim before = app.Run(Function() Application.OpenForms.Cast(Of Form).ToList())
+        Dim text As String = Nothing
+        Dim t As New Thread(Sub()
+                                Dim f As Form = Nothing
+                                ProgramHarness.WaitFor(Function()
+                                                           f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not before.Contains(x) AndAlso x.Visible AndAlso x.Modal))
+                                                           Return f IsNot Nothing
+                                                       End Function)
+                                Thread.Sleep(200)
+                                Dim msg = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+                                text = If(msg Is Nothing, f.Text, CStr(msg.GetValue(f)))
+                                app.Run(Sub() act(f))
+                            End Sub) With {.IsBackground = True}
+        t.Start()
+        Return Function()
+                   t.Join(30000)
+                   Return text
+               End Function
+    End Function
+
+    Private Shared ReadOnly Ok As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.OK
+
+    ''' <summary>A file dialog: types the path in its file name box and presses its accept button.</summary>
+    Private Shared Function Choose(file As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim boxes As New List(Of Control)
+                   Dim q As New Queue(Of Control)({f})
+                   While q.Count > 0
+                       Dim c = q.Dequeue() : boxes.Add(c)
+                       For Each k As Control In c.Controls : q.Enqueue(k) : Next
+                   End While
+                   boxes.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                   CType(f.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>File > Open Folder, choosing folder in the folder dialog; waits for the list.</summary>
+    Private Sub OpenFolder(folder As String, count As Integer)
+        Dim done = Answer(Sub(f)
+                              app.Form.FolderBrowserDialog.SelectedPath = folder
+                              f.DialogResult = DialogResult.OK
+                          End Sub)
+        app.Run(Sub() app.Form.Menu_File_Open_Click(Nothing, Nothing))
+        done()
+        WaitForList(count)
+    End Sub
+
+    Private Sub WaitForList(count As Integer)
+        ProgramHarness.WaitFor(Function() app.Run(Function() Not app.Form.BackgroundWorker_UpdateFileList.IsBusy AndAlso app.Form.ListView_FileList.Items.Count = count))
+    End Sub
+
+    ''' <summary>The file list's row of a file: its columns after the name, joined by |.</summary>
+    Private Function Row(name As String) As String
+        Return app.Run(Function() String.Join("|", app.Form.ListView_FileList.Items.Cast(Of ListViewItem).First(Function(i) i.Text = name).SubItems.Cast(Of ListViewItem.ListViewSubItem).Skip(1).Select(Function(s) s.Text)))
+    End Function
+
+    Private Sub SelectFiles(ParamArray names() As String)
+        app.Run(Sub()
+                    For Each i As ListViewItem In app.Form.ListView_FileList.Items
+                        i.Selected = names.Contains(i.Text)
+                    Next
+                End Sub)
+    End Sub
+
+    ''' <summary>Double-clicks a file in the list (loads it, or unloads it when loaded).</summary>
+    Private Sub DoubleClick(name As String)
+        SelectFiles(name)
+        Handler("ListView_FileList_MouseDoubleClick", Nothing, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+    End Sub
+
+    ''' <summary>Selects a row of the Event Table sub-tab, as a click on it does.</summary>
+    Private Sub SelectEventRow(text As String)
+        app.Run(Sub()
+                    app.Form.TabControl2.SelectedTab = app.Form.Tab_EventTable
+                    app.Form.ListView_EventList.Items.Cast(Of ListViewItem).First(Function(i) i.Text = text).Selected = True
+                End Sub)
+    End Sub
+
+    ''' <summary>Loads two files (primary, then secondary), runs a Features item and answers the box it shows.</summary>
+    Private Function OnPair(primaryName As String, secondaryName As String, feature As Action, answerWith As Action(Of Form)) As String
+        app.Run(Sub() app.Form.ClearTraces())
+        DoubleClick(primaryName)
+        DoubleClick(secondaryName)
+        Dim shown = Answer(answerWith)
+        app.Run(feature)
+        Return shown()
+    End Function
+
+    Private Function Primary() As OTDR_Trace_Class
+        Return app.Run(Function() app.Form.OTDR.Graph.PrimaryTrace)
+    End Function
+
+    ''' <summary>The file read again by the program's own reader, pass/fail judged.</summary>
+    Private Function Reopen(name As String) As OTDR_Trace_Class
+        Dim t As New OTDR_Trace_Class(Path.Combine(dir, name))
+        Assert.True(app.Run(Function() t.Load()))
+        app.Run(Sub() t.DeterminePassFail())
+        Return t
+    End Function
+
+    Private Shared Function Events(t As OTDR_Trace_Class) As List(Of OTDR_Event_Class)
+        Return t.Events.Collection.Cast(Of OTDR_Event_Class).Where(Function(e) Not e.Flags.Span).ToList()
+    End Function
+
+    Private Shared Function Spans(t As OTDR_Trace_Class) As List(Of OTDR_Event_Class)
+        Return t.Events.Collection.Cast(Of OTDR_Event_Class).Where(Function(e) e.Flags.Span).ToList()
+    End Function
+
+    ''' <summary>All cell texts of a sub-tab's tables.</summary>
+    Private Shared Function Cells(tables() As My_Table_Class) As String
+        Return String.Join("|", tables.Where(Function(t) t IsNot Nothing).SelectMany(Function(t) t.cells).SelectMany(Function(r) r).Select(Function(c) c.text))
+    End Function
+
+    Private Function Path_(name As String) As String
+        Return Path.Combine(dir, name)
+    End Function
+#End Region
+
+#Region "Jobs"
+    <Fact>
+    Public Sub FolderListShowsTracesWithPassFail_BrowsesSortsChoosesColumnsAndRefreshes()
+        Directory.CreateDirectory(Path_("site B"))
+        File.Copy(Path_("campus_850.sor"), Path.Combine(dir, "site B", "campus_850.sor"))
+        OpenFolder(dir, 6)
+        Assert.Equal(dir, app.Run(Function() app.Form.TextBox_FileListDirectory.Text))
+        Assert.Equal("12/01/2026|64 km|1310 nm|1000 ns|Pass", Row("feeder_1310.sor"))
+        Assert.Equal("12/01/2026|4 km|850 nm|30 ns|Fail", Row("campus_850.sor"))
+
+        ' Sub-folder and [BACK] (the project list).
+        Dim openProject = Sub(text As String)
+                              app.Run(Sub() app.Form.ListView_ProjectList.Items.Cast(Of ListViewItem).First(Function(i) i.Text.EndsWith(text)).Selected = True)
+                              Handler("ListView_ProjectList_MouseDoubleClick", Nothing, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+                          End Sub
+        openProject("site B")
+        WaitForList(1)
+        Assert.Equal("12/01/2026|4 km|850 nm|30 ns|Fail", Row("campus_850.sor"))
+        openProject("[BACK]")
+        WaitForList(6)
+
+        ' Sorting by wavelength (the first click puts the longest first), then the other way round.
+        Handler("ListView_FileList_ColumnClick", Nothing, New ColumnClickEventArgs(3))
+        Assert.Equal("1550 nm", app.Run(Function() app.Form.ListView_FileList.Items(0).SubItems(3).Text))
+        Handler("ListView_FileList_ColumnClick", Nothing, New ColumnClickEventArgs(3))
+        Assert.Equal("campus_850.sor", app.Run(Function() app.Form.ListView_FileList.Items(0).Text))
+
+        ' File_List_Column_Select hides the range column.
+        app.Run(Sub()
+                    Dim cs = IxlaTra.My.MyProject.Forms.File_List_Column_Select
+                    cs.Show()
+                    cs.CheckBox_FileListColumnSelect_Range.Checked = False
+                    cs.Button_FileListColumnSelect_Save.PerformClick()
+                End Sub)
+        WaitForList(6)
+        Assert.Equal(0, app.Run(Function() app.Form.ListView_FileList.Columns(2).Width))
+        Assert.NotEqual(0, app.Run(Function() app.Form.ListView_FileList.Columns(3).Width))
+
+        ' A file the instrument adds shows after Refresh (file list context menu).
+        File.Copy(Path_("drop_1310.sor"), Path_("drop_1310 copy.sor"))
+        Handler("FileList_ContextMenuStrip_Refresh_Click", Nothing, EventArgs.Empty)
+        WaitForList(7)
+    End Sub
+
+    <Fact>
+    Public Sub OpeningTracesFillsGraphMapAndSubTabs_UnloadingKeepsTheView()
+        OpenFolder(dir, 6)
+        DoubleClick("feeder_1550.sor")
+        DoubleClick("feeder_1550_BA.sor")
+        app.Run(Sub()
+                    Dim g = app.Form.OTDR.Graph
+                    Assert.Equal(Path_("feeder_1550.sor"), g.PrimaryTrace.FilePath)
+                    Assert.Equal(Path_("feeder_1550_BA.sor"), g.SecondaryTrace.FilePath)
+                    Assert.Equal(Color.Red, g.GraphControl.GraphPane.CurveList(Path_("feeder_1550.sor")).Color)
+                    Assert.Equal(Color.Blue, g.GraphControl.GraphPane.CurveList(Path_("feeder_1550_BA.sor")).Color)
+                    Assert.Equal(2400, app.Form.OTDR.Map.GraphControl.GraphPane.CurveList(Path_("feeder_1550.sor")).NPts)
+                    ' Summary, Identification, Thresholds and Measurements show the primary trace.
+                    Dim summary = Cells(app.Form.OTDR.SummaryTab.Tables)
+                    Assert.Contains("1550 nm", summary)
+                    Assert.Contains("64 km", summary)
+                    Assert.Contains("1000 ns", summary)
+                    Assert.Contains("Fail", summary)
+                    app.Form.TabControl2.SelectedTab = app.Form.Tab_Identification
+                    app.Form.Tab_Identification.Refresh()
+                    Assert.Contains("CBL-01", Cells(app.Form.OTDR.IdentificationTab.Tables))
+                    Assert.Contains("Cabinet 7", Cells(app.Form.OTDR.IdentificationTab.Tables))
+                    Assert.NotEqual("", Cells(app.Form.OTDR.ThresholdTab.Tables).Replace("|", ""))
+                    Assert.Contains("dB", Cells(app.Form.OTDR.MeasurementTab.Tables))
+                    ' The event table: a span before each of the seven events the instrument found.
+                    Dim rows = app.Form.ListView_EventList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "," & i.SubItems(1).Text).ToList()
+                    Assert.Equal(14, rows.Count)
+                    Assert.Equal({"Event 1,Fail", "Event 2,Pass", "Event 3,Pass", "Event 4,Fail"}, rows.Where(Function(r) r.StartsWith("Event")).Take(4))
+                    Assert.Equal(14, app.Form.OTDR.SchematicTab.items.Count)
+                End Sub)
+        Assert.Equal(Color.Red, app.Run(Function() app.Form.ListView_FileList.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "feeder_1550.sor").ForeColor))
+
+        ' Unloading the primary writes its cursors into the file; the secondary becomes primary.
+        app.Run(Sub() app.Form.MoveToIndex(640))
+        DoubleClick("feeder_1550.sor")
+        Assert.Equal(Path_("feeder_1550_BA.sor"), Primary().FilePath)
+        Assert.Contains(640, {Reopen("feeder_1550.sor").CursorAIndex, Reopen("feeder_1550.sor").CursorBIndex})
+        DoubleClick("feeder_1550_BA.sor")
+        Assert.Null(Primary())
+        Assert.DoesNotContain("1550 nm", app.Run(Function() Cells(app.Form.OTDR.SummaryTab.Tables)))
+    End Sub
+
+    <Fact>
+    Public Sub GraphWork_CursorsZoomScrollMapLossModeOffsetUnitsAndIor()
+        OpenFolder(dir, 6)
+        DoubleClick("feeder_1310.sor")
+        Dim g = app.Run(Function() app.Form.OTDR.Graph)
+        ' Mouse: a click at 10 km puts the active cursor there (click-once snap).
+        app.Run(Sub()
+                    IxlaTra.My.MySettings.Default.GraphLeftClickSnap = True
+                    Dim px = g.GraphControl.GraphPane.GeneralTransform(New PointF(10, 20), ZedGraph.CoordType.AxisXYScale)
+                    Cursor.Position = g.GraphControl.PointToScreen(Point.Round(px))
+                    app.Form.OTDR_Graph_MouseDownEvent(g.GraphControl, New MouseEventArgs(MouseButtons.Left, 1, CInt(px.X), CInt(px.Y), 0))
+                    app.Form.OTDR_Graph_MouseUpEvent(g.GraphControl, New MouseEventArgs(MouseButtons.Left, 1, CInt(px.X), CInt(px.Y), 0))
+                End Sub)
+        Assert.InRange(g.ActiveCursorIndex, 370, 380)
+        ' Keys: arrows step it, Enter jumps to the next event (the bend at 7.8 km is behind it,
+        ' the connector at 12.4 km ahead).
+        app.Run(Sub() g.OTDR_Graph_KeyDown(New KeyEventArgs(Keys.Right)))
+        Dim afterKey As Double = g.ActiveCursorIndex
+        app.Run(Sub() g.OTDR_Graph_KeyDown(New KeyEventArgs(Keys.Enter)))
+        Assert.Equal(464.0, g.ActiveCursorIndex)
+        Assert.InRange(afterKey, 371, 381)
+        ' Right click swaps the active cursor.
+        Dim wasA = g.Cursors(0).Active
+        app.Run(Sub() app.Form.OTDR_Graph_MouseDownEvent(g.GraphControl, New MouseEventArgs(MouseButtons.Right, 1, 50, 50, 0)))
+        Assert.NotEqual(wasA, g.Cursors(0).Active)
+
+        ' Wheel and preset zoom, the zoom scrollbar, the cursor scrollbar and the overview map.
+        app.Run(Sub() app.Form.MouseWheelZoom(120))
+        Assert.Equal(1.2, g.Zoom, 6)
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_Zoom8x(Nothing, Nothing))
+        Assert.Equal({8.0, 8.0}, {g.Zoom, g.ZoomY})
+        app.Run(Sub()
+                    app.Form.VScrollBar1.Value = 40
+                    app.Form.VScrollBar1_Scroll(Nothing, New ScrollEventArgs(ScrollEventType.ThumbPosition, 40))
+                End Sub)
+        Assert.Equal(4.0, g.Zoom, 6)
+        app.Run(Sub()
+                    app.Form.HScrollBar1.Value = 100
+                    app.Form.HScrollBar1_Scroll(Nothing, New ScrollEventArgs(ScrollEventType.ThumbPosition, 100))
+                End Sub)
+        Assert.Equal(100.0, g.ActiveCursorIndex)
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_Zoom1x(Nothing, Nothing))
+        app.Run(Sub()
+                    Dim map = app.Form.OTDR.Map.GraphControl
+                    Dim px = map.GraphPane.GeneralTransform(New PointF(5, 20), ZedGraph.CoordType.AxisXYScale)
+                    app.Form.OTDR_Map_MouseDownEvent(map, New MouseEventArgs(MouseButtons.Left, 1, CInt(px.X), CInt(px.Y), 0))
+                    app.Form.OTDR_Map_MouseUpEvent(map, New MouseEventArgs(MouseButtons.Left, 1, CInt(px.X), CInt(px.Y), 0))
+                End Sub)
+        Assert.InRange(g.ActiveCursorIndex, 180, 195)
+
+        ' Loss modes: LSA shows the splice zones, whose handles move the zone ends.
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_LossMode_LSA(Nothing, Nothing))
+        Assert.Equal("LSA", IxlaTra.My.MySettings.Default.LossMode)
+        Dim zoneEnd = g.ActiveCursor.SpliceZones(0).EndPoints(0).CursorOffset
+        app.Run(Sub()
+                    app.Form.CursorOnSplicePoint = 1
+                    Dim x = g.GraphControl.GraphPane.CurveList(Primary().FilePath).Points(CInt(g.ActiveCursorIndex) - 100).X
+                    Dim px = g.GraphControl.GraphPane.GeneralTransform(New PointF(CSng(x), 20), ZedGraph.CoordType.AxisXYScale)
+                    Cursor.Position = g.GraphControl.PointToScreen(Point.Round(px))
+                    app.Form.ScrollTimer_GraphCursorDrag_Tick(Nothing, Nothing)
+                    app.Form.CursorOnSplicePoint = -1
+                End Sub)
+        Assert.InRange(g.ActiveCursor.SpliceZones(0).EndPoints(0).CursorOffset, -101, -99)
+        Assert.NotEqual(zoneEnd, g.ActiveCursor.SpliceZones(0).EndPoints(0).CursorOffset)
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_LossMode_Splice(Nothing, Nothing))
+        Assert.Equal("Splice", IxlaTra.My.MySettings.Default.LossMode)
+
+        ' dB offset shifts the primary curve.
+        Dim y0 = app.Run(Function() Primary().ZedGraph.PointList(300).Y)
+        app.Run(Sub()
+                    app.Form.TSB_DBOffset_Box.Text = "2.5"
+                    app.Form.OTDR_ToolBarClick_DBOffset(Nothing, New KeyEventArgs(Keys.Enter))
+                End Sub)
+        Assert.Equal(y0 + 2.5, app.Run(Function() Primary().ZedGraph.PointList(300).Y), 4)
+
+        ' Units: km to kft to mi and back; the x values follow, the event distances stay in km.
+        Dim x0 = app.Run(Function() Primary().ZedGraph.PointList(1000).X)
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKF(Nothing, Nothing))
+        Assert.Equal(x0 * 3.28084, app.Run(Function() Primary().ZedGraph.PointList(1000).X), 3)
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitMI(Nothing, Nothing))
+        Assert.Equal(x0 * 0.621371, app.Run(Function() Primary().ZedGraph.PointList(1000).X), 3)
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKM(Nothing, Nothing))
+        Assert.Equal(x0, app.Run(Function() Primary().ZedGraph.PointList(1000).X), 3)
+
+        ' IOR: written to the file; the distances shrink with a higher index.
+        Dim eof0 = Primary().EOF.DistanceInKilometers
+        app.Run(Sub() app.Form.TSB_IOR_Box.Text = "1.5")
+        Handler("IORbox_KeyDown", Nothing, New KeyEventArgs(Keys.Enter))
+        Assert.Equal("1.5", Reopen("feeder_1310.sor").IOR)
+        Assert.Equal(eof0 * 1.4682 / 1.5, Reopen("feeder_1310.sor").EOF.DistanceInKilometers, 2)
+    End Sub
+    <Fact>
+    Public Sub EventEditsAreWrittenToTheFileAndShownOnReopen()
+        OpenFolder(dir, 6)
+        DoubleClick("drop_1550.sor")
+        ' Add Event at the active cursor (frmAddEvent, a splice).
+        app.Run(Sub() app.Form.MoveToIndex(350))
+        Handler("Button_AddEvent_Click", Nothing, EventArgs.Empty)
+        app.Run(Sub()
+                    IxlaTra.My.MyProject.Forms.frmAddEvent.cmbEventType.SelectedIndex = 1
+                    IxlaTra.My.MyProject.Forms.frmAddEvent.OK_Button.PerformClick()
+                End Sub)
+        Assert.Equal({74, 239, 350, 434, 629}, Events(Reopen("drop_1550.sor")).Select(Function(e) e.Index))
+        Assert.Equal(5, Events(Primary()).Count)
+        SelectEventRow("Event 3")
+        Handler("Button_RemoveEvent_Click", Nothing, EventArgs.Empty)
+        Assert.Equal({74, 239, 434, 629}, Events(Reopen("drop_1550.sor")).Select(Function(e) e.Index))
+
+        ' Launch on the first span, receive on the last: the event before it becomes the end.
+        SelectEventRow("Span 0 - 1")
+        Handler("Button_EventSetLaunch_Click", Nothing, EventArgs.Empty)
+        SelectEventRow("Span 3 - 4")
+        Handler("Button_EventSetReceive_Click", Nothing, EventArgs.Empty)
+        Dim t = Reopen("drop_1550.sor")
+        Assert.True(Spans(t)(0).Flags.Launch)
+        Assert.True(Spans(t)(3).Flags.Receive)
+        Assert.Equal(434, t.EOF.Index)
+        Assert.Equal(Spans(t)(0).SpanEndIndex * t.MetersPerPoint / 1000, t.GetLaunchLocationInKm(), 6)
+        ' Set the fiber end back on the last event (that clears the receive).
+        SelectEventRow("Event 4")
+        Handler("Button_SetEventAsEOF_Click", Nothing, EventArgs.Empty)
+        t = Reopen("drop_1550.sor")
+        Assert.Equal(629, t.EOF.Index)
+        Assert.False(Spans(t).Any(Function(e) e.Flags.Receive))
+
+        ' Recalculate an event's loss from the trace (written with the trace).
+        SelectEventRow("Event 2")
+        Handler("RecalculateEventLoss_ToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Dim recalculated = Events(Primary())(1).Loss
+        app.Run(Sub() app.Form.ClearTraces())
+        Assert.Equal(recalculated, Events(Reopen("drop_1550.sor"))(1).Loss, 3)
+    End Sub
+
+    <Fact>
+    Public Sub BatchLaunchReceiveAndTestStandards_ForPrimarySelectionAndFolder()
+        OpenFolder(dir, 6)
+        DoubleClick("drop_1310.sor")
+        app.Run(Sub() app.Form.Menu_Edit_SetLaunch_Primary_Click(Nothing, Nothing))
+        Assert.True(Spans(Reopen("drop_1310.sor"))(0).Flags.Launch)
+        app.Run(Sub() app.Form.ClearTraces())
+        SelectFiles("feeder_1310.sor", "feeder_1550.sor")
+        Dim msg = Answer(Ok)
+        app.Run(Sub() app.Form.Menu_Edit_SetReceive_Selected_Click(Nothing, Nothing))
+        Assert.Equal("Complete", msg())
+        Assert.True(Spans(Reopen("feeder_1550.sor")).Last().Flags.Receive)
+        Assert.False(Spans(Reopen("feeder_1550_BA.sor")).Last().Flags.Receive)
+        msg = Answer(Ok)
+        app.Run(Sub() app.Form.Menu_Edit_SetLaunchReceive_Folder_Click(Nothing, Nothing))
+        msg()
+        For Each f In Directory.GetFiles(dir, "*.sor")
+            Dim t = Reopen(Path.GetFileName(f))
+            Assert.True(Spans(t).First().Flags.Launch AndAlso Spans(t).Last().Flags.Receive, f)
+        Next
+
+        ' Test standards are kept in the certification (TREND) block.
+        DoubleClick("campus_850.sor")
+        app.Run(Sub() app.Form.Menu_Edit_SetTestStandard_Primary_1G_SX_OM1_Click(Nothing, Nothing))
+        Assert.Equal("1G-SX OM1", Reopen("campus_850.sor").TestStandard.Name)
+        Assert.Equal("1G-SX OM1", Primary().TestStandard.Name)
+        app.Run(Sub() app.Form.ClearTraces())
+        SelectFiles("drop_1310.sor", "drop_1550.sor")
+        msg = Answer(Ok)
+        app.Run(Sub() app.Form.Menu_Edit_SetTestStandard_Selection_1G_LX_SM_Click(Nothing, Nothing))
+        msg()
+        Assert.Equal("1G-LX SM", Reopen("drop_1550.sor").TestStandard.Name)
+        Assert.Equal("1G-SX OM1", Reopen("campus_850.sor").TestStandard.Name)
+        msg = Answer(Ok)
+        app.Run(Sub() app.Form.Menu_Edit_SetTestStandard_Folder_1G_SX_OM1_Click(Nothing, Nothing))
+        msg()
+        Assert.Equal("1G-SX OM1", Reopen("drop_1310.sor").TestStandard.Name)
+    End Sub
+
+    <Fact>
+    Public Sub ThresholdAndHeaderEditorsWriteFiles_AnalysisModeRejudgesTheList()
+        OpenFolder(dir, 6)
+        DoubleClick("campus_850.sor")
+        Assert.False(Events(Primary())(1).Flags.Pass.Overall)
+        ' A click on the Thresholds tables opens the editor; a custom splice limit of 0.6 dB.
+        app.Run(Sub()
+                    Dim r = app.Form.OTDR.ThresholdTab.Tables(0).rect
+                    app.Form.OTDR.ThresholdTab.MouseClick(Nothing, New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0))
+                    Dim te = IxlaTra.My.MyProject.Forms.Form_Threshold_Editor
+                    te.ComboBox_Presets.SelectedIndex = 0
+                    te.CheckBox_SpliceLoss.Checked = True
+                    te.TextBox_SpliceLoss.Text = "0.6"
+                    te.Button_Save.PerformClick()
+                End Sub)
+        Assert.Equal(0.6F, Reopen("campus_850.sor").TrendData.SpliceLossMax)
+        Assert.True(Events(Reopen("campus_850.sor"))(1).Flags.Pass.Overall)
+        Assert.True(Events(Primary())(1).Flags.Pass.Overall)
+        ' A preset applied to the selected files.
+        SelectFiles("drop_1310.sor")
+        app.Run(Sub()
+                    Dim te = IxlaTra.My.MyProject.Forms.Form_Threshold_Editor
+                    te.Show()
+                    te.ComboBox_Presets.SelectedItem = "1G-LX SM"
+                    te.Button_ApplyToSelected.PerformClick()
+                End Sub)
+        Assert.Equal("1G-LX SM", Reopen("drop_1310.sor").TestStandard.Name)
+
+        ' A click on the Identification tables opens the header editor: this file, then the folder.
+        Dim r2 = app.Run(Function() app.Form.OTDR.IdentificationTab.Tables(0).rect)
+        Handler("Tab_Identification_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Left, 1, r2.X + 2, r2.Y + 2, 0))
+        app.Run(Sub()
+                    Dim he = IxlaTra.My.MyProject.Forms.Form_TelcordiaHeaderEditor
+                    he.txtCompany.Text = "Fibre Works"
+                    he.txtheadernotes.Text = "spliced 2026-12"
+                    he.btnSaveChanges.PerformClick()
+                End Sub)
+        Dim t = Reopen("campus_850.sor")
+        Assert.Equal({"Fibre Works", "spliced 2026-12", "MM-CAMPUS"}, {t.Header.Company, t.Header.Notes, t.Header.CableID})
+        Dim yes = Answer(Sub(f) f.DialogResult = DialogResult.Yes)
+        app.Run(Sub()
+                    Dim he = IxlaTra.My.MyProject.Forms.Form_TelcordiaHeaderEditor
+                    he.Show()
+                    he.txtCustomer.Text = "Campus Estates"
+                    he.BtnApplyToFolder.PerformClick()
+                End Sub)
+        yes()
+        t = Reopen("feeder_1550_BA.sor")
+        Assert.Equal({"Campus Estates", "Fibre Works", "CBL-01"}, {t.Header.Customer, t.Header.Company, t.Header.CableID})
+
+        ' Troubleshooting mode fails feeder_1310 on its 0.35 dB connector; certification judges the link only.
+        app.Run(Sub() app.Form.Menu_Settings_AnalysisMode_TroubleShooting_Click(Nothing, Nothing))
+        WaitForList(6)
+        Assert.EndsWith("|Fail", Row("feeder_1310.sor"))
+        app.Run(Sub() app.Form.Menu_Settings_AnalysisMode_Certification_Click(Nothing, Nothing))
+        WaitForList(6)
+        Assert.EndsWith("|Pass", Row("feeder_1310.sor"))
+    End Sub
+
+    <Fact>
+    Public Sub BidirectionalAnalysisAveragesTheEventLossesOfBothDirections()
+        OpenFolder(dir, 6)
+        Dim bidirectional = Sub() app.Form.Menu_Features_Bidirectional_Click(Nothing, Nothing)
+        Assert.Contains("wavelength", OnPair("feeder_1310.sor", "feeder_1550_BA.sor", bidirectional, Ok))
+        Dim a As List(Of OTDR_Event_Class) = Nothing, b As List(Of OTDR_Event_Class) = Nothing
+        OnPair("feeder_1550.sor", "feeder_1550_BA.sor", Sub()
+                                                            a = Events(Primary())
+                                                            b = Events(app.Form.OTDR.Graph.SecondaryTrace)
+                                                            bidirectional()
+                                                        End Sub, Choose(Path_("bidi.sor")))
+        WaitForList(7)
+        Dim bidi = Events(Reopen("bidi.sor"))
+        ' The gainer at 15.1 km reads -0.07 dB from A and 0.21 dB from B; the 12.4 km connector 0.55 both ways.
+        Assert.Equal((a(4).Loss + b(1).Loss) / 2, bidi(4).Loss, 3)
+        Assert.InRange(bidi(4).Loss, 0.05, 0.09)
+        Assert.Equal((a(3).Loss + b(2).Loss) / 2, bidi(3).Loss, 3)
+        Assert.Equal(a.Select(Function(e) e.Index), bidi.Select(Function(e) e.Index))
+    End Sub
+
+    <Fact>
+    Public Sub MacroBendIsFlaggedWhereThe1550nmSpliceLossExceedsThe1310nmOne()
+        OpenFolder(dir, 6)
+        Dim macroBend = Sub() app.Form.Menu_Features_MacroBend_Click(Nothing, Nothing)
+        Assert.Equal("No macro bends found", OnPair("feeder_1550.sor", "feeder_1310.sor", macroBend, Ok))
+        Assert.Equal("One macro bend found", OnPair("drop_1550.sor", "drop_1310.sor", macroBend, Ok))
+        Assert.Equal({False, False, True, False}, Events(Reopen("drop_1550.sor")).Select(Function(e) e.Flags.Macro))
+        Assert.False(Events(Reopen("drop_1310.sor")).Any(Function(e) e.Flags.Macro))
+        ' A second run offers to clear the flags.
+        Dim msg = Answer(Sub(f) f.DialogResult = DialogResult.Yes)
+        app.Run(macroBend)
+        msg()
+        Assert.False(Events(Reopen("drop_1550.sor")).Any(Function(e) e.Flags.Macro))
+    End Sub
+
+    <Fact>
+    Public Sub ScopeImagesAndLtsMeasurementAreStoredInTheTrace()
+        Using bmp As New Bitmap(64, 48)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.Gray) : g.FillEllipse(Brushes.White, 12, 4, 40, 40)
+            End Using
+            bmp.Save(Path_("endface.bmp"), Imaging.ImageFormat.Bmp)
+        End Using
+        ' A loss test set result: tag, version, four records (wavelength, absolute and reference in 0.01 dB, relative flag).
+        Dim lts As New List(Of Byte)(System.Text.Encoding.ASCII.GetBytes("7000_A_LTS")) From {0, 0, 0, 0, 1}
+        For Each m In {({1310, -1234, -300}), ({1550, -1111, -250}), ({0, 0, 0}), ({0, 0, 0})}
+            lts.AddRange({CByte(m(0) >> 8), CByte(m(0) And 255), CByte((m(1) >> 8) And 255), CByte(m(1) And 255), CByte((m(2) >> 8) And 255), CByte(m(2) And 255), 1})
+        Next
+        File.WriteAllBytes(Path_("link.lts"), lts.ToArray())
+        OpenFolder(dir, 6)
+        DoubleClick("feeder_1310.sor")
+        Dim chosen = Answer(Choose(Path_("endface.bmp")))
+        Handler("PictureBox_Scope_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        chosen()
+        chosen = Answer(Choose(Path_("link.lts")))
+        Handler("Button_LTS_Measurement_Link_Click", Nothing, EventArgs.Empty)
+        chosen()
+        Assert.Equal(2, app.Run(Function() app.Form.DataGridView_LTS.Rows.Count))
+        DoubleClick("feeder_1310.sor")
+        Dim t = Reopen("feeder_1310.sor")
+        Assert.Equal(New Size(64, 48), t.ScopeImage.Size)
+        Assert.Equal({1310, 1550}, t.LTSFile.measurements.Take(2).Select(Function(m) CInt(m.wavelength)))
+        Assert.Equal(-9.34, t.LTSFile.measurements(0).relative, 2)
+        ' A right click clears the image.
+        DoubleClick("feeder_1310.sor")
+        Handler("PictureBox_Scope_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        DoubleClick("feeder_1310.sor")
+        Assert.Null(Reopen("feeder_1310.sor").ScopeImage)
+    End Sub
+
+    ''' <summary>The page counts of the PDFs cups-pdf (~/PDF) has written since a time, oldest first.</summary>
+    Private Shared Function PdfPages(since As Date, count As Integer) As List(Of Integer)
+        Dim outDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim found As New List(Of Integer)
+        ProgramHarness.WaitFor(Function()
+                                   found = If(Directory.Exists(outDir), Directory.GetFiles(outDir, "*.pdf").Where(Function(f) File.GetLastWriteTime(f) >= since).OrderBy(Function(f) File.GetLastWriteTime(f)) _
+                                       .Select(Function(f) System.Text.RegularExpressions.Regex.Matches(System.Text.Encoding.ASCII.GetString(File.ReadAllBytes(f)), "/Type\s*/Page[^s]").Count).ToList(), New List(Of Integer))
+                                   Return found.Count >= count AndAlso found.All(Function(n) n > 0)
+                               End Function, 90)
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub ReportsPrintToPdf_PreviewBatchTrendAndLogo()
+        Dim start = Now.AddSeconds(-1)
+        OpenFolder(dir, 6)
+        DoubleClick("feeder_1550.sor")
+        Dim printed = Answer(Ok)
+        app.Run(Sub() app.Form.Menu_File_Print_Click(Nothing, Nothing))
+        printed()
+        ' Print preview draws the same pages.
+        Dim pages As Integer
+        Dim shown = Answer(Sub(f)
+                               AddHandler app.Form.PrintPreviewDialog1.Document.PrintPage, Sub() pages += 1
+                               app.Form.PrintPreviewDialog1.PrintPreviewControl.InvalidatePreview()
+                               Dim until = Now.AddSeconds(20)
+                               While pages < 2 And Now < until
+                                   Application.DoEvents()
+                               End While
+                               f.Close()
+                           End Sub)
+        app.Run(Sub() app.Form.Menu_File_PrintPreview_Click(Nothing, Nothing))
+        shown()
+        Assert.Equal(2, pages)
+        ' A certification file prints the trend report; then a batch of two with a report logo.
+        app.Run(Sub() app.Form.ClearTraces())
+        DoubleClick("drop_1550.sor")
+        printed = Answer(Ok)
+        app.Run(Sub() app.Form.Menu_File_Print_Click(Nothing, Nothing))
+        printed()
+        Using logo As New Bitmap(120, 30)
+            Using g = Graphics.FromImage(logo)
+                g.Clear(Color.Navy)
+            End Using
+            logo.Save(Path_("logo.png"), Imaging.ImageFormat.Png)
+        End Using
+        Dim chosen = Answer(Choose(Path_("logo.png")))
+        app.Run(Sub() app.Form.Menu_Features_ReportLogo_Click(Nothing, Nothing))
+        chosen()
+        Dim stored = IxlaTra.My.MyProject.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\logo"
+        Assert.True(File.Exists(stored))
+        SelectFiles("feeder_1310.sor", "campus_850.sor")
+        printed = Answer(Ok)
+        app.Run(Sub() app.Form.Menu_File_PrintBatch_Click(Nothing, Nothing))
+        printed()
+        Dim cleared = Answer(Ok)
+        app.Run(Sub() app.Form.Menu_Features_ClearReportLogo_Click(Nothing, Nothing))
+        cleared()
+        Assert.False(File.Exists(stored))
+        Assert.Equal({2, 2, 4}, PdfPages(start, 3))
+    End Sub
+
+    <Fact>
+    Public Sub SettingsMenu_CursorSnapAndAnalysisModeAreKeptInMySettings()
+        app.Run(Sub() app.Form.Menu_Settings_GraphCursorSnap_ClickHold_Click(Nothing, Nothing))
+        app.Run(Sub() app.Form.Menu_Settings_AnalysisMode_TroubleShooting_Click(Nothing, Nothing))
+        ' What a restart reads back.
+        IxlaTra.My.MySettings.Default.Reload()
+        Assert.False(IxlaTra.My.MySettings.Default.GraphLeftClickSnap)
+        Assert.False(IxlaTra.My.MySettings.Default.AnalysisMode_Certification)
+        app.Run(Sub() app.Form.Menu_Settings_GraphCursorSnap_ClickOnce_Click(Nothing, Nothing))
+        app.Run(Sub() app.Form.Menu_Settings_AnalysisMode_Certification_Click(Nothing, Nothing))
+        IxlaTra.My.MySettings.Default.Reload()
+        Assert.True(IxlaTra.My.MySettings.Default.GraphLeftClickSnap)
+        Assert.True(IxlaTra.My.MySettings.Default.AnalysisMode_Certification)
+    End Sub
+#End Region
+
+End Class
