@@ -10,6 +10,9 @@ Imports System.Byte
 Partial Public Class Main
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>The port a program that shows this panel inside itself hands over (IxlaTra's instrument panels); Nothing when started from the command line.</summary>
+    Public PortName As String
+
     Private Sub Main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim Args() As String
@@ -47,7 +50,7 @@ Partial Public Class Main
         Try
             ' Args(0) is the executable path, so the port name is the first real argument. Without
             ' it the index fails, a message is shown and a fixed port name is used.
-            SerialPort1.PortName = Args(1)
+            SerialPort1.PortName = If(PortName, Args(1))
         Catch ex
             MessageBox.Show("This application can only be run from the main OTDR software that installed it.", "Error", MessageBoxButtons.OK)
             SerialPort1.PortName = "COM196"

@@ -4,6 +4,7 @@
 ' the hot-plug check (0x04), F3 ('K'), the file browser ('F' projects, 'G' files, 0x48 fetch), the
 ' resource upload (0x07, "TTI" c c len data -> 'K'), the scope request (0x10), the dataflash dump
 ' (0x3C from to) and the firmware image (0x20 crc image -> 'K'), and pushes files on operator words.
+' On 100 it speaks the remote front panel's protocol (TorvaRiaLink.vb) until the panel closes (0xFE).
 ' Every byte is computed from the simulated fiber of Fiber.vb and the instrument's own files.
 
 Imports System.Collections.Concurrent
@@ -35,6 +36,7 @@ Public Class IxlaTraLink
     Private ReadOnly port As VirtualPort
     Private ReadOnly otdr As Otdr
     Private ReadOnly log As TextWriter
+    Public DebugOut As TextWriter
     Public ReadOnly Model As Integer
     Public ReadOnly Version As Integer
     Public ReadOnly Projects As New Dictionary(Of Integer, String)
@@ -117,6 +119,7 @@ Public Class IxlaTraLink
     End Function
 
     Private Sub Handle(b As Integer)
+        If DebugOut IsNot Nothing Then DebugOut.WriteLine("H6 got {0:X2}", b)
         Select Case b
             Case &HCB
                 log.WriteLine("got 0xCB (login): model {0}, version {1}", Model, Version)
@@ -161,12 +164,18 @@ Public Class IxlaTraLink
             Case &H3C
                 Dim first As Long = ReadU32(3000), last As Long = ReadU32(3000)
                 log.WriteLine("got 0x3C: dataflash {0} to {1}", first, last)
+                If DebugOut IsNot Nothing Then DebugOut.WriteLine("H6 dump {0} {1}", first, last)
                 Dim dump(CInt(Math.Max(0, last - first)) - 1) As Byte
                 For i As Integer = 0 To dump.Length - 1
                     dump(i) = Dataflash(first + i)
                 Next
                 port.Write(dump)
             Case &H20 : ReceiveFirmware()
+            Case 100
+                log.WriteLine("got 100 (remote front panel): TorvaRia's protocol until the panel closes")
+                Dim panel As New TorvaRiaLink(port, otdr, log) With {.StopOnClose = True}
+                panel.Run()
+                log.WriteLine(Command("replug"))
             Case Else
                 log.WriteLine("got 0x{0:X2} (not a command of this model)", b)
         End Select

@@ -17,6 +17,8 @@ Public Class TorvaRiaLink
     Private ReadOnly log As TextWriter
     Private connected As Boolean
     Public Stopping As Boolean
+    ''' <summary>Ends Run on the PC's close (0xFE), for an instrument that goes back to its own protocol then.</summary>
+    Public StopOnClose As Boolean
 
     Public Sub New(port As VirtualPort, otdr As Otdr, log As TextWriter)
         Me.port = port
@@ -96,7 +98,7 @@ Public Class TorvaRiaLink
         Dim changed As Boolean = True
         Select Case code
             Case &H5 : port.Write(IdPacket()) : port.Write(FullUpdate()) : changed = False
-            Case &HFE : log.WriteLine("PC is closing the port") : connected = False : changed = False
+            Case &HFE : log.WriteLine("PC is closing the port") : connected = False : changed = False : Stopping = StopOnClose
             Case 106 : otdr.RangeM = Math.Max(500, Math.Min(256000, (CInt(args(0)) << 24) Or (CInt(args(1)) << 16) Or (CInt(args(2)) << 8) Or args(3)))
             Case 107
                 If Array.IndexOf(otdr.Lasers, u16) >= 0 Then otdr.WavelengthNm = u16 Else log.WriteLine("  no laser at {0} nm", u16) : changed = False
