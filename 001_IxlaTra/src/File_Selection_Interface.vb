@@ -590,12 +590,12 @@ Public Class File_Selection_Interface
                 'Instrument or host responded, either way we're connected.
                 Exit While
             End If
-            frmMain.SerialPort1.ReadExisting()
+            frmMain.SerialPort1.DiscardInBuffer() ' Mono's ReadExisting waits for a byte when none has come
         End While
         ' Lets any trailing bytes of the handshake arrive, then discards them so they are not read
         ' as the next reply.
         System.Threading.Thread.Sleep(250)
-        frmMain.SerialPort1.ReadExisting()
+        frmMain.SerialPort1.DiscardInBuffer()
     End Sub
     Private Function Get_Files() As Boolean
         Dim b As Byte
@@ -611,7 +611,7 @@ Public Class File_Selection_Interface
         ListView_FileTransfer_FilesOnInstrument.Items.Clear()
 
         'Get files on instrument
-        frmMain.SerialPort1.ReadExisting()
+        frmMain.SerialPort1.DiscardInBuffer()
 
         ' The instrument echoes "G" and then sends one 46-byte record per file until an end
         ' marker.
@@ -722,7 +722,7 @@ Public Class File_Selection_Interface
         Projects.Add(New InstrumentProject(0, 0, "[DEFAULT]"), "[DEFAULT]")
 
         'get projects on instrument
-        frmMain.SerialPort1.ReadExisting()
+        frmMain.SerialPort1.DiscardInBuffer()
 
         frmMain.SerialPort1.Write({Asc("F")}, 0, 1)
         While frmMain.SerialPort1.BytesToRead = 0

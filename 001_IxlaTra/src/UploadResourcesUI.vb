@@ -58,7 +58,7 @@ Public Class UploadResourcesUI
         For i = 0 To NumberOfFilesToUpload - 1
 
             'Clear the buffer
-            frmMain.SerialPort1.ReadExisting()
+            frmMain.SerialPort1.DiscardInBuffer() ' Mono's ReadExisting waits for a byte when none has come
 
             'Wait for a response to all the startup bytes
             Response = frmMain.SerialPort1.BytesToRead

@@ -44,7 +44,7 @@ Public Class frmDebug
         System.Threading.Thread.Sleep(100)
         ' This discards whatever the device has sent so far, so the buffer below starts with dump
         ' data only.
-        frmMain.SerialPort1.ReadExisting()
+        frmMain.SerialPort1.DiscardInBuffer() ' Mono's ReadExisting waits for a byte when none has come
         frmMain.SerialPort1.Write(New Byte() {CByte(AddressTo_long >> 24 And 255UL),
                                         CByte(AddressTo_long >> 16 And 255UL),
                                         CByte(AddressTo_long >> 8 And 255UL),

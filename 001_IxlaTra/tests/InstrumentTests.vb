@@ -71,11 +71,11 @@ Public Class InstrumentTests
         Return app.Run(Function() app.Form.TSB_ConnectionStatus.Text & "|" & app.Form.TSB_ConnectionStatus.ToolTipText & "|" & app.Form.TSB_Connect.ToolTipText)
     End Function
 
-    ''' <summary>Plugs the model in and waits until the program shows it connected.</summary>
+    ''' <summary>Plugs the model in and waits until the program shows it connected and listens.</summary>
     Private Sub Plug(model As String, modelName As String)
         inst = New Instrument(model)
         Try
-            ProgramHarness.WaitFor(Function() Status().StartsWith("Connected|") AndAlso Status().EndsWith(modelName), 40)
+            ProgramHarness.WaitFor(Function() Status().StartsWith("Connected|") AndAlso Status().EndsWith(modelName) AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
         Catch ex As TimeoutException
             Throw New TimeoutException(Status() & " / stand-in: " & inst.Logged)
         End Try
@@ -100,7 +100,7 @@ Public Class InstrumentTests
                                 For Each [step] As Action(Of Form) In steps
                                     Dim f As Form = Nothing
                                     ProgramHarness.WaitFor(Function()
-                                                               f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not seen.Contains(x) AndAlso x.Visible))
+                                                               f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not seen.Contains(x) AndAlso x.Visible AndAlso x.IsHandleCreated))
                                                                Return f IsNot Nothing
                                                            End Function, 120)
                                     seen.Add(f)
@@ -111,6 +111,20 @@ Public Class InstrumentTests
         t.IsBackground = True
         t.Start()
     End Sub
+
+    ''' <summary>Types a path into a file dialog's name box and presses its accept button.</summary>
+    Private Shared Function Choose(file As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim boxes As New List(Of Control)({f})
+                   Dim i As Integer
+                   While i < boxes.Count
+                       boxes.AddRange(boxes(i).Controls.Cast(Of Control))
+                       i += 1
+                   End While
+                   boxes.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                   CType(f.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
 
     Private Shared Function Result(r As DialogResult) As Action(Of Form)
         Return Sub(f) f.DialogResult = r
@@ -181,6 +195,54 @@ Public Class InstrumentTests
         Assert.Equal(app.Form.ScopeToRGBConvert(gray(5000)), bmp(54 + 3 * 5000))
         inst.Link.Command("scp")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("SCOPE2.bmp")), 60)
+    End Sub
+
+    <Fact>
+    Public Sub DumpsTheDataflashFromTheDebugConsole()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim first As Integer = inst.Link.Files(0).Address - 100
+        For Each c As Char In "dbg"
+            app.Run(Sub() GetType(Form).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(app.Form, {New KeyPressEventArgs(c)}))
+        Next
+        Dim debug As frmDebug = app.Run(Function() IxlaTra.My.MyProject.Forms.frmDebug)
+        Assert.True(app.Run(Function() debug.Visible))
+        Answer(Choose(Path.Combine(dir, "flash.bin")), Result(DialogResult.OK))
+        app.Run(Sub()
+                    debug.TextBox_DumpDataflash_From.Text = first.ToString()
+                    debug.TextBox_DumpDataflash_To.Text = (first + 1000).ToString()
+                    debug.Button_DumpDataflash.PerformClick()
+                    debug.Close()
+                End Sub)
+        Dim dump As Byte() = File.ReadAllBytes(Path.Combine(dir, "flash.bin"))
+        Assert.Equal(Enumerable.Range(first, 1000).Select(Function(a) inst.Link.Dataflash(a)), dump)
+        Assert.Equal(&HFF, dump(0))
+        Assert.Equal(inst.Link.Files(0).Data(0), dump(100))
+    End Sub
+
+    <Fact>
+    Public Sub FileTransferListsProjectsAndFilesAndFetchesTheChosenOnes()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        app.Run(Sub() app.Form.Menu_Features_FileTransfer_Click(Nothing, EventArgs.Empty))
+        Dim browser As File_Selection_Interface = app.Run(Function() IxlaTra.My.MyProject.Forms.File_Selection_Interface)
+        ProgramHarness.WaitFor(Function() app.Run(Function() browser.Button_TransferFiles.Enabled), 30)
+        Dim rows As String = app.Run(Function() String.Join(",", browser.ListView_FileTransfer_ProjectsOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text)) & "|" &
+                                         String.Join(",", browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & ":" & i.SubItems(2).Text & ":" & i.SubItems(3).Text)))
+        Assert.Equal("[DEFAULT],RING-NORTH,CAMPUS|" & String.Join(",", inst.Link.Files.Select(Function(f) f.Type & ":" & inst.Link.Projects(f.Project) & ":" & f.Name)), rows)
+        app.Run(Sub()
+                    browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files")
+                    browser.TextBox_FileTransfer_SavePath.Text = dir
+                    For Each i As ListViewItem In browser.ListView_FileTransfer_FilesOnInstrument.Items
+                        i.Checked = i.SubItems(1).Text <> "LTS"
+                    Next
+                    browser.Button_TransferFiles.PerformClick()
+                End Sub)
+        ProgramHarness.WaitFor(Function() app.Run(Function() Not browser.Visible), 60)
+        Assert.Contains("got 0x04", inst.Logged)
+        Using bmp As New Bitmap(Landed("CAMP-FACE.bmp"))
+            Dim gray As Byte() = inst.Link.Gray(240, 200, 102, 0, 255)
+            Assert.InRange(bmp.GetPixel(120, 100).G - gray(100 * 240 + 120), -3, 3)
+            Assert.InRange(bmp.GetPixel(7, 33).G - gray(33 * 240 + 7), -3, 3)
+        End Using
     End Sub
 
 End Class

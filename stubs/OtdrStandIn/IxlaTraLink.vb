@@ -36,7 +36,6 @@ Public Class IxlaTraLink
     Private ReadOnly port As VirtualPort
     Private ReadOnly otdr As Otdr
     Private ReadOnly log As TextWriter
-    Public DebugOut As TextWriter
     Public ReadOnly Model As Integer
     Public ReadOnly Version As Integer
     Public ReadOnly Projects As New Dictionary(Of Integer, String)
@@ -119,7 +118,6 @@ Public Class IxlaTraLink
     End Function
 
     Private Sub Handle(b As Integer)
-        If DebugOut IsNot Nothing Then DebugOut.WriteLine("H6 got {0:X2}", b)
         Select Case b
             Case &HCB
                 log.WriteLine("got 0xCB (login): model {0}, version {1}", Model, Version)
@@ -164,7 +162,6 @@ Public Class IxlaTraLink
             Case &H3C
                 Dim first As Long = ReadU32(3000), last As Long = ReadU32(3000)
                 log.WriteLine("got 0x3C: dataflash {0} to {1}", first, last)
-                If DebugOut IsNot Nothing Then DebugOut.WriteLine("H6 dump {0} {1}", first, last)
                 Dim dump(CInt(Math.Max(0, last - first)) - 1) As Byte
                 For i As Integer = 0 To dump.Length - 1
                     dump(i) = Dataflash(first + i)
