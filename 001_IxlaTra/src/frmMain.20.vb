@@ -332,26 +332,26 @@ Partial Public Class frmMain
 
         If OSAFileData.Min(ChannelNumber) = -99.99 Then
             Stats.Rows(6).Cells(1).Value = "N/A"
-        ElseIf OSAFileData.Min(ChannelNumber - 1) < OSA_Graph.GraphPane.YAxis.Scale.Min Then
-            Stats.Rows(6).Cells(1).Value = "Low (" & OSAFileData.Min(ChannelNumber - 1).ToString("f2") & ")"
+        ElseIf OSAFileData.Min(ChannelNumber) < OSA_Graph.GraphPane.YAxis.Scale.Min Then
+            Stats.Rows(6).Cells(1).Value = "Low (" & OSAFileData.Min(ChannelNumber).ToString("f2") & ")"
         Else
-            Stats.Rows(6).Cells(1).Value = OSAFileData.Min(ChannelNumber - 1).ToString("f2")
+            Stats.Rows(6).Cells(1).Value = OSAFileData.Min(ChannelNumber).ToString("f2")
         End If
 
         If OSAFileData.Max(ChannelNumber) = -99.99 Then
             Stats.Rows(4).Cells(1).Value = "N/A"
-        ElseIf OSAFileData.Max(ChannelNumber - 1) < OSA_Graph.GraphPane.YAxis.Scale.Min Then
-            Stats.Rows(4).Cells(1).Value = "Low (" & OSAFileData.Max(ChannelNumber - 1).ToString("f2") & ")"
+        ElseIf OSAFileData.Max(ChannelNumber) < OSA_Graph.GraphPane.YAxis.Scale.Min Then
+            Stats.Rows(4).Cells(1).Value = "Low (" & OSAFileData.Max(ChannelNumber).ToString("f2") & ")"
         Else
-            Stats.Rows(4).Cells(1).Value = OSAFileData.Max(ChannelNumber - 1).ToString("f2")
+            Stats.Rows(4).Cells(1).Value = OSAFileData.Max(ChannelNumber).ToString("f2")
         End If
 
         If OSAFileData.Avg(ChannelNumber) = -99.99 Then
             Stats.Rows(7).Cells(1).Value = "N/A"
-        ElseIf OSAFileData.Avg(ChannelNumber - 1) < OSA_Graph.GraphPane.YAxis.Scale.Min Then
-            Stats.Rows(7).Cells(1).Value = "Low (" & OSAFileData.Avg(ChannelNumber - 1).ToString("f2") & ")"
+        ElseIf OSAFileData.Avg(ChannelNumber) < OSA_Graph.GraphPane.YAxis.Scale.Min Then
+            Stats.Rows(7).Cells(1).Value = "Low (" & OSAFileData.Avg(ChannelNumber).ToString("f2") & ")"
         Else
-            Stats.Rows(7).Cells(1).Value = OSAFileData.Avg(ChannelNumber - 1).ToString("f2")
+            Stats.Rows(7).Cells(1).Value = OSAFileData.Avg(ChannelNumber).ToString("f2")
         End If
     End Sub
 

@@ -7,6 +7,32 @@ Imports System.Drawing.Printing
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>
+    ''' Shows the file OSA_File_Class.Load has just read into OSAFileData: bars from its channel
+    ''' powers (slots past NumChannels stay at the -99.99 no-data level), then the graph, table and
+    ''' label updates the older loaders below end with. The header read from the file is kept.
+    ''' </summary>
+    Public Sub OSA_ShowLoadedFile()
+        Dim Header As HeaderClass = OSAFileData.HeaderData
+        For i As Integer = 1 To 100
+            OSAFileData.GraphDataX(i) = i
+            OSAFileData.GraphDataY(i) = If(i <= OSAFileData.NumChannels, OSAFileData.Pow(i), -99.99)
+            OSAFileData.GraphDataZ(i) = -99.99
+        Next
+        InitializeOSAGraph()
+        OSAFileData.HeaderData = Header
+
+        OSA_Graph.GraphPane.CurveList.Clear()
+        Dim Bars As ZedGraph.HiLowBarItem = OSA_Graph.GraphPane.AddHiLowBar("Bars", OSAFileData.GraphDataX, OSAFileData.GraphDataY, OSAFileData.GraphDataZ, Color.Black)
+        Bars.Bar.Fill = New ZedGraph.Fill(Color.LightGray, Color.Black)
+
+        UpdateTable()
+        PopulateExtendedStatsTable()
+        UpdateLabels()
+        UpdateOSAMiniTable()
+        OSA_Graph.Refresh()
+    End Sub
+
     Public Sub OSA_TreeViewAfterSelect()
         Dim sPath As String
 
@@ -617,10 +643,7 @@ Partial Public Class frmMain
         ' never takes index 0.
         Dim curve As ZedGraph.CurveItem = OSA_Graph.GraphPane.CurveList(0)
 
-        ' The 3 and 50 pixel offsets depend on where the graph sits inside the form and tab
-        ' control.
-        mp.X = (Cursor.Position.X - Me.Location.X) - Tab_Control.Location.X - 3     'calculate the mouse x-coordinate
-        mp.Y = (Cursor.Position.Y - Me.Location.Y) - Tab_Control.Location.Y - 50    'calculate the mouse y-coordinate
+        mp = OSA_Graph.PointToClient(Cursor.Position)                 'the mouse in graph coordinates
         If Not OSA_Graph.GraphPane.FindNearestPoint(mp, curve, col) Then Exit Sub   'finds closest point on the graph to the mouse pointer
 
         For Each Cell As DataGridViewCell In Table.SelectedCells        'cycle through each cell in the table
@@ -632,6 +655,7 @@ Partial Public Class frmMain
         ' fills for channel 24.
         Table.Rows((col - 1) Mod 10).Cells(CType(Floor((col - 1) / 10), Integer) * 2 + 1).Selected = True       'the closest point is selected
         Table.Refresh()
+        UpdateOSAMiniTable()                                            'Mono raises no SelectionChanged for Selected = True
 
     End Sub
 

@@ -208,6 +208,8 @@ Partial Public Class frmMain
     Public Sub OSA_Print()
         If OSA_PrintDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim PrinterProperties As New ArrayList()
+            OSA_PrintDocument.PrinterSettings = OSA_PrintDialog.PrinterSettings
+            OSA_PrintDocument.Print()
         End If
     End Sub
 

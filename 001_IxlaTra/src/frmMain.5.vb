@@ -529,7 +529,7 @@ Partial Public Class frmMain
 
                 OSAFileData = New OSA_File_Class()
                 If OSAFileData.Load(p) = True Then
-                    PopulateExtendedStatsTable()
+                    OSA_ShowLoadedFile()
                 End If
 
             End If
