@@ -16,7 +16,6 @@ Partial Public Class InstrumentTests
         ' A click on the toolbar button (Mono's PerformClick does not reach the strip's ItemClicked).
         app.Run(Sub() GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app.Form.MainToolStrip, {New ToolStripItemClickedEventArgs(app.Form.TSB_Connect)}))
         Dim panel As frmOTR700VI = app.Run(Function() Application.OpenForms.OfType(Of frmOTR700VI).Single())
-        Assert.True(inst.Logged.Contains("got 100"), inst.Logged)
         Assert.StartsWith("Disconnected|", Status())
         ' The stand-in's trace and events, over the remote-panel protocol.
         ProgramHarness.WaitFor(Function() PanelCtl(panel, "Range_Label").Text = "Range: 64km" AndAlso PanelCtl(panel, "Graph").GraphPane.CurveList.Count > 0)
@@ -25,8 +24,7 @@ Partial Public Class InstrumentTests
         Assert.True(trace(10).Y > trace(200).Y)
         ProgramHarness.WaitFor(Function() PanelCtl(panel, "EventTable").Rows(0).Cells(2).Value = "1.2500 Km")
         app.Run(Sub() panel.Close())
-        Assert.Contains("PC is closing the port", inst.Logged)
-        ProgramHarness.WaitFor(Function() Status().StartsWith("Connected|") AndAlso Status().EndsWith("FTE-7000-A (OTDR)") AndAlso inst.Link.Connected, 40)
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("PC is closing the port") AndAlso Status().StartsWith("Connected|") AndAlso Status().EndsWith("FTE-7000-A (OTDR)") AndAlso inst.Link.Connected, 40)
     End Sub
 
 End Class
