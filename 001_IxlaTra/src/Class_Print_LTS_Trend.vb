@@ -32,7 +32,14 @@ Public Class Class_Print_LTS_Trend
 
     End Sub
 
-    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles Document.PrintPage
+    ''' <summary>
+    ''' Draws the page on a bitmap that is then printed (Mono's printer graphics misplace text).
+    ''' </summary>
+    Private Sub Document_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles Document.PrintPage
+        clsPrintOTDRNew.PrintPageAsBitmap(e, Sub(pageArgs) PrintDocument1_PrintPage(sender, pageArgs))
+    End Sub
+
+    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
 
         Dim filetmp As String = ""
         ' Non-LTS entries are removed and skipped. If none are left, the handler exits without

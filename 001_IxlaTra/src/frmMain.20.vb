@@ -57,17 +57,16 @@ Partial Public Class frmMain
         SpanEndTextBox.Text = (OSAFileData.NumChannels + 1).ToString()
         Stats.MultiSelect = False
 
+        ' Cleared first, as this runs for every file shown. Mono draws no cell text in rows under
+        ' 19 pixels, so the rows are that high.
+        Stats.Columns.Clear()
         Stats.Columns.Add("", "")
         Stats.Columns.Add("", "")
         Stats.Columns(0).Width = Stats.Width / 2
         Stats.Columns(1).Width = Stats.Width / 2
         For x = 0 To 7
             Stats.Rows.Add()
-            If x Mod 2 = 0 Then
-                Stats.Rows(x).Height = 18
-            Else
-                Stats.Rows(x).Height = 17
-            End If
+            Stats.Rows(x).Height = 19
         Next
         ' Row 3 gets no label and stays empty between the channel rows and the power rows.
         Stats.Rows(0).Cells(0).Value = "Channel"
@@ -259,7 +258,7 @@ Partial Public Class frmMain
 
         For x = 0 To 9
             Table.Rows.Add()
-            Table.Rows(x).Height = 14
+            Table.Rows(x).Height = 19
         Next
 
         ' Starts the selection on the cell for channel 1.

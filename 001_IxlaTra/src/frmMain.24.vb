@@ -41,12 +41,19 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
+    ''' Draws the page on a bitmap that is then printed (Mono's printer graphics misplace text).
+    ''' </summary>
+    Private Sub OSA_PrintDocument_PrintPageAsBitmap(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles OSA_PrintDocument.PrintPage
+        clsPrintOTDRNew.PrintPageAsBitmap(e, Sub(pageArgs) OSA_PrintDocument_PrintPage(sender, pageArgs))
+    End Sub
+
+    ''' <summary>
     ''' This event is handled by OSA_PrintDocument.PrintPage.  Prints the rows of the stats grid.
     ''' </summary>
     ''' <param name="sender">The object that the event is bound to.</param>
     ''' <param name="e">PrintPageEventArgs tied to OSA_PrintDocument</param>
     ''' <remarks></remarks>
-    Public Sub OSA_PrintDocument_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles OSA_PrintDocument.PrintPage
+    Public Sub OSA_PrintDocument_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim ColStartXAry As New ArrayList()
         Dim ColWidthAry As New ArrayList()
         Dim i As Short
