@@ -152,8 +152,25 @@ Public Class InstrumentTests
         Dim project As String = dir & "\RING-NORTH\"
         ProgramHarness.WaitFor(Function() app.Run(Function() IxlaTra.My.MySettings.Default.FileDirectory) = project)
         Assert.True(Directory.Exists(project))
+        inst.Link.Command("sor")
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed sor") AndAlso File.Exists(project & "\FIBER1550.sor"))
         inst.Link.Command("scp")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(project & "\FACE-1.bmp"))
+        ' The .sor is listed in the OTDR tab and opens in its graph.
+        Dim sor As ListViewItem = Nothing
+        ProgramHarness.WaitFor(Function()
+                                   sor = app.Run(Function() app.Form.ListView_FileList.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Name = project & "\FIBER1550.sor"))
+                                   Return sor IsNot Nothing
+                               End Function)
+        app.Run(Sub()
+                    sor.Selected = True
+                    GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(app.Form.ListView_FileList, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
+                End Sub)
+        Assert.Equal(1550000, app.Run(Function() app.Form.OTDR.Graph.PrimaryTrace.WavelengthInPicometers))
+        app.Run(Sub()
+                    app.Form.ClearTraces()
+                    sor.Remove()
+                End Sub)
         Thread.Sleep(500)
         Dim expected As Byte() = inst.Link.Gray(240, 200, 1, 0, 255)
         Using bmp As New Bitmap(project & "\FACE-1.bmp")
@@ -163,6 +180,7 @@ Public Class InstrumentTests
         End Using
         Directory.Delete(project, True)
         File.Delete(project & "\FACE-1.bmp")
+        File.Delete(project & "\FIBER1550.sor")
     End Sub
 
     Private Function OpenDialogs() As String
@@ -238,10 +256,11 @@ Public Class InstrumentTests
                 End Sub)
         ProgramHarness.WaitFor(Function() app.Run(Function() Not browser.Visible), 60)
         Assert.Contains("got 0x04", inst.Logged)
+        Dim stored As Byte() = inst.Link.Files.First(Function(f) f.Name = "RING1550").Data
+        Assert.Equal(stored.Skip(41).Take(stored.Length - 44), File.ReadAllBytes(Landed("RING1550.sor")))
         Using bmp As New Bitmap(Landed("CAMP-FACE.bmp"))
             Dim gray As Byte() = inst.Link.Gray(240, 200, 102, 0, 255)
-            Assert.InRange(bmp.GetPixel(120, 100).G - gray(100 * 240 + 120), -3, 3)
-            Assert.InRange(bmp.GetPixel(7, 33).G - gray(33 * 240 + 7), -3, 3)
+            Assert.InRange(Enumerable.Range(0, 48000).Max(Function(i) Math.Abs(bmp.GetPixel(i Mod 240, i \ 240).G - gray(i))), 0, 3)
         End Using
     End Sub
 

@@ -74,7 +74,7 @@ Public Class IxlaTraLink
 
     Private Sub AddFile(project As Integer, name As String, type As String, data As Byte())
         Dim address As Integer = &H10000
-        If Files.Count > 0 Then address = Files(Files.Count - 1).Address + (Files(Files.Count - 1).Data.Length + &HFFF) \ &H1000 * &H1000
+        If Files.Count > 0 Then address = Files(Files.Count - 1).Address + ((Files(Files.Count - 1).Data.Length + &HFFF) \ &H1000) * &H1000
         Files.Add(New StoredFile With {.Address = address, .Guid = 5000 + Files.Count, .Project = project, .Name = name, .Type = type, .Data = data})
     End Sub
 
@@ -263,7 +263,6 @@ Public Class IxlaTraLink
         Select Case parts(0)
             Case "sor"
                 Dim sor As Byte() = SorFile(otdr.WavelengthNm, "FIBER" & otdr.WavelengthNm)
-                If sor Is Nothing Then log.WriteLine("no .sor writer here") : Return
                 Named("7000A_SOR", "FIBER" & otdr.WavelengthNm, sor, sor.Length + 41)
             Case "lts"
                 Dim lts As Byte() = LtsFile()
@@ -417,15 +416,14 @@ Public Class IxlaTraLink
     ''' <summary>A stored 7000-A OTDR file: a 41-byte header, the .sor, "EOF".</summary>
     Public Function OtdrFile(wavelengthNm As Integer, name As String) As Byte()
         Dim sor As Byte() = SorFile(wavelengthNm, name)
-        If sor Is Nothing Then Return Nothing
         Dim header(40) As Byte
         Array.Copy(Ascii("OTDR " & name), header, Math.Min(41, name.Length + 5))
         Return Join(header, sor, Ascii("EOF"))
     End Function
 
-    ''' <summary>A Telcordia .sor of the simulated fiber (SorWriter.vb), Nothing while there is none.</summary>
+    ''' <summary>A Telcordia .sor (SorWriter.vb) of the simulated fiber, acquired at the instrument's range and pulse.</summary>
     Public Function SorFile(wavelengthNm As Integer, name As String) As Byte()
-        Return Nothing
+        Return SorWriter.SorBytes(SorWriter.Acquired(otdr.Fiber, wavelengthNm, otdr.RangeM, otdr.PulseNs), New SorHeader With {.FiberId = name})
     End Function
 
     ''' <summary>A 7000-A .lts of the fiber's losses (LtsWriter.vb), Nothing while there is none.</summary>
