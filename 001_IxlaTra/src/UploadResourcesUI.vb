@@ -172,7 +172,7 @@ Public Class UploadResourcesUI
 
     Public Function ParseCommandFile(ByVal folderPath As String) As Boolean
         'First check if the command file is present
-        Dim commandFilePath As String = folderPath & "\command.txt"
+        Dim commandFilePath As String = Path.Combine(folderPath, "command.txt") ' the folder the archive was extracted to
         Dim commandFileText As String = ""
         If File.Exists(commandFilePath) = False Then
             MessageBox.Show(My.Resources.Resources.str_Upgrade_command_file_was_not_found_in_the_selected_archive, My.Resources.Resources.str_Error, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -213,7 +213,7 @@ Public Class UploadResourcesUI
             End Try
             FilesToUpload(i).command = CInt(command)
 
-            FilesToUpload(i).path = folderPath & "\" & commandFileLineArray(1)
+            FilesToUpload(i).path = Path.Combine(folderPath, commandFileLineArray(1))
             FilesToUpload(i).description = commandFileLineArray(2)
             'For now just ignore the file length stored in the command file.  We can just check the length in code
             If Not IsInsideFolder(folderPath, FilesToUpload(i).path) OrElse Not File.Exists(FilesToUpload(i).path) Then

@@ -99,10 +99,14 @@ Public Class InstrumentTests
         Dim t As New Thread(Sub()
                                 For Each [step] As Action(Of Form) In steps
                                     Dim f As Form = Nothing
-                                    ProgramHarness.WaitFor(Function()
-                                                               f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not seen.Contains(x) AndAlso x.Visible AndAlso x.IsHandleCreated))
-                                                               Return f IsNot Nothing
-                                                           End Function, 120)
+                                    Try
+                                        ProgramHarness.WaitFor(Function()
+                                                                   f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not seen.Contains(x) AndAlso x.Visible AndAlso x.IsHandleCreated))
+                                                                   Return f IsNot Nothing
+                                                               End Function, 120)
+                                    Catch ex As TimeoutException
+                                        Return ' the test fails on its own
+                                    End Try
                                     seen.Add(f)
                                     Thread.Sleep(200)
                                     f.Invoke([step], f)
@@ -262,6 +266,26 @@ Public Class InstrumentTests
             Dim gray As Byte() = inst.Link.Gray(240, 200, 102, 0, 255)
             Assert.InRange(Enumerable.Range(0, 48000).Max(Function(i) Math.Abs(bmp.GetPixel(i Mod 240, i \ 240).G - gray(i))), 0, 3)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub LoadsResourceFilesFromAZipIntoTheInstrument()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim src As String = Path.Combine(dir, "resources")
+        Directory.CreateDirectory(src)
+        Dim logo As Byte() = inst.Link.ScopeFile(7).Take(300).ToArray()
+        File.WriteAllBytes(Path.Combine(src, "logo.bin"), logo)
+        File.WriteAllText(Path.Combine(src, "strings.txt"), "Northwind OTDR")
+        File.WriteAllText(Path.Combine(src, "command.txt"), "21|logo.bin|Start-up logo" & vbCr & "22|strings.txt|Texts")
+        IO.Compression.ZipFile.CreateFromDirectory(src, Path.Combine(dir, "res.zip"))
+        app.Run(Sub() app.Form.Menu_Help_LoadResourceFiles_Click(Nothing, EventArgs.Empty))
+        Dim upload As UploadResourcesUI = app.Run(Function() IxlaTra.My.MyProject.Forms.UploadResourcesUI)
+        Answer(Choose(Path.Combine(dir, "res.zip")), Result(DialogResult.OK))
+        app.Run(Sub() upload.Button_Go.PerformClick())
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("resource upload ends (2 files kept)"))
+        Assert.Equal(21, inst.Link.Received(0).Key)
+        Assert.Equal(logo, inst.Link.Received(0).Value)
+        Assert.Equal("22:Northwind OTDR", inst.Link.Received(1).Key & ":" & System.Text.Encoding.ASCII.GetString(inst.Link.Received(1).Value))
     End Sub
 
 End Class

@@ -229,6 +229,7 @@ Public Class IxlaTraLink
                 Received.Add(New KeyValuePair(Of Integer, Byte())(head(3), data))
             End SyncLock
             log.WriteLine("kept resource file {0}: {1} bytes", head(3), data.Length)
+            Thread.Sleep(500) ' writing it to flash takes a moment
             port.Write({&H4B})
         Loop
     End Sub
