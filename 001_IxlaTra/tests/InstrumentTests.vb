@@ -288,4 +288,23 @@ Public Class InstrumentTests
         Assert.Equal("22:Northwind OTDR", inst.Link.Received(1).Key & ":" & System.Text.Encoding.ASCII.GetString(inst.Link.Received(1).Value))
     End Sub
 
+    <Fact>
+    Public Sub SendsAFirmwareImageThatTheInstrumentChecksAndAccepts()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim image(IxlaTraLink.FirmwareSize - 1) As Byte
+        inst.Link.Gray(512, 512, 3, 0, 255).CopyTo(image, 0)
+        File.WriteAllBytes(Path.Combine(dir, "fw.bin"), image.Take(200000).ToArray())
+        Dim shown As String = Nothing
+        Answer(Sub(f) f.BeginInvoke(Sub() CType(f, _7000A_FirmwareUpgradeUI).Button_Upgrade.PerformClick()),
+               Choose(Path.Combine(dir, "fw.bin")),
+               Sub(f)
+                   shown = f.Text
+                   f.DialogResult = DialogResult.OK
+               End Sub)
+        app.Run(Sub() app.Form.Menu_Help_7000AFirmwareUpdate_Click(Nothing, EventArgs.Empty))
+        Assert.Contains("firmware image of 262144 bytes accepted", inst.Logged)
+        Assert.Equal(image.Take(200000).Concat(New Byte(62143) {}), inst.Link.Firmware)
+        Assert.Equal("Complete", shown)
+    End Sub
+
 End Class
