@@ -6,7 +6,23 @@
 ''' ClosingMessage, which the caller shows once the window closes; an empty message shows nothing.
 ''' </summary>
 Public Class _7000A_FirmwareUpgradeUI
+    Inherits System.Windows.Forms.Form
     Public ClosingMessage As String = ""
+    Friend WithEvents Button_Upgrade As New Button With {.Text = "Upgrade...", .Location = New Point(12, 50), .Size = New Size(120, 25)}
+    Friend ProgressBar_Image As New ProgressBar With {.Location = New Point(12, 86), .Size = New Size(336, 20)}
+    Friend OpenFileDialog1 As New OpenFileDialog With {.Filter = "Firmware image|*.bin|All files|*.*"}
+
+    Public Sub New()
+        Text = "Firmware Upgrade"
+        ClientSize = New Size(360, 118)
+        FormBorderStyle = FormBorderStyle.FixedDialog
+        MaximizeBox = False
+        MinimizeBox = False
+        StartPosition = FormStartPosition.CenterParent
+        Controls.Add(New Label With {.Text = "Choose a firmware image to send to the connected instrument.", .Location = New Point(12, 12), .Size = New Size(336, 32)})
+        Controls.Add(Button_Upgrade)
+        Controls.Add(ProgressBar_Image)
+    End Sub
 
     Private Sub Button_Upgrade_Click(sender As Object, e As EventArgs) Handles Button_Upgrade.Click
         If OpenFileDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then
