@@ -158,8 +158,11 @@ Public Class InstrumentTests
         Assert.True(Directory.Exists(project))
         inst.Link.Command("sor")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed sor") AndAlso File.Exists(project & "\FIBER1550.sor"))
+        inst.Link.Command("lts")
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed lts") AndAlso File.Exists(project & "\LOSS-1.lts"))
         inst.Link.Command("scp")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(project & "\FACE-1.bmp"))
+        Assert.Equal(inst.Link.LtsFile(1), File.ReadAllBytes(project & "\LOSS-1.lts"))
         ' The .sor is listed in the OTDR tab and opens in its graph.
         Dim sor As ListViewItem = Nothing
         ProgramHarness.WaitFor(Function()
@@ -185,6 +188,7 @@ Public Class InstrumentTests
         Directory.Delete(project, True)
         File.Delete(project & "\FACE-1.bmp")
         File.Delete(project & "\FIBER1550.sor")
+        File.Delete(project & "\LOSS-1.lts")
     End Sub
 
     Private Function OpenDialogs() As String
@@ -254,7 +258,7 @@ Public Class InstrumentTests
                     browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files")
                     browser.TextBox_FileTransfer_SavePath.Text = dir
                     For Each i As ListViewItem In browser.ListView_FileTransfer_FilesOnInstrument.Items
-                        i.Checked = i.SubItems(1).Text <> "LTS"
+                        i.Checked = True
                     Next
                     browser.Button_TransferFiles.PerformClick()
                 End Sub)
@@ -262,6 +266,7 @@ Public Class InstrumentTests
         Assert.Contains("got 0x04", inst.Logged)
         Dim stored As Byte() = inst.Link.Files.First(Function(f) f.Name = "RING1550").Data
         Assert.Equal(stored.Skip(41).Take(stored.Length - 44), File.ReadAllBytes(Landed("RING1550.sor")))
+        Assert.Equal(inst.Link.Files.First(Function(f) f.Name = "CAMP-LOSS").Data, File.ReadAllBytes(Landed("CAMP-LOSS.lts")))
         Using bmp As New Bitmap(Landed("CAMP-FACE.bmp"))
             Dim gray As Byte() = inst.Link.Gray(240, 200, 102, 0, 255)
             Assert.InRange(Enumerable.Range(0, 48000).Max(Function(i) Math.Abs(bmp.GetPixel(i Mod 240, i \ 240).G - gray(i))), 0, 3)
@@ -305,6 +310,15 @@ Public Class InstrumentTests
         Assert.Contains("firmware image of 262144 bytes accepted", inst.Logged)
         Assert.Equal(image.Take(200000).Concat(New Byte(62143) {}), inst.Link.Firmware)
         Assert.Equal("Complete", shown)
+    End Sub
+
+    <Fact>
+    Public Sub ReceivesTheRecordThe8100Pushes()
+        Plug("8100", "FTE-8100 (OSA)")
+        inst.Link.Command("osa")
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed osa") AndAlso File.Exists(Landed("SPECTRUM-1.osa")))
+        Thread.Sleep(500)
+        Assert.Equal(inst.Link.OsaFile("SPECTRUM-1").Take(1056), File.ReadAllBytes(Landed("SPECTRUM-1.osa")))
     End Sub
 
 End Class

@@ -42,6 +42,7 @@ Public Class IxlaTraLink
     Public ReadOnly Files As New List(Of StoredFile)
     Public ReadOnly Received As New List(Of KeyValuePair(Of Integer, Byte()))
     Public Firmware As Byte()
+    Public ReadOnly Measured As Date = Date.Now         ' when the stored files were measured
     Public Connected As Boolean
     Public Stopping As Boolean
     Private ReadOnly queue As New ConcurrentQueue(Of String)
@@ -60,14 +61,14 @@ Public Class IxlaTraLink
     Private Sub StoreFiles()
         Projects.Add(101, "RING-NORTH")
         Projects.Add(102, "CAMPUS")
-        Dim stamp As Date = Date.Now
         For Each p As Integer In Projects.Keys
             For Each wl As Integer In {1310, 1550}
                 If Model = 4 Then Exit For
                 Dim kind As String = If(Model = 13, "OSA", "OTDR")
                 Dim data As Byte() = If(Model = 13, OsaFile(Projects(p) & "-" & wl), OtdrFile(wl, Projects(p) & "-" & wl))
-                If data IsNot Nothing Then AddFile(p, Projects(p).Substring(0, 4) & wl, kind, data)
+                AddFile(p, Projects(p).Substring(0, 4) & wl, kind, data)
             Next
+            If Model = 12 Then AddFile(p, Projects(p).Substring(0, 4) & "-LOSS", "LTS", LtsFile(p - 100))
             AddFile(p, Projects(p).Substring(0, 4) & "-FACE", "Scope", ScopeFile(p))
         Next
     End Sub
@@ -266,8 +267,7 @@ Public Class IxlaTraLink
                 Dim sor As Byte() = SorFile(otdr.WavelengthNm, "FIBER" & otdr.WavelengthNm)
                 Named("7000A_SOR", "FIBER" & otdr.WavelengthNm, sor, sor.Length + 41)
             Case "lts"
-                Dim lts As Byte() = LtsFile()
-                If lts Is Nothing Then log.WriteLine("no .lts writer here") : Return
+                Dim lts As Byte() = LtsFile(1)
                 Named("7000A_LTS", "LOSS-1", lts, lts.Length)
             Case "scp"
                 If Model = 4 Then
@@ -301,8 +301,8 @@ Public Class IxlaTraLink
                 all.Add(&HFF)
                 Send(all.ToArray(), 10)
             Case "osa"
-                Dim osa As Byte() = OsaFile("SPECTRUM-1")
-                If osa Is Nothing Then log.WriteLine("no OSA record writer here") : Return
+                ' The PC takes a pushed record as its first 1056 bytes.
+                Dim osa As Byte() = OsaFile("SPECTRUM-1").Take(1056).ToArray()
                 Send(Join({&HFF}, osa), 1 + osa.Length)
             Case "scope"
                 Dim all As New List(Of Byte) From {&HFF}
@@ -427,14 +427,14 @@ Public Class IxlaTraLink
         Return SorWriter.SorBytes(SorWriter.Acquired(otdr.Fiber, wavelengthNm, otdr.RangeM, otdr.PulseNs), New SorHeader With {.FiberId = name})
     End Function
 
-    ''' <summary>A 7000-A .lts of the fiber's losses (LtsWriter.vb), Nothing while there is none.</summary>
-    Public Function LtsFile() As Byte()
-        Return Nothing
+    ''' <summary>A 7000-A .lts (LtsWriter.vb) of loss test n through the fiber.</summary>
+    Public Function LtsFile(n As Integer) As Byte()
+        Return LtsWriter.Lts(n, Measured)
     End Function
 
-    ''' <summary>An FTE-8100 OSA record (OsaWriter.vb), Nothing while there is none.</summary>
+    ''' <summary>An FTE-8100 DWDM record (OsaWriter.vb) of the spectrum through the fiber.</summary>
     Public Function OsaFile(name As String) As Byte()
-        Return Nothing
+        Return OsaWriter.Dwdm(1, name, Measured)
     End Function
 
     ' ---------------- records ----------------
