@@ -321,4 +321,32 @@ Public Class InstrumentTests
         Assert.Equal(inst.Link.OsaFile("SPECTRUM-1").Take(1056), File.ReadAllBytes(Landed("SPECTRUM-1.osa")))
     End Sub
 
+    <Fact>
+    Public Sub ClosingTheProgramTellsTheInstrument()
+        Plug("7500a", "FTE-7500-A (OTDR)")
+        app.Run(Sub() app.Form.frmMain_Closing(app.Form, New FormClosingEventArgs(CloseReason.UserClosing, False)))
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("got 0x04"))
+        inst.Dispose()
+        inst = Nothing
+        ' The window stays open for the other tests: its connection manager starts over.
+        app.Run(Sub()
+                    app.Form.Disconnect(False)
+                    app.Form.ConnectionManagerTimer.Start()
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub APushSplitAcrossReadsLandsWhole()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim lts As Byte() = inst.Link.LtsFile(3)
+        Dim size As Byte() = BitConverter.GetBytes(lts.Length).Reverse().ToArray()
+        For Each piece As Byte() In {IxlaTraLink.Ascii("7000A_"), IxlaTraLink.Ascii("LTS" & ChrW(6) & "LOSS-3").Concat(size).ToArray(), lts.Take(40).ToArray(), lts.Skip(40).ToArray()}
+            inst.Port.Write(piece)
+            Thread.Sleep(400)
+        Next
+        ProgramHarness.WaitFor(Function() File.Exists(Landed("LOSS-3.lts")))
+        Thread.Sleep(300)
+        Assert.Equal(lts, File.ReadAllBytes(Landed("LOSS-3.lts")))
+    End Sub
+
 End Class
