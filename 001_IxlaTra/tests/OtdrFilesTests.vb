@@ -619,7 +619,9 @@ Public Class OtdrFilesTests
         app.Run(Sub() app.Form.Menu_Features_ClearReportLogo_Click(Nothing, Nothing))
         cleared()
         Assert.False(File.Exists(stored))
-        Assert.Equal({2, 2, 4}, PdfPages(start, 3))
+        ' Report, trend report, batch (other programs printing meanwhile add their own PDFs).
+        Dim pdfs = PdfPages(start, 3)
+        Assert.True(pdfs.Where(Function(n) n = 2).Count() >= 2 AndAlso pdfs.Contains(4), String.Join(",", pdfs))
     End Sub
 
     <Fact>
@@ -635,6 +637,122 @@ Public Class OtdrFilesTests
         IxlaTra.My.MySettings.Default.Reload()
         Assert.True(IxlaTra.My.MySettings.Default.GraphLeftClickSnap)
         Assert.True(IxlaTra.My.MySettings.Default.AnalysisMode_Certification)
+    End Sub
+#End Region
+
+#Region "Rules the jobs rest on"
+    <Fact>
+    Public Sub PassFailJudgesEachThreshold_LaunchAndReceiveBoundTheEventsJudged()
+        Dim t = Reopen("feeder_1310.sor")
+        Dim judge = Function(certification As Boolean) As String
+                        IxlaTra.My.MySettings.Default.AnalysisMode_Certification = certification
+                        app.Run(Sub() t.DeterminePassFail())
+                        Return t.Pass & "|" & t.Link.LossPass & "|" & t.Link.ORLPass & "|" & String.Join(",", Events(t).Where(Function(e) e.Flags.Pass.Enabled AndAlso Not e.Flags.Pass.Overall).Select(Function(e) e.Index & If(e.Flags.Pass.Loss, "", "L") & If(e.Flags.Pass.Reflectance, "", "R")))
+                    End Function
+        ' The file's limits: 0.3 dB loss (splices and connectors), -40 dB reflectance, 12 dB link, 27.5 dB ORL.
+        Assert.Equal("False|True|True|46L,464LR", judge(False))
+        Assert.Contains("0.350", t.FailReason)
+        Assert.Equal("True|True|True|46L,464LR", judge(True))
+        t.Thresholds.ConnectorLoss.Value = 0.6
+        t.Thresholds.Reflectance.Value = -35
+        Assert.Equal("True|True|True|", judge(False))
+        t.Thresholds.SpliceLoss.Value = 0.05
+        Assert.Equal("False|True|True|96L,291L,685L", judge(False))
+        t.Thresholds.SpliceLoss.Value = 0.3
+        t.Thresholds.LinkLoss.Value = 8
+        Assert.Equal("False|False|True|", judge(True))
+        t.Thresholds.LinkLoss.Value = 12
+        t.Thresholds.SystemORL.Value = 30
+        Assert.Equal("False|True|False|", judge(True))
+        ' Events before the launch span's end or from the receive on are not judged.
+        t.Thresholds.SystemORL.Value = 27.5
+        t.Thresholds.ConnectorLoss.Value = 0.3
+        Spans(t)(1).Flags.Launch = True
+        Spans(t)(3).Flags.Receive = True
+        Assert.Equal("True|True|True|", judge(False))
+        ' A certification file judges its events by its TREND limits (0.3 dB splice, 0.75 dB connector).
+        t = Reopen("drop_1550.sor")
+        Assert.Equal("False|True|False|434L", judge(False))
+    End Sub
+
+    <Fact>
+    Public Sub LaunchLevelSearchSkipsThePulseAndWantsABackscatterSlopeForTheWavelength()
+        ' 10 m per point, 100 ns: the first window is points 10 to 24. A 10 dB/km fall up to point 30
+        ' (a reflection's tail), then 0.35 dB/km backscatter.
+        Dim t As New OTDR_Trace_Class With {.MetersPerPoint = 10, .PulseWidthInNanoseconds = 100, .WavelengthInPicometers = 1310000}
+        t.ZedGraph.PointList = New ZedGraph.PointPairList()
+        For i = 0 To 199
+            t.ZedGraph.PointList.Add(i * 0.01, 30 - 10 * Math.Min(i, 30) * 0.01 - 0.35 * Math.Max(0, i - 30) * 0.01)
+        Next
+        Dim sor As New Telcordia_SR4731_File("")
+        Dim at1310 = app.Run(Function() sor.FindLaunchLevelIndex(0, 150, t))
+        t.WavelengthInPicometers = 1550000
+        Dim at1550 = app.Run(Function() sor.FindLaunchLevelIndex(0, 150, t))
+        Assert.InRange(at1310, 11, 30)
+        Assert.InRange(at1550, at1310 + 1, 30)
+        Assert.Equal(30, app.Run(Function() sor.FindLaunchLevelIndex(20, 150, t)))
+        ' A trace that never falls gives the start back.
+        For Each p In t.ZedGraph.PointList
+            p.Y = 20 + p.X
+        Next
+        Assert.Equal(7, app.Run(Function() sor.FindLaunchLevelIndex(7, 150, t)))
+    End Sub
+
+    <Fact>
+    Public Sub DistanceUnitsConvertBothWaysAndATraceSavedInKilofeetReopensInKilofeet()
+        For Each u In {UoM.Unit.KILOFEET, UoM.Unit.MILES, UoM.Unit.FEET, UoM.Unit.METERS}
+            UoM.SetTo(u)
+            Assert.Equal(12.345, UoM.Convert_FromCurrent_ToKilometers(UoM.Convert_FromKilometers_ToCurrent(12.345)), 4)
+        Next
+        UoM.SetTo(UoM.Unit.KILOMETERS)
+        Assert.Equal(1.0, UoM.GetScaleFactor(UoM.Unit.KILOMETERS, UoM.Unit.KILOFEET) * UoM.GetScaleFactor(UoM.Unit.KILOFEET, UoM.Unit.MILES) * UoM.GetScaleFactor(UoM.Unit.MILES, UoM.Unit.KILOMETERS), 4)
+        OpenFolder(dir, 6)
+        DoubleClick("feeder_1310.sor")
+        Dim x0 = Primary().ZedGraph.PointList(1000).X
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKF(Nothing, Nothing))
+        DoubleClick("feeder_1310.sor")
+        Assert.Equal("kf", Reopen("feeder_1310.sor").DistanceUnit)
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKM(Nothing, Nothing))
+        DoubleClick("feeder_1310.sor")
+        Assert.Equal(UoM.Unit.KILOFEET, UoM.GetCurrent())
+        Assert.Equal(x0 * 3.28084, Primary().ZedGraph.PointList(1000).X, 0.0001)
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKM(Nothing, Nothing))
+        Assert.Equal(x0, Primary().ZedGraph.PointList(1000).X, 0.0001)
+        Assert.Equal(Events(Reopen("feeder_1310.sor")).Last().DistanceInKilometers, Primary().EOF.DistanceInKilometers, 6)
+    End Sub
+
+    <Fact>
+    Public Sub SorWrittenBackReadsTheSame_ADamagedSorIsRefused()
+        Dim a = Reopen("drop_1550.sor")
+        a.FilePath = Path_("copy.sor")
+        app.Run(Function() a.Save())
+        Dim b = Reopen("copy.sor")
+        Dim describe = Function(t As OTDR_Trace_Class) String.Join("|", New Object() {t.WavelengthString, t.PulseWidthString, t.RangeString, t.IOR, CDate(t.Header.TestDate).ToString("s"), t.Header.CableID, t.Header.FiberID,
+            t.Header.LocationFrom, t.Header.LocationTo, t.Header.Company, t.Header.Customer, t.Header.JobID, t.Thresholds.SpliceLoss.Value, t.Thresholds.Reflectance.Value, t.Thresholds.EOF.Value,
+            t.Thresholds.LinkLoss.Value, t.Thresholds.SystemORL.Value, t.TrendData.ConnectorLossMax, t.Link.ORL, t.Link.Loss, t.CursorAIndex, t.CursorBIndex, t.Zoom,
+            String.Join(",", t.Events.Collection.Cast(Of OTDR_Event_Class).Select(Function(e) e.Index & ":" & e.Loss & ":" & e.Reflectance & ":" & e.Flags.Reflective & e.Flags.EOF & e.Flags.Span)),
+            String.Join(",", t.ZedGraph.PointList.Select(Function(p) Math.Round(p.Y, 3)))}.Select(Function(v) If(TypeOf v Is String, CStr(v), Format(v, "0.####"))))
+        Assert.Equal(describe(Reopen("drop_1550.sor")), describe(b))
+        Assert.Equal("1550 nm|100 ns|16 km|1.4682|2026-12-01T09:30:00|DROP-12|F012|Central Office|Building 3|Test company|Test customer|JOB-100|0.3|-40|3|12|27.5|0.75",
+                     String.Join("|", describe(b).Split("|"c).Take(18)))
+        ' Saved again, the program's own file comes out byte for byte the same.
+        Dim first = File.ReadAllBytes(Path_("copy.sor"))
+        app.Run(Function() b.Save())
+        Assert.Equal(first, File.ReadAllBytes(Path_("copy.sor")))
+
+        ' Damaged files: cut short, not a .sor, a block length past the end.
+        Dim good = File.ReadAllBytes(Path_("feeder_1310.sor"))
+        File.WriteAllBytes(Path_("cut.sor"), good.Take(400).ToArray())
+        File.WriteAllBytes(Path_("junk.sor"), Enumerable.Range(0, 3000).Select(Function(i) CByte(i Mod 251)).ToArray())
+        good(30) = 255 : good(31) = 127
+        File.WriteAllBytes(Path_("badlength.sor"), good)
+        For Each n In {"cut.sor", "junk.sor", "badlength.sor"}
+            Assert.False(app.Run(Function() New OTDR_Trace_Class(Path_(n)).Load()), n)
+            Assert.False(app.Run(Function() app.Form.LoadTelcordiaTraceFromPath(Path_(n))), n)
+        Next
+        Assert.Null(Primary())
+        OpenFolder(dir, 7)
+        Assert.DoesNotContain("cut.sor", app.Run(Function() app.Form.ListView_FileList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToList()))
     End Sub
 #End Region
 
