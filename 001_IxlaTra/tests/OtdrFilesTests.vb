@@ -606,10 +606,12 @@ Public Class OtdrFilesTests
             End Using
             logo.Save(Path_("logo.png"), Imaging.ImageFormat.Png)
         End Using
+        ' The user's own logo, if any, is put back afterwards.
+        Dim stored = IxlaTra.My.MyProject.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\logo"
+        Dim usersLogo = If(File.Exists(stored), File.ReadAllBytes(stored), Nothing)
         Dim chosen = Answer(Choose(Path_("logo.png")))
         app.Run(Sub() app.Form.Menu_Features_ReportLogo_Click(Nothing, Nothing))
         chosen()
-        Dim stored = IxlaTra.My.MyProject.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\logo"
         Assert.True(File.Exists(stored))
         SelectFiles("feeder_1310.sor", "campus_850.sor")
         printed = Answer(Ok)
@@ -619,6 +621,7 @@ Public Class OtdrFilesTests
         app.Run(Sub() app.Form.Menu_Features_ClearReportLogo_Click(Nothing, Nothing))
         cleared()
         Assert.False(File.Exists(stored))
+        If usersLogo IsNot Nothing Then File.WriteAllBytes(stored, usersLogo)
         ' Report, trend report, batch (other programs printing meanwhile add their own PDFs).
         Dim pdfs = PdfPages(start, 3)
         Assert.True(pdfs.Where(Function(n) n = 2).Count() >= 2 AndAlso pdfs.Contains(4), String.Join(",", pdfs))
