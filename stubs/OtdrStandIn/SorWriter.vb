@@ -2,8 +2,8 @@
 ' (Fiber.vb) as a Telcordia SR-4731 .sor file with the blocks and fields IxlaTra's reader reads
 ' (Map, GenParams, SupParams, FxdParams, KeyEvents, DataPts and the custom TTI, TT2, TT3, TT4 and,
 ' for a certification, TREND blocks, in the order its Save writes them; the reader checks no
-' checksum). The supplier name is
-' the one that reader takes for the instrument maker's own layout (events with a fixed tail).
+' checksum). The supplier name is the one that reader takes for the instrument maker's own layout
+' (events with a fixed tail), the layout its Save writes back.
 '   SorWriter.SorBytes(otdr)          the bytes of a .sor for the last acquisition of an Otdr
 '   mono OtdrStandIn.exe write-sor DIR  writes the sample set listed in WriteSamples
 Imports System.Text
