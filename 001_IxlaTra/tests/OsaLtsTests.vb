@@ -65,7 +65,7 @@ Public Class OsaLtsTests
                                                            f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not before.Contains(x) AndAlso x.Visible))
                                                            Return f IsNot Nothing
                                                        End Function)
-                                Thread.Sleep(200)
+                                Thread.Sleep(500)
                                 app.Run(Sub() act(f))
                             End Sub)
         t.IsBackground = True
