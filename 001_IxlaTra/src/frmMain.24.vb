@@ -152,7 +152,7 @@ Partial Public Class frmMain
             e.Graphics.FillRectangle(New SolidBrush(Color.LightGray), currentCell)
             e.Graphics.DrawRectangle(Pens.Black, currentCell)
             ' use font and color consistent with what the user sees in the grid.
-            e.Graphics.DrawString(colHeaderText, currentFont, New SolidBrush(col.InheritedStyle.ForeColor), CType(currentCell, RectangleF), oStringFormat)
+            e.Graphics.DrawString(colHeaderText, currentFont, New SolidBrush(col.HeaderCell.InheritedStyle.ForeColor), CType(currentCell, RectangleF), oStringFormat)
             i += 1
         Next
 
