@@ -83,9 +83,11 @@ Public Class InstrumentTests
 
     ''' <summary>Clicks the status icon (which asks to unplug the cable) and unplugs the stand-in.</summary>
     Private Sub Unplug()
-        Answer(Result(DialogResult.OK))
-        app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
-        ProgramHarness.WaitFor(Function() Status().StartsWith("Disconnected"))
+        If Status().StartsWith("Connected|") Then
+            Answer(Result(DialogResult.OK))
+            app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
+            ProgramHarness.WaitFor(Function() Status().StartsWith("Disconnected"))
+        End If
         inst.Dispose()
         inst = Nothing
     End Sub
