@@ -161,6 +161,15 @@ Partial Public Class frmMain
 		Dim FileCache As New Collection
 		Dim workingDirectory As String = My.Settings.FileDirectory
 		Dim extension As String = ""
+		' The list is filled on the UI thread: Mono's controls and drawing are not safe to touch from
+		' the worker thread.
+		Dim addCached As Action = Sub()
+									   ListView_FileList.BeginUpdate()
+									   For Each entry As FileListEntry In FileCache
+										   FileList_AddNewEntry(entry.filepath, entry.name, entry._date, entry.range, entry.wavelength, entry.pulsewidth, entry.pass)
+									   Next
+									   ListView_FileList.EndUpdate()
+								   End Sub
 
 		' Only the selected tab picks the extension. If none of the three tabs matches, the
 		' extension stays empty, no branch below adds an entry, and the list stays empty.
@@ -230,25 +239,17 @@ Partial Public Class frmMain
 			' Entries are added to the list in batches of 20, so the list fills as it goes. With
 			' 45 files, batches of 20 and 20 are added here and the last 5 after the loop.
 			If (count Mod 20) = 0 Then
-				ListView_FileList.BeginUpdate()
-				For Each entry As FileListEntry In FileCache
-					FileList_AddNewEntry(entry.filepath, entry.name, entry._date, entry.range, entry.wavelength, entry.pulsewidth, entry.pass)
-				Next
-				ListView_FileList.EndUpdate()
+				Me.Invoke(addCached)
 				' Columns are auto-sized only after the first full batch. RunWorkerCompleted sizes
 				' them again once everything is listed.
 				If Not autosize Then
-					FileList_AutoSize()
+					Me.Invoke(Sub() FileList_AutoSize())
 					autosize = True
 				End If
 				FileCache.Clear()
 			End If
 		Next
-		ListView_FileList.BeginUpdate()
-		For Each entry As FileListEntry In FileCache
-			FileList_AddNewEntry(entry.filepath, entry.name, entry._date, entry.range, entry.wavelength, entry.pulsewidth, entry.pass)
-		Next
-		ListView_FileList.EndUpdate()
+		Me.Invoke(addCached)
 
 	End Sub
 	Private Sub BackgroundWorker_UpdateFileList_ProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles BackgroundWorker_UpdateFileList.ProgressChanged

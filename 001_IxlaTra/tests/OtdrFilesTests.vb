@@ -112,6 +112,8 @@ Public Class OtdrFilesTests
     End Function
 
     Private Sub SelectFiles(ParamArray names() As String)
+        ' An action that refreshed the list lets it fill first.
+        ProgramHarness.WaitFor(Function() app.Run(Function() Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
         app.Run(Sub()
                     For Each i As ListViewItem In app.Form.ListView_FileList.Items
                         i.Selected = names.Contains(i.Text)
@@ -482,6 +484,8 @@ Public Class OtdrFilesTests
         Assert.Equal({"Campus Estates", "Fibre Works", "CBL-01"}, {t.Header.Customer, t.Header.Company, t.Header.CableID})
 
         ' Troubleshooting mode fails feeder_1310 on its 0.35 dB connector; certification judges the link only.
+        ' (No trace loaded: reloading it would write its file while the list reads the folder.)
+        app.Run(Sub() app.Form.ClearTraces())
         app.Run(Sub() app.Form.Menu_Settings_AnalysisMode_TroubleShooting_Click(Nothing, Nothing))
         WaitForList(6)
         Assert.EndsWith("|Fail", Row("feeder_1310.sor"))
