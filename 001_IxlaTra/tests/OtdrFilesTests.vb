@@ -59,10 +59,14 @@ Public Class OtdrFilesTests
         Dim text As String = Nothing
         Dim t As New Thread(Sub()
                                 Dim f As Form = Nothing
-                                ProgramHarness.WaitFor(Function()
-                                                           f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not before.Contains(x) AndAlso x.Visible AndAlso x.Modal))
-                                                           Return f IsNot Nothing
-                                                       End Function)
+                                Try
+                                    ProgramHarness.WaitFor(Function()
+                                                               f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not before.Contains(x) AndAlso x.Visible AndAlso x.Modal))
+                                                               Return f IsNot Nothing
+                                                           End Function)
+                                Catch ex As TimeoutException
+                                    Return ' no window came: the caller sees Nothing
+                                End Try
                                 Thread.Sleep(200)
                                 Dim msg = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
                                 text = If(msg Is Nothing, f.Text, CStr(msg.GetValue(f)))
