@@ -2,17 +2,25 @@
 ' a virtual serial port with socat, simulates a fiber and an OTDR (Fiber.vb) and speaks the
 ' instrument's link protocol on the port (TorvaRiaLink.vb, what TorvaRia expects).
 '   mono OtdrStandIn.exe PORT [MODEL]
-' PORT is the path the PC program opens (a symlink socat makes). MODEL picks the link protocol; only
-' "torvaria" (the default) exists so far. The operator types words at the console: help, status, quit.
+'   mono OtdrStandIn.exe write-sor DIR   (writes sample .sor files, SorWriter.vb)
+'   mono OtdrStandIn.exe write-osa DIR   (writes DWDM and CWDM .osa records, OsaWriter.vb)
+'   mono OtdrStandIn.exe write-lts DIR   (writes binary .lts tests, LtsWriter.vb)
+' PORT is the path the PC program opens (a symlink socat makes). MODEL picks the link protocol:
+' "torvaria" (the default) is TorvaRia's; 7000a, 7500, 7500a, 8100 and scope speak IxlaTra's as that
+' instrument (IxlaTraLink.vb, whose console words are its pushes). The operator types words at the console: help, status, quit.
 
 Module Program
 
     Function Main(args() As String) As Integer
+        If args.Length = 2 AndAlso args(0) = "write-sor" Then Return SorWriter.WriteSamples(args(1))
+        If args.Length = 2 AndAlso args(0) = "write-osa" Then OsaWriter.WriteFiles(args(1), 3).ForEach(AddressOf Console.WriteLine) : Return 0
+        If args.Length = 2 AndAlso args(0) = "write-lts" Then LtsWriter.WriteFiles(args(1), 4).ForEach(AddressOf Console.WriteLine) : Return 0
         If args.Length < 1 Then
-            Console.Error.WriteLine("usage: mono OtdrStandIn.exe PORT [MODEL]   (MODEL: torvaria)")
+            Console.Error.WriteLine("usage: mono OtdrStandIn.exe PORT [MODEL]   (MODEL: torvaria, 7000a, 7500, 7500a, 8100, scope)")
             Return 2
         End If
         Dim model As String = If(args.Length > 1, args(1).ToLowerInvariant(), "torvaria")
+        If IxlaTraLink.Models.ContainsKey(model) Then Return IxlaTraLink.RunConsole(args(0), model)
         If model <> "torvaria" Then
             Console.Error.WriteLine("unknown model " & args(1))
             Return 2
