@@ -251,7 +251,7 @@ Partial Public Class frmMain
 
                                         Connection.InstrumentModel = ModelName
                                         Connection.Connected = True
-                                        MenuBar_Update()
+                                        Invoke(New MethodInvoker(AddressOf MenuBar_Update)) ' on the window's thread: Mono's controls break when another thread changes them
                                         TSB_ConnectionStatus.Image = My.Resources.Connected
                                         TSB_Connect.ToolTipText = My.Resources.str_Start_VI & " " & Connection.InstrumentModel
                                         MainToolStrip.Refresh()
@@ -362,7 +362,7 @@ Partial Public Class frmMain
             Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), TSB_ConnectionStatus.ToolTipText, TSB_ConnectionStatus.Bounds.X - 95, TSB_ConnectionStatus.Bounds.Y + 27)
 
             Connection.Connected = False
-            MenuBar_Update()
+            Invoke(New MethodInvoker(AddressOf MenuBar_Update))
             TSB_Connect.ToolTipText = My.Resources.str_Start_VI__Instrument_not_connected
         End Try
     End Sub

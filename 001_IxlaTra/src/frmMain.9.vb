@@ -327,7 +327,7 @@ Partial Public Class frmMain
         End Try
 
 
-        FileList_AddNewEntry(FilePath)
+        Invoke(New Action(Of String)(AddressOf FileList_AddNewEntry), FilePath) ' on the window's thread (Mono)
 
     End Sub
 
@@ -418,7 +418,7 @@ Partial Public Class frmMain
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
-        FileList_AddNewEntry(FilePath)
+        Invoke(New Action(Of String)(AddressOf FileList_AddNewEntry), FilePath) ' on the window's thread (Mono)
 
     End Sub
 
@@ -469,8 +469,8 @@ Partial Public Class frmMain
         System.IO.Directory.CreateDirectory(PathInFolder(SaveFolder, FilePath))
 
         My.Settings.FileDirectory = FilePath
-        ProjectList_Refresh()
-        FileList_Refresh()
+        Invoke(New MethodInvoker(AddressOf ProjectList_Refresh))
+        Invoke(New MethodInvoker(AddressOf FileList_Refresh))
 
     End Sub
 
@@ -573,7 +573,7 @@ Partial Public Class frmMain
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
-        FileList_AddNewEntry(FilePath)
+        Invoke(New Action(Of String)(AddressOf FileList_AddNewEntry), FilePath) ' on the window's thread (Mono)
 
     End Sub
 

@@ -96,7 +96,7 @@ Public Class InstrumentTests
     ''' Answers the next dialogs (message boxes and file dialogs, on whichever thread shows them)
     ''' in turn: each step gets the dialog and sets its DialogResult.
     ''' </summary>
-    Private Sub Answer(ParamArray steps As Action(Of Form)())
+    Private Function Answer(ParamArray steps As Action(Of Form)()) As Thread
         Dim seen As List(Of Form) = app.Run(Function() Application.OpenForms.Cast(Of Form).ToList())
         Dim t As New Thread(Sub()
                                 For Each [step] As Action(Of Form) In steps
@@ -116,7 +116,8 @@ Public Class InstrumentTests
                             End Sub)
         t.IsBackground = True
         t.Start()
-    End Sub
+        Return t
+    End Function
 
     ''' <summary>Types a path into a file dialog's name box and presses its accept button.</summary>
     Private Shared Function Choose(file As String) As Action(Of Form)
@@ -223,6 +224,12 @@ Public Class InstrumentTests
         Assert.Equal(app.Form.ScopeToRGBConvert(gray(5000)), bmp(54 + 3 * 5000))
         inst.Link.Command("scp")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("SCOPE2.bmp")), 60)
+        ' Unplugged, the program asks again about the scope (the model stays until another connects): No.
+        Dim answers As Thread = Answer(Result(DialogResult.OK), Result(DialogResult.No))
+        app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
+        Assert.True(answers.Join(30000))
+        inst.Dispose()
+        inst = Nothing
     End Sub
 
     <Fact>
@@ -288,7 +295,10 @@ Public Class InstrumentTests
         app.Run(Sub() app.Form.Menu_Help_LoadResourceFiles_Click(Nothing, EventArgs.Empty))
         Dim upload As UploadResourcesUI = app.Run(Function() IxlaTra.My.MyProject.Forms.UploadResourcesUI)
         Answer(Choose(Path.Combine(dir, "res.zip")), Result(DialogResult.OK))
-        app.Run(Sub() upload.Button_Go.PerformClick())
+        app.Run(Sub()
+                    upload.OpenFileDialog1.InitialDirectory = dir
+                    upload.Button_Go.PerformClick()
+                End Sub)
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("resource upload ends (2 files kept)"))
         Assert.Equal(21, inst.Link.Received(0).Key)
         Assert.Equal(logo, inst.Link.Received(0).Value)
@@ -302,7 +312,10 @@ Public Class InstrumentTests
         inst.Link.Gray(512, 512, 3, 0, 255).CopyTo(image, 0)
         File.WriteAllBytes(Path.Combine(dir, "fw.bin"), image.Take(200000).ToArray())
         Dim shown As String = Nothing
-        Answer(Sub(f) f.BeginInvoke(Sub() CType(f, _7000A_FirmwareUpgradeUI).Button_Upgrade.PerformClick()),
+        Answer(Sub(f)
+                   CType(f, _7000A_FirmwareUpgradeUI).OpenFileDialog1.InitialDirectory = dir
+                   f.BeginInvoke(Sub() CType(f, _7000A_FirmwareUpgradeUI).Button_Upgrade.PerformClick())
+               End Sub,
                Choose(Path.Combine(dir, "fw.bin")),
                Sub(f)
                    shown = f.Text
