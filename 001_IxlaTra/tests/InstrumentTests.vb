@@ -207,6 +207,9 @@ Public Class InstrumentTests
         Assert.Equal("", OpenDialogs())
         Dim trc As String = File.ReadAllText(Landed("FIBER01.131.TRC"))
         Assert.Contains("[Wavelength]" & vbCrLf & "1310" & vbCrLf, trc)
+        Dim record As Byte() = inst.Link.TraceRecord(1310, 0)
+        Dim samples As String() = trc.Substring(trc.IndexOf("[TraceData]")).Split({vbCrLf}, StringSplitOptions.None)
+        Assert.Equal((record(200) * 256 + record(201)).ToString(), samples(101))
     End Sub
 
     <Fact>
