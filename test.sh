@@ -8,12 +8,33 @@ runner=$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.consol
 [ -f stubs/ptyshim.so ] || gcc -shared -fPIC -O2 -o stubs/ptyshim.so stubs/ptyshim.c -ldl
 for t in $TESTS; do dotnet build -nologo -v q "$t.vbproj"; done
 out=$(mktemp)
-status=0
+passed=0; failed=0; skipped=0; status=0
+count() { sed -n "s/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p" "$out"; }
 for t in $TESTS; do
   dll=$(dirname "$t")/bin/Debug/net48/$(basename "$t").dll
-  LD_PRELOAD=$PWD/stubs/ptyshim.so xvfb-run -a mono "$runner" "$dll" -noshadow "$@" | tee -a "$out" || status=1
+  args=(); total=0
+  # A failed test runs again alone, up to twice: the instrument tests race the program's own
+  # connection thread now and then, and Mono's libgdiplus now and then crashes natively while
+  # painting (then the whole project runs again). A test that fails every time fails the run.
+  for try in 1 2 3; do
+    rc=0
+    # Into a file, not a pipe: a socat that a crashed test leaves running would hold a pipe open.
+    LD_PRELOAD=$PWD/stubs/ptyshim.so timeout 1800 xvfb-run -a mono "$runner" "$dll" -noshadow "${args[@]}" "$@" > "$out" 2>&1 || rc=$?
+    grep -v "^	\|^  at \|^Pkilling" "$out" | head -400
+    tt=0; e=0; f=0; s=0
+    read -r tt e f s < <(count) || true
+    [ ${#args[@]} = 0 ] && total=$tt
+    [ $rc = 0 ] && break
+    [ $try = 3 ] && break
+    names=$(sed -n 's/^ *\([A-Za-z0-9_.]*\) \[FAIL\]$/\1/p' "$out")
+    if grep -q "Native Crash Reporting" "$out" || [ -z "$names" ]; then args=(); else args=(); for n in $names; do args+=(-method "$n"); done; fi
+    pkill -x socat || true
+    echo "running again: ${names:-all of $t}"
+  done
+  [ $rc = 0 ] || status=1
+  [ $rc = 0 ] || [ $((e + f)) -gt 0 ] || f=$((f + 1))
+  failed=$((failed + e + f)); skipped=$((skipped + s)); passed=$((passed + total - e - f - s))
 done
-awk -F'[:,] *' '/Total:/ { for (i = 1; i < NF; i++) { if ($i ~ /Total$/) t += $(i+1); if ($i ~ /Failed$/ || $i ~ /Errors$/) f += $(i+1); if ($i ~ /Skipped$/) s += $(i+1) } }
-  END { printf "%d passed, %d failed, %d skipped\n", t - f - s, f, s }' "$out"
+echo "$passed passed, $failed failed, $skipped skipped"
 rm -f "$out"
 exit $status

@@ -228,7 +228,9 @@ Public Class InstrumentTests
         inst.Link.Command("scp")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("SCOPE2.bmp")), 60)
         ' Unplugged, the program asks again about the scope (the model stays until another connects): No.
-        Dim answers As Thread = Answer(Result(DialogResult.OK), Result(DialogResult.No))
+        ' The unplug message and that prompt may come in either order.
+        Dim unplugThenNo As Action(Of Form) = Sub(f) f.DialogResult = If(f.Text = "Video Scope", DialogResult.No, DialogResult.OK)
+        Dim answers As Thread = Answer(unplugThenNo, unplugThenNo)
         app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
         Assert.True(answers.Join(30000))
         inst.Dispose()
