@@ -19,7 +19,7 @@ for t in $TESTS; do
   for try in 1 2 3; do
     rc=0
     # Into a file, not a pipe: a socat that a crashed test leaves running would hold a pipe open.
-    LD_PRELOAD=$PWD/stubs/ptyshim.so timeout 600 xvfb-run -a mono "$runner" "$dll" -noshadow "${args[@]}" "$@" > "$out" 2>&1 || rc=$?
+    LD_PRELOAD=$PWD/stubs/ptyshim.so xvfb-run -a timeout -k 10 600 mono "$runner" "$dll" -noshadow "${args[@]}" "$@" > "$out" 2>&1 || rc=$?
     grep -v "^	\|^  at \|^Pkilling" "$out" | head -400
     tt=0; e=0; f=0; s=0
     read -r tt e f s < <(count) || true
