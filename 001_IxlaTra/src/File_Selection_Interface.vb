@@ -319,7 +319,7 @@ Public Class File_Selection_Interface
         ''' "a.sor" becomes "a~1.sor", then "a~2.sor", until a free name is found.
         ''' </summary>
         Public Function Save(path As String) As String
-            Dim full_path As String = path & "\" & Name
+            Dim full_path As String = IO.Path.Combine(path, Name)
             Dim baseName As String = IO.Path.GetFileNameWithoutExtension(full_path)
             Dim extension As String = IO.Path.GetExtension(full_path)
             Dim count As Integer
@@ -337,7 +337,7 @@ Public Class File_Selection_Interface
             End Try
             count = 1
             While IO.File.Exists(full_path)
-                full_path = path & "\" & baseName & "~" & count.ToString & extension
+                full_path = IO.Path.Combine(path, baseName & "~" & count.ToString & extension)
                 count += 1
             End While
             Try
@@ -350,7 +350,7 @@ Public Class File_Selection_Interface
         Private Shared Function IsInsideFolder(folder As String, candidate As String) As Boolean
             ' The trailing separator stops "C:\data2\x" from counting as inside "C:\data". The
             ' length check rejects a Name that resolves to the folder itself.
-            Dim root As String = IO.Path.GetFullPath(folder & "\")
+            Dim root As String = IO.Path.GetFullPath(folder).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
             Dim full As String = IO.Path.GetFullPath(candidate)
             Return full.Length > root.Length AndAlso full.StartsWith(root, StringComparison.OrdinalIgnoreCase)
         End Function

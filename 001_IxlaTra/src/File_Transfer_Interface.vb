@@ -128,7 +128,7 @@ Public Class File_Transfer_Interface
         Next
 
         ' The bitmap is written here, so the caller skips f.Save for scope files.
-        bmp.Save(path & "\" & f.Name, ImageFormat.Bmp)
+        bmp.Save(IO.Path.Combine(path, f.Name), ImageFormat.Bmp)
         Return True
     End Function
 
@@ -178,7 +178,7 @@ Public Class File_Transfer_Interface
             BackgroundWorker1.ReportProgress(0, bwpc)
 
             If ProjectMode = True Then
-                path0 = path & "\" & File_Selection_Interface.GetProjectNameFromGUID(f.ProjectGUID, Projects)
+                path0 = IO.Path.Combine(path, File_Selection_Interface.GetProjectNameFromGUID(f.ProjectGUID, Projects))
             Else
                 path0 = path
             End If
@@ -265,7 +265,7 @@ Public Class File_Transfer_Interface
             If ipr Is Nothing Then
                 outStr = outStr & "Could not save project file for: " & s & vbNewLine & vbNewLine
             Else
-                prjPath = path & "\" & ipr.Name & "\" & ipr.Name & ".pjt"
+                prjPath = IO.Path.Combine(path, ipr.Name, ipr.Name & ".pjt")
                 ipr.Save(prjPath)
             End If
         Next

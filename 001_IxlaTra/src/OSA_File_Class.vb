@@ -215,6 +215,7 @@ Public Class OSA_File_Class
 
         'START Graph Attributes
         For i As Integer = 0 To 99
+            If (i * 10) + 76 >= data.Length Then Exit For ' a 1056-byte record holds 98 slots
             Pow(i + 1) = getInt16(data, (i * 10) + 67) / 100
             Frequency(i + 1) = getInt16(data, (i * 10) + 69) / 100
             Min(i + 1) = getInt16(data, (i * 10) + 71) / 100

@@ -74,7 +74,7 @@ Partial Public Class frmMain
             Next
 
             fnc1 = ToLocalFileName(New String(TitleArray))
-            fn = DestPath & "\" & fnc1 & ".TRC"
+            fn = IO.Path.Combine(DestPath, fnc1 & ".TRC")
 
             Dim NameFix As Integer = 0
             Dim holdFNC As String = fnc1
@@ -93,7 +93,7 @@ Partial Public Class frmMain
                 fnc1 = fnc1.Insert(ParenIndex + DeleteArray.Length + 2, ")"c)
 
 
-                fn = DestPath & "\" & fnc1 & ".TRC"
+                fn = IO.Path.Combine(DestPath, fnc1 & ".TRC")
                 NameFix = NameFix + 1
             Loop
 
@@ -217,7 +217,7 @@ Partial Public Class frmMain
 
                 Try
                     ' FileMode.Create replaces an existing file with the same name.
-                    bw = New System.IO.BinaryWriter(New System.IO.FileStream(DestDirect & "\" & Filename, System.IO.FileMode.Create))
+                    bw = New System.IO.BinaryWriter(New System.IO.FileStream(IO.Path.Combine(DestDirect, Filename), System.IO.FileMode.Create))
                 Catch ex As Exception
                     MessageBox.Show(My.Resources.str_Scope_file_could_not_be_saved_System_message_follows & vbCrLf & vbCrLf & ex.Message, My.Resources.str_Error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ' The record is already removed from the buffer, so skipping on an open
@@ -383,7 +383,7 @@ Partial Public Class frmMain
             Me.SerialPortData.Remove(0, 65120)
 
             Try
-                bw = New System.IO.BinaryWriter(New System.IO.FileStream(DestDirect & "\" & Filename, System.IO.FileMode.Create))
+                bw = New System.IO.BinaryWriter(New System.IO.FileStream(IO.Path.Combine(DestDirect, Filename), System.IO.FileMode.Create))
             Catch ex As Exception
                 MessageBox.Show(My.Resources.str_Scope_file_could_not_be_saved_System_message_follows & vbCrLf & vbCrLf & ex.Message, My.Resources.str_Error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Continue For

@@ -205,7 +205,7 @@ Partial Public Class frmMain
 
         FileName = System.Text.Encoding.ASCII.GetString(FileBytes)
 
-        FilePath = SaveFolder & "\" & FileName & ".bmp"
+        FilePath = IO.Path.Combine(SaveFolder, FileName & ".bmp")
 
         Invoke(New HideConnectionToolTip_Delegate(AddressOf HideConnectionToolTip))
 
@@ -231,7 +231,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Shared Function PathInFolder(ByVal Folder As String, ByVal FilePath As String) As String
-        Dim Base As String = IO.Path.GetFullPath(Folder & "\")
+        Dim Base As String = IO.Path.GetFullPath(Folder).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
         Dim Full As String = IO.Path.GetFullPath(FilePath)
         If Not Full.StartsWith(Base, StringComparison.OrdinalIgnoreCase) Then
             Throw New UnauthorizedAccessException("The path """ & FilePath & """ lies outside the folder """ & Folder & """.")
@@ -316,7 +316,7 @@ Partial Public Class frmMain
 
         FileName = System.Text.Encoding.ASCII.GetString(FileBytes)
 
-        FilePath = SaveFolder & "\" & FileName & ".lts"
+        FilePath = IO.Path.Combine(SaveFolder, FileName & ".lts")
 
         Invoke(New HideConnectionToolTip_Delegate(AddressOf HideConnectionToolTip))
 
@@ -408,7 +408,7 @@ Partial Public Class frmMain
 
         FileName = System.Text.Encoding.ASCII.GetString(FileBytes)
 
-        FilePath = SaveFolder & "\" & FileName & ".sor"
+        FilePath = IO.Path.Combine(SaveFolder, FileName & ".sor")
 
         Invoke(New HideConnectionToolTip_Delegate(AddressOf HideConnectionToolTip))
 
@@ -465,7 +465,7 @@ Partial Public Class frmMain
         Array.Resize(FileBytes, BytesToDownload)
         FileName = System.Text.Encoding.ASCII.GetString(FileBytes)
 
-        FilePath = SaveFolder & "\" & FileName & "\"
+        FilePath = IO.Path.Combine(SaveFolder, FileName) & IO.Path.DirectorySeparatorChar
         System.IO.Directory.CreateDirectory(PathInFolder(SaveFolder, FilePath))
 
         My.Settings.FileDirectory = FilePath
@@ -550,7 +550,7 @@ Partial Public Class frmMain
 
         FileName = System.Text.Encoding.ASCII.GetString(FileBytes)
 
-        FilePath = SaveFolder & "\" & FileName & ".bmp"
+        FilePath = IO.Path.Combine(SaveFolder, FileName & ".bmp")
 
         Invoke(New HideConnectionToolTip_Delegate(AddressOf HideConnectionToolTip))
 
@@ -627,7 +627,7 @@ Partial Public Class frmMain
             FileName = FileName.Trim(Chr(0))
 
             Try
-                fs = System.IO.File.Create(PathInFolder(SaveFolder, SaveFolder & "\" & FileName))
+                fs = System.IO.File.Create(PathInFolder(SaveFolder, IO.Path.Combine(SaveFolder, FileName)))
                 fs.Write(temp, 0, 156)
                 fs.Close()
                 fs.Dispose()
@@ -798,7 +798,7 @@ Partial Public Class frmMain
         'Convert the filename from byte array to a string
         FileName = System.Text.Encoding.ASCII.GetString(TmpFileNameByte)
 
-        Dim FilePath As String = SaveFolder & "\" & FileName & ".osa" 'Create full path to file save location
+        Dim FilePath As String = IO.Path.Combine(SaveFolder, FileName & ".osa") 'Create full path to file save location
 
         Invoke(New HideConnectionToolTip_Delegate(AddressOf HideConnectionToolTip)) 'Hide initial progress message
 

@@ -62,9 +62,6 @@ Public Class InstrumentTests
         If inst IsNot Nothing Then Unplug()
         app.Run(Sub() IxlaTra.My.MySettings.Default.FileDirectory = savedDir)
         Directory.Delete(dir, True)
-        For Each f As String In Directory.GetFiles(Path.GetTempPath()).Where(Function(n) n.StartsWith(dir & "\"))
-            File.Delete(f)
-        Next
     End Sub
 
     Private Function Status() As String
@@ -137,9 +134,8 @@ Public Class InstrumentTests
         Return Sub(f) f.DialogResult = r
     End Function
 
-    ''' <summary>Where the program writes a file it names Folder & "\" & name.</summary>
     Private Function Landed(name As String) As String
-        Return dir & "\" & name
+        Return Path.Combine(dir, name)
     End Function
 
     <Fact>
@@ -156,20 +152,20 @@ Public Class InstrumentTests
     Public Sub ReceivesTheProjectAndFilesThe7000APushes()
         Plug("7000a", "FTE-7000-A (OTDR)")
         Assert.Equal("pushing pjt RING-NORTH", inst.Link.Command("pjt RING-NORTH"))
-        Dim project As String = dir & "\RING-NORTH\"
+        Dim project As String = Path.Combine(dir, "RING-NORTH") & "/"
         ProgramHarness.WaitFor(Function() app.Run(Function() IxlaTra.My.MySettings.Default.FileDirectory) = project)
         Assert.True(Directory.Exists(project))
         inst.Link.Command("sor")
-        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed sor") AndAlso File.Exists(project & "\FIBER1550.sor"))
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed sor") AndAlso File.Exists(project & "FIBER1550.sor"))
         inst.Link.Command("lts")
-        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed lts") AndAlso File.Exists(project & "\LOSS-1.lts"))
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed lts") AndAlso File.Exists(project & "LOSS-1.lts"))
         inst.Link.Command("scp")
-        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(project & "\FACE-1.bmp"))
-        Assert.Equal(inst.Link.LtsFile(1), File.ReadAllBytes(project & "\LOSS-1.lts"))
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(project & "FACE-1.bmp"))
+        Assert.Equal(inst.Link.LtsFile(1), File.ReadAllBytes(project & "LOSS-1.lts"))
         ' The .sor is listed in the OTDR tab and opens in its graph.
         Dim sor As ListViewItem = Nothing
         ProgramHarness.WaitFor(Function()
-                                   sor = app.Run(Function() app.Form.ListView_FileList.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Name = project & "\FIBER1550.sor"))
+                                   sor = app.Run(Function() app.Form.ListView_FileList.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Name = project & "FIBER1550.sor"))
                                    Return sor IsNot Nothing
                                End Function)
         app.Run(Sub()
@@ -183,15 +179,12 @@ Public Class InstrumentTests
                 End Sub)
         Thread.Sleep(500)
         Dim expected As Byte() = inst.Link.Gray(240, 200, 1, 0, 255)
-        Using bmp As New Bitmap(project & "\FACE-1.bmp")
+        Using bmp As New Bitmap(project & "FACE-1.bmp")
             Assert.Equal(New Size(240, 200), bmp.Size)
             Assert.Equal(expected(100 * 240 + 120), bmp.GetPixel(120, 100).G)
             Assert.Equal(expected(10 * 240 + 5), bmp.GetPixel(5, 10).G)
         End Using
         Directory.Delete(project, True)
-        File.Delete(project & "\FACE-1.bmp")
-        File.Delete(project & "\FIBER1550.sor")
-        File.Delete(project & "\LOSS-1.lts")
     End Sub
 
     Private Function OpenDialogs() As String
@@ -339,6 +332,20 @@ Public Class InstrumentTests
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed osa") AndAlso File.Exists(Landed("SPECTRUM-1.osa")))
         Thread.Sleep(500)
         Assert.Equal(inst.Link.OsaFile("SPECTRUM-1").Take(1056), File.ReadAllBytes(Landed("SPECTRUM-1.osa")))
+        ' Listed in the OSA tab, it opens in its graph with the stand-in's channels.
+        app.Run(Sub()
+                    app.Form.Tab_Control.SelectedIndex = 1
+                    app.Form.FileList_Refresh()
+                End Sub)
+        ProgramHarness.WaitFor(Function() app.Run(Function() app.Form.ListView_FileList.Items.ContainsKey(Landed("SPECTRUM-1.osa")) AndAlso Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
+        app.Run(Sub()
+                    app.Form.ListView_FileList.Items(Landed("SPECTRUM-1.osa")).Selected = True
+                    GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(app.Form.ListView_FileList, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
+                End Sub)
+        Dim p() As Double = OsaWriter.DwdmPowers(1)
+        Assert.Equal(p.Length, app.Run(Function() app.Form.OSAFileData.NumChannels))
+        Assert.Equal(p(0), app.Run(Function() app.Form.OSA_Graph.GraphPane.CurveList(0).Points(1).Y), 2)
+        app.Run(Sub() app.Form.Tab_Control.SelectedIndex = 0)
     End Sub
 
     <Fact>
