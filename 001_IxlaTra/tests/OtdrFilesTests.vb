@@ -116,13 +116,14 @@ Public Class OtdrFilesTests
     End Function
 
     Private Sub SelectFiles(ParamArray names() As String)
-        ' An action that refreshed the list lets it fill first.
-        ProgramHarness.WaitFor(Function() app.Run(Function() Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
-        app.Run(Sub()
-                    For Each i As ListViewItem In app.Form.ListView_FileList.Items
-                        i.Selected = names.Contains(i.Text)
-                    Next
-                End Sub)
+        ' An action that refreshed the list lets it fill first (a refill drops the selection: again).
+        ProgramHarness.WaitFor(Function() app.Run(Function()
+                                                      If app.Form.BackgroundWorker_UpdateFileList.IsBusy Then Return False
+                                                      For Each i As ListViewItem In app.Form.ListView_FileList.Items
+                                                          i.Selected = names.Contains(i.Text)
+                                                      Next
+                                                      Return app.Form.ListView_FileList.SelectedItems.Count = names.Length
+                                                  End Function))
     End Sub
 
     ''' <summary>Double-clicks a file in the list (loads it, or unloads it when loaded).</summary>
@@ -662,7 +663,7 @@ Public Class OtdrFilesTests
                     End Function
         ' The file's limits: 0.3 dB loss (splices and connectors), -40 dB reflectance, 12 dB link, 27.5 dB ORL.
         Assert.Equal("False|True|True|46L,464LR", judge(False))
-        Assert.Contains("0.350", t.FailReason)
+        Assert.Matches("Loss of 0\.3[45]\d exceeds threshold of 0\.30", t.FailReason)
         Assert.Equal("True|True|True|46L,464LR", judge(True))
         t.Thresholds.ConnectorLoss.Value = 0.6
         t.Thresholds.Reflectance.Value = -35

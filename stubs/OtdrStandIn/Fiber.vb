@@ -97,7 +97,7 @@ Public Class Otdr
 
     Public Trace(Samples - 1) As Double
     Public Spike(Samples - 1) As Boolean
-    Private ReadOnly rnd As New Random()
+    Public Noise As New Random()        ' seeded for a file set that is the same on every run
 
     Public Sub New(fiber As Fiber)
         Me.Fiber = fiber
@@ -200,7 +200,7 @@ Public Class Otdr
             Dim spikeDb As Double
             Dim y As Double = IdealLevel(i * SpacingKm, spikeDb, SpacingKm / 2)
             Dim p As Double = If(Double.IsNegativeInfinity(y), 0, 10 ^ ((y + spikeDb) / 10))
-            Dim u1 As Double = 1 - rnd.NextDouble(), u2 As Double = rnd.NextDouble()
+            Dim u1 As Double = 1 - Noise.NextDouble(), u2 As Double = Noise.NextDouble()
             p += sigma * Math.Sqrt(-2 * Math.Log(u1)) * Math.Cos(2 * Math.PI * u2)
             Trace(i) = 10 * Math.Log10(Math.Abs(p) + 1.0E-12)
             Spike(i) = spikeDb > 0

@@ -192,7 +192,7 @@ Public Class SorWriter
 
     ''' <summary>A fully averaged acquisition of a fiber at one wavelength, range and pulse.</summary>
     Public Shared Function Acquired(fiber As Fiber, wavelengthNm As Integer, rangeM As Integer, pulseNs As Integer) As Otdr
-        Dim o As New Otdr(fiber) With {.WavelengthNm = wavelengthNm, .RangeM = rangeM, .PulseNs = pulseNs}
+        Dim o As New Otdr(fiber) With {.WavelengthNm = wavelengthNm, .RangeM = rangeM, .PulseNs = pulseNs, .Noise = New Random(wavelengthNm + rangeM + pulseNs)}
         o.AveragesDone = o.TotalAverages
         o.Scanning = False
         o.Acquire()

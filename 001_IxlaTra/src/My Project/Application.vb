@@ -15,6 +15,15 @@ Namespace My
             Me.SplashScreen = Global.IxlaTra.SplashScreen
         End Sub
 
+        ''' <summary>
+        ''' The connection thread calls DoEvents while it waits for bytes. On Windows that pumps only
+        ''' its own empty queue; Mono's X11 driver would handle the windows' events on that thread,
+        ''' racing the window's thread. So only the thread of the first open window handles events here.
+        ''' </summary>
+        Public Shadows Sub DoEvents()
+            If Me.OpenForms.Count = 0 OrElse Not Me.OpenForms(0).InvokeRequired Then MyBase.DoEvents()
+        End Sub
+
     End Class
 
 End Namespace
