@@ -18,10 +18,14 @@ Namespace My
         ''' <summary>
         ''' The connection thread calls DoEvents while it waits for bytes. On Windows that pumps only
         ''' its own empty queue; Mono's X11 driver would handle the windows' events on that thread,
-        ''' racing the window's thread. So only the thread of the first open window handles events here.
+        ''' racing the windows' thread. So only a thread with an open window (or any before there is
+        ''' one) handles events here.
         ''' </summary>
         Public Shadows Sub DoEvents()
-            If Me.OpenForms.Count = 0 OrElse Not Me.OpenForms(0).InvokeRequired Then MyBase.DoEvents()
+            For Each f As Global.System.Windows.Forms.Form In Me.OpenForms
+                If Not f.InvokeRequired Then MyBase.DoEvents() : Return
+            Next
+            If Me.OpenForms.Count = 0 Then MyBase.DoEvents()
         End Sub
 
     End Class
