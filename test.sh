@@ -13,9 +13,9 @@ count() { sed -n "s/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\),
 for t in $TESTS; do
   dll=$(dirname "$t")/bin/Debug/net48/$(basename "$t").dll
   args=(); total=0
-  # A failed test runs again alone, up to twice: the instrument tests race the program's own
-  # connection thread now and then, and Mono's libgdiplus now and then crashes natively while
-  # painting (then the whole project runs again). A test that fails every time fails the run.
+  # A failed test runs again alone, up to twice; Mono's libgdiplus now and then crashes natively
+  # (in fontconfig while fonts are freed): then the whole project runs again. A test that fails
+  # every time fails the run.
   for try in 1 2 3; do
     rc=0
     # Into a file, not a pipe: a socat that a crashed test leaves running would hold a pipe open.
