@@ -138,6 +138,15 @@ Public Class InstrumentTests
         Return Path.Combine(dir, name)
     End Function
 
+    ''' <summary>Waits until the file list shows the file, then double-clicks its row as a user does.</summary>
+    Private Sub OpenFromFileList(file As String)
+        ProgramHarness.WaitFor(Function() app.Run(Function() app.Form.ListView_FileList.Items.ContainsKey(file) AndAlso Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
+        app.Run(Sub()
+                    app.Form.ListView_FileList.Items(file).Selected = True
+                    GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(app.Form.ListView_FileList, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
+                End Sub)
+    End Sub
+
     <Fact>
     Public Sub ConnectsIdentifiesTheModelAndDisconnectsOnTheIconClick()
         Plug("7000a", "FTE-7000-A (OTDR)")
@@ -163,19 +172,11 @@ Public Class InstrumentTests
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(project & "FACE-1.bmp"))
         Assert.Equal(inst.Link.LtsFile(1), File.ReadAllBytes(project & "LOSS-1.lts"))
         ' The .sor is listed in the OTDR tab and opens in its graph.
-        Dim sor As ListViewItem = Nothing
-        ProgramHarness.WaitFor(Function()
-                                   sor = app.Run(Function() app.Form.ListView_FileList.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Name = project & "FIBER1550.sor"))
-                                   Return sor IsNot Nothing
-                               End Function)
-        app.Run(Sub()
-                    sor.Selected = True
-                    GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(app.Form.ListView_FileList, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
-                End Sub)
+        OpenFromFileList(project & "FIBER1550.sor")
         Assert.Equal(1550000, app.Run(Function() app.Form.OTDR.Graph.PrimaryTrace.WavelengthInPicometers))
         app.Run(Sub()
                     app.Form.ClearTraces()
-                    sor.Remove()
+                    app.Form.ListView_FileList.Items.RemoveByKey(project & "FIBER1550.sor")
                 End Sub)
         Thread.Sleep(500)
         Dim expected As Byte() = inst.Link.Gray(240, 200, 1, 0, 255)
@@ -337,11 +338,7 @@ Public Class InstrumentTests
                     app.Form.Tab_Control.SelectedIndex = 1
                     app.Form.FileList_Refresh()
                 End Sub)
-        ProgramHarness.WaitFor(Function() app.Run(Function() app.Form.ListView_FileList.Items.ContainsKey(Landed("SPECTRUM-1.osa")) AndAlso Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
-        app.Run(Sub()
-                    app.Form.ListView_FileList.Items(Landed("SPECTRUM-1.osa")).Selected = True
-                    GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(app.Form.ListView_FileList, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
-                End Sub)
+        OpenFromFileList(Landed("SPECTRUM-1.osa"))
         Dim p() As Double = OsaWriter.DwdmPowers(1)
         Assert.Equal(p.Length, app.Run(Function() app.Form.OSAFileData.NumChannels))
         Assert.Equal(p(0), app.Run(Function() app.Form.OSA_Graph.GraphPane.CurveList(0).Points(1).Y), 2)
