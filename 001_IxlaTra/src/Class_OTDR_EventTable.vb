@@ -20,8 +20,9 @@ Public Class Class_OTDR_EventTable
         Dim errorMsg As String = ""
 
         For Each e As OTDR_Event_Class In ParentOTDR.Graph.PrimaryTrace.Events.Collection
-            ' Span loss is not recomputed; only events are classified as splitters.
-            If e.Flags.Span Then
+            ' Span loss is not recomputed; only events are classified as splitters. The end of fiber
+            ' keeps its loss too: its after-zone lies in the noise.
+            If e.Flags.Span Or e.Flags.EOF Then
                 Continue For
             End If
             e.Loss = frmMain.CalculateSpliceLoss(e.Index, errorMsg)

@@ -44,7 +44,7 @@ Partial Public Class frmMain
 
         'Sets up default user settings
         If My.Settings.FirstRun Then
-            My.Settings.FileDirectory = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Downloads\"
+            My.Settings.FileDirectory = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Downloads")
             If Not Directory.Exists(My.Settings.FileDirectory) Then Directory.CreateDirectory(My.Settings.FileDirectory)
             ' This is cleared only in memory. SaveMySettingsOnExit above writes it when the
             ' application exits, so if the application crashes before exiting, this block runs
@@ -56,7 +56,7 @@ Partial Public Class frmMain
         ' or be on a drive that is gone. It then falls back to the default under My Documents.
         ' CreateDirectory also creates any missing parent folders.
         If Not Directory.Exists(My.Settings.FileDirectory) Then
-            My.Settings.FileDirectory = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Downloads\"
+            My.Settings.FileDirectory = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Downloads")
             If Not Directory.Exists(My.Settings.FileDirectory) Then Directory.CreateDirectory(My.Settings.FileDirectory)
         End If
 

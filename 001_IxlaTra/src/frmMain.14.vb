@@ -254,9 +254,9 @@ Public Sub Tab_Control_Click(ByVal sender As System.Object, ByVal e As System.Wi
 		TSB_LossMode.DropDownItems.Add(TSB_LossMode_Splice)
 		TSB_LossMode.DropDownItems.Add(TSB_LossMode_LSA)
 
-		' LossMode must be exactly "Hide", "Splice" or "LSA". Any other value leaves no mode
+		' LossMode must be exactly "DbPerKm", "Splice" or "LSA". Any other value leaves no mode
 		' checked.
-		If My.Settings.LossMode = "Hide" Then
+		If My.Settings.LossMode = "DbPerKm" Then
 			TSB_LossMode_Hide.CheckState = CheckState.Checked
 		ElseIf My.Settings.LossMode = "Splice" Then
 			TSB_LossMode_Splice.CheckState = CheckState.Checked

@@ -357,7 +357,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Built once, when the form is created, from the current user's Documents folder.
     ''' </summary>
-    Public BrandedDownloadFolder As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments.ToString & "\Northwind\Fibermaster\Download"
+    Public BrandedDownloadFolder As String = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments.ToString, "Northwind", "Fibermaster", "Download")
 #End Region
 
     ''' <summary>

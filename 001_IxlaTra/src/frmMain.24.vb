@@ -77,9 +77,9 @@ Partial Public Class frmMain
         End If
 
         ' print logo
-        If IO.File.Exists(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\logo") Then
+        If IO.File.Exists(IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo")) Then
             Try
-                Dim myImage As New Bitmap(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\logo")
+                Dim myImage As New Bitmap(IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo"))
                 Dim width As Object = myImage.Width
                 Dim height As Object = myImage.Height
                 ' Scales the logo to 30 units high and keeps its aspect ratio. For example, a 200

@@ -161,6 +161,9 @@ Partial Public Class frmMain
 		Dim FileCache As New Collection
 		Dim workingDirectory As String = My.Settings.FileDirectory
 		Dim extension As String = ""
+		' The default instance (frmMain.STANDARD_* ...) is kept per thread: on this worker it is this
+		' window, so the traces are judged with its standards and no second window is built.
+		My.Forms.m_frmMain = Me
 		' The list is filled on the UI thread: Mono's controls and drawing are not safe to touch from
 		' the worker thread.
 		Dim addCached As Action = Sub()

@@ -312,8 +312,9 @@ Partial Public Class frmMain
         OTDR.MeasurementTab.UpdateFromTrace(OTDR.Graph.PrimaryTrace)
     End Sub
 
-    Public Sub OTDR_ToolBarClick_DBOffset(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TSB_DBOffset_Box.KeyDown
-
+    Public Sub OTDR_ToolBarClick_DBOffset(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TSB_DBOffset_Box.KeyDown, TSB_DBOffset_Box.KeyUp
+        ' Mono's drop-down takes Enter (it closes) before the box's KeyDown, so Enter applies on its
+        ' KeyUp too; where KeyDown came first, the KeyUp finds the offset already set and exits.
 
         ' While the graph has no curves, every key is suppressed, so the box cannot be edited.
         If OTDR.Graph.GraphControl.GraphPane.CurveList.Count = 0 Then
@@ -403,8 +404,9 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Trace X values are held in the display unit, so each loaded trace is rescaled from prestate
-    ''' to newUnit, and its DistanceUnit follows so that making it primary keeps the new unit.
-    ''' Event distances stay in km; the menus, graph, map and tabs are then redrawn in newUnit.
+    ''' to newUnit. Its DistanceUnit stays the file's own, which a save writes back with the file's
+    ''' distances. Event distances stay in km; the menus, graph, map and tabs are then redrawn in
+    ''' newUnit, and the summary shows the trace's own pass/fail again.
     ''' </summary>
     Public Sub ChangeDistanceUnit(ByVal prestate As UoM.Unit, ByVal newUnit As UoM.Unit)
         Dim Factor As Double = UoM.GetScaleFactor(prestate, newUnit)
@@ -416,14 +418,14 @@ Partial Public Class frmMain
             For Each Point As PointPair In Trace.ZedGraph.PointList
                 Point.X *= Factor
             Next
-            ' "km", "kf" or "mi", as Telcordia files name the unit.
-            Trace.DistanceUnit = UoM.Get_Printable_Suffix(newUnit).ToLower
         Next
         If OTDR.Graph.PrimaryTrace Is Nothing Then Exit Sub
         ' The graph rebuilds its event markers itself only while one trace is loaded.
         OTDR.Graph.AddEventMarkers(OTDR.Graph.PrimaryTrace)
         OTDR.MeasurementTab.UpdateFromTrace(OTDR.Graph.PrimaryTrace)
         OTDR.Refresh()
+        OTDR.Graph.PrimaryTrace.DeterminePassFail()
+        OTDR.SummaryTab.Refresh()
     End Sub
 
     Public Sub OTDR_ToolBarClick_Zoom1x(ByVal sender As Object, ByVal e As EventArgs) Handles TSB_Zoom_1x.Click
@@ -469,7 +471,7 @@ Partial Public Class frmMain
     ''' Success is reported even when no logo file existed.
     ''' </summary>
     Public Sub Menu_Features_ClearReportLogo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Features_ClearReportLogo.Click
-        Dim destPath As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\" & "logo"
+        Dim destPath As String = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo")
         If System.IO.File.Exists(destPath) = True Then
             System.IO.File.Delete(destPath)
         End If
@@ -504,12 +506,12 @@ Partial Public Class frmMain
             End Try
 
             ' The Logo folder is created on first use so that the copy below has a target.
-            If System.IO.Directory.Exists(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\") Then
+            If System.IO.Directory.Exists(IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo")) Then
 
             Else
-                System.IO.Directory.CreateDirectory(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\")
+                System.IO.Directory.CreateDirectory(IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo"))
             End If
-            Dim destPath As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\" & "logo"
+            Dim destPath As String = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo")
             ' File.Copy without overwrite throws if the target exists, so any old logo is deleted
             ' first. The copy is always stored as "logo" with no extension.
             If System.IO.File.Exists(destPath) = True Then

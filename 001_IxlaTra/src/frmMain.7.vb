@@ -271,9 +271,9 @@ Partial Public Class frmMain
 		Dim desiredHeight As Integer
 		' An optional user logo is read from Documents\PriteNor v2\Logo\logo. If it is absent, the
 		' built-in footer image is used instead.
-		If System.IO.File.Exists(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\logo") Then
+		If System.IO.File.Exists(IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo")) Then
 			Try
-				bitmap = New Bitmap(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\logo")
+				bitmap = New Bitmap(IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo"))
 				width = bitmap.Width
 				height = bitmap.Height
 				' The logo keeps its aspect ratio at a fixed height of 30. For example, a 200x50

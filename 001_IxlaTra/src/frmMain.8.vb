@@ -253,7 +253,7 @@ Partial Public Class frmMain
         Dim cellSeparator4 As Double = (e.MarginBounds.Right - e.MarginBounds.Left) / 4 'For the bottom row of the table with 4 cells
 
         'I need to add the footer to the top
-        Dim strFileName As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\logo"
+        Dim strFileName As String = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo")
 
         If System.IO.File.Exists(strFileName) = True Then
             Try

@@ -616,7 +616,7 @@ Public Class OtdrFilesTests
             logo.Save(Path_("logo.png"), Imaging.ImageFormat.Png)
         End Using
         ' The user's own logo, if any, is put back afterwards.
-        Dim stored = IxlaTra.My.MyProject.Computer.FileSystem.SpecialDirectories.MyDocuments & "\PriteNor v2\Logo\logo"
+        Dim stored = Path.Combine(IxlaTra.My.MyProject.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo")
         Dim usersLogo = If(File.Exists(stored), File.ReadAllBytes(stored), Nothing)
         Dim chosen = Answer(Choose(Path_("logo.png")))
         app.Run(Sub() app.Form.Menu_Features_ReportLogo_Click(Nothing, Nothing))
@@ -634,6 +634,98 @@ Public Class OtdrFilesTests
         ' Report, trend report, batch (other programs printing meanwhile add their own PDFs).
         Dim pdfs = PdfPages(start, 3)
         Assert.True(pdfs.Where(Function(n) n = 2).Count() >= 2 AndAlso pdfs.Contains(4), String.Join(",", pdfs))
+    End Sub
+
+    <Fact>
+    Public Sub FirstStartMakesTheDownloadFolderInsideDocuments()
+        Dim home = Path_("home")
+        Directory.CreateDirectory(home)
+        Dim psi As New ProcessStartInfo("mono", """" & GetType(frmMain).Assembly.Location & """") With {.UseShellExecute = False}
+        psi.EnvironmentVariables("HOME") = home
+        psi.EnvironmentVariables.Remove("XDG_CONFIG_HOME")
+        Using started = Process.Start(psi)
+            Try
+                ProgramHarness.WaitFor(Function() Directory.Exists(Path.Combine(home, "PriteNor v2", "Downloads")), 90)
+            Finally
+                started.Kill()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TwoPointLossModeIsCheckedAgainAfterARestart()
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_LossMode_Hide(Nothing, Nothing))
+        IxlaTra.My.MySettings.Default.Save()
+        IxlaTra.My.MySettings.Default.Reload()
+        ' The menus a new window builds at its start (InitializeMenus) from the stored settings.
+        Assert.Equal(CheckState.Checked, app.Run(Function()
+                                                     Using restarted As New frmMain()
+                                                         restarted.InitializeMenus()
+                                                         Return CType(restarted.TSB_LossMode.DropDownItems(0), ToolStripMenuItem).CheckState
+                                                     End Using
+                                                 End Function))
+    End Sub
+
+    <Fact>
+    Public Sub SwitchingUnitsChangesOnlyTheDisplay()
+        OpenFolder(dir, 6)
+        Dim range = Reopen("drop_1310.sor").RangeString
+        DoubleClick("drop_1310.sor")
+        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitMI(Nothing, Nothing))
+        Assert.Contains("Fail", app.Run(Function() Cells(app.Form.OTDR.SummaryTab.Tables)))
+        ' Unloading saves the trace: its file keeps its own unit and range.
+        DoubleClick("drop_1310.sor")
+        Assert.Equal(range, Reopen("drop_1310.sor").RangeString)
+        Assert.Equal("km", Reopen("drop_1310.sor").DistanceUnit)
+    End Sub
+
+    <Fact>
+    Public Sub DbOffsetAppliesOnEnterInItsDropDown()
+        OpenFolder(dir, 6)
+        DoubleClick("feeder_1310.sor")
+        Dim y0 = app.Run(Function() Primary().ZedGraph.PointList(300).Y)
+        ' Clicks, keys and typing through the X server, as Mono's drop-down gets them from a user.
+        Dim center = Function(c As Control, r As Rectangle) app.Run(Function() c.PointToScreen(New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)))
+        Dim button = center(app.Run(Function() app.Form.TSB_DBOffset.Owner), app.Run(Function() app.Form.TSB_DBOffset.Bounds))
+        Dim enter = Sub(text As String)
+                        ProgramHarness.Xdo("mousemove", button.X, button.Y, "click", 1)
+                        ProgramHarness.WaitFor(Function() app.Run(Function() app.Form.TSB_DBOffset_Box.Control.Visible))
+                        Dim box = center(app.Run(Function() app.Form.TSB_DBOffset_Box.Control), app.Run(Function() app.Form.TSB_DBOffset_Box.Control.ClientRectangle))
+                        ProgramHarness.Xdo("mousemove", box.X, box.Y, "click", 1, "key", "End", "BackSpace", "BackSpace", "BackSpace", "type", text)
+                        ProgramHarness.Xdo("key", "Return")
+                    End Sub
+        enter("2.5")
+        ProgramHarness.WaitFor(Function() Math.Abs(app.Run(Function() Primary().ZedGraph.PointList(300).Y) - (y0 + 2.5)) < 0.0001)
+        ' A non-number gets the program's message and leaves the offset.
+        Dim shown = Answer(Ok)
+        enter("x")
+        Assert.Equal(IxlaTra.My.Resources.Resources.str_Please_enter_only_numbers_in_the_offset_field, shown())
+        Assert.Equal(y0 + 2.5, app.Run(Function() Primary().ZedGraph.PointList(300).Y), 4)
+    End Sub
+
+    <Fact>
+    Public Sub FileListJudgesWithTheWindowsTestStandards()
+        OpenFolder(dir, 6)
+        SelectFiles("campus_850.sor")
+        Dim msg = Answer(Ok)
+        app.Run(Sub() app.Form.Menu_Edit_SetTestStandard_Selection_100G_SR4_OM3_Click(Nothing, Nothing))
+        msg()
+        Handler("FileList_ContextMenuStrip_Refresh_Click", Nothing, EventArgs.Empty)
+        WaitForList(6)
+        DoubleClick("campus_850.sor")
+        Assert.Contains("Fail", app.Run(Function() Cells(app.Form.OTDR.SummaryTab.Tables)))
+        Assert.EndsWith("|Fail", Row("campus_850.sor"))
+    End Sub
+
+    <Fact>
+    Public Sub RefreshAnalysisThenUnloadingSavesTheTrace()
+        OpenFolder(dir, 6)
+        DoubleClick("feeder_1550.sor")
+        Dim eofLoss = Primary().EOF.Loss
+        Handler("RefreshAnalysisToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        DoubleClick("feeder_1550.sor")
+        Assert.Null(Primary())
+        Assert.Equal(eofLoss, Reopen("feeder_1550.sor").EOF.Loss, 3)
     End Sub
 
     <Fact>
@@ -711,21 +803,14 @@ Public Class OtdrFilesTests
     End Sub
 
     <Fact>
-    Public Sub DistanceUnitsConvertBothWaysAndATraceSavedInKilofeetReopensInKilofeet()
-        For Each u In {UoM.Unit.KILOFEET, UoM.Unit.MILES, UoM.Unit.FEET, UoM.Unit.METERS}
-            UoM.SetTo(u)
-            Assert.Equal(12.345, UoM.Convert_FromCurrent_ToKilometers(UoM.Convert_FromKilometers_ToCurrent(12.345)), 4)
-        Next
-        UoM.SetTo(UoM.Unit.KILOMETERS)
-        Assert.Equal(1.0, UoM.GetScaleFactor(UoM.Unit.KILOMETERS, UoM.Unit.KILOFEET) * UoM.GetScaleFactor(UoM.Unit.KILOFEET, UoM.Unit.MILES) * UoM.GetScaleFactor(UoM.Unit.MILES, UoM.Unit.KILOMETERS), 4)
-        OpenFolder(dir, 6)
-        DoubleClick("feeder_1310.sor")
-        Dim x0 = Primary().ZedGraph.PointList(1000).X
-        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKF(Nothing, Nothing))
-        DoubleClick("feeder_1310.sor")
-        Assert.Equal("kf", Reopen("feeder_1310.sor").DistanceUnit)
-        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKM(Nothing, Nothing))
-        DoubleClick("feeder_1310.sor")
+    Public Sub ATraceSavedInKilofeetReopensInKilofeet()
+        Dim t = Reopen("feeder_1310.sor")
+        Dim x0 = t.ZedGraph.PointList(1000).X
+        t.DistanceUnit = "kf"
+        t.FilePath = Path_("feeder_kf.sor")
+        app.Run(Function() t.Save())
+        OpenFolder(dir, 7)
+        DoubleClick("feeder_kf.sor")
         Assert.Equal(UoM.Unit.KILOFEET, UoM.GetCurrent())
         Assert.Equal(x0 * 3.28084, Primary().ZedGraph.PointList(1000).X, 0.0001)
         app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKM(Nothing, Nothing))

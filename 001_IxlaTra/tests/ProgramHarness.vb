@@ -50,6 +50,14 @@ Public Class ProgramHarness
         End While
     End Sub
 
+    ''' <summary>Pointer moves, clicks and keys through the X server, as a user's reach the program (xdotool).</summary>
+    Public Shared Sub Xdo(ParamArray args() As Object)
+        Using p = Process.Start(New ProcessStartInfo("xdotool", String.Join(" ", args)) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        Thread.Sleep(300)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Run(Sub() Form.Close())
         ui.Join(20000)
