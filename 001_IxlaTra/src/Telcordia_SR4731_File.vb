@@ -302,8 +302,8 @@ Public Class Telcordia_SR4731_File
         KeyEventsBlock.Pack()
         LinkParamsBlock.Pack()
 
-        ' DataPointsBlock.Pack and LinkParamsBlock.Pack are empty, so the point samples and link
-        ' parameters are written back exactly as they were loaded.
+        ' LinkParamsBlock.Pack is empty, so the link parameters are written back exactly as they
+        ' were loaded. DataPointsBlock.Pack writes the samples Parse read (or a new file's).
         DataPointsBlock.Pack()
 
         CustomBlock.Pack()
@@ -1902,19 +1902,19 @@ Public Class Telcordia_SR4731_File
 
         Public RevisionNumber As UInt16
         Public BlockID As String
-        Public LanguageCode As String
-        Public CableID As String
-        Public FiberID As String
+        Public LanguageCode As String = ""
+        Public CableID As String = ""
+        Public FiberID As String = ""
         Public FiberType As Int16
         Public NominalWavelength As Int16
-        Public OriginatingLocation As String
-        Public TerminatingLocation As String
-        Public CableCode As String
-        Public CurrentDataFlag As String
+        Public OriginatingLocation As String = ""
+        Public TerminatingLocation As String = ""
+        Public CableCode As String = ""
+        Public CurrentDataFlag As String = ""
         Public UserOffset As Int32
         Public UserOffsetDistance As Int32
-        Public Operator_ As String
-        Public Comment As String
+        Public Operator_ As String = ""
+        Public Comment As String = ""
 
         Public Sub New()
         End Sub
@@ -2001,8 +2001,8 @@ Public Class Telcordia_SR4731_File
         Public RevisionNumber As UInt16
         Public BlockID As String
         Public SupName As String
-        Public ModelNumber As String
-        Public SerialNumber As String
+        Public ModelNumber As String = ""
+        Public SerialNumber As String = ""
 
         Public TTIFile As Boolean
 
@@ -2541,6 +2541,26 @@ Public Class Telcordia_SR4731_File
         End Function
 
         Public Sub Pack()
+            Dim Index As Integer = 0
+            ' 14 is "DataPts" plus NUL (8), the point count (4) and the scale factor count (2);
+            ' each scale factor adds its point count (4), the factor (2) and 2 bytes per point.
+            Dim Length As Integer = 14
+
+            For i As Integer = 0 To NumScaleFactors - 1
+                Length += 6 + NumDataPointsUsingScaleFactor(i) * 2
+            Next
+            ReDim Preserve Data(Length - 1)
+
+            Pack_WriteString("DataPts", Data, Index)
+            Pack_WriteInt32(NumDataPoints, Data, Index)
+            Pack_WriteInt16(NumScaleFactors, Data, Index)
+            For i As Integer = 0 To NumScaleFactors - 1
+                Pack_WriteInt32(NumDataPointsUsingScaleFactor(i), Data, Index)
+                Pack_WriteInt16(ScaleFactors(i), Data, Index)
+                For j As Integer = 0 To NumDataPointsUsingScaleFactor(i) - 1
+                    Pack_WriteUInt16(DataPointsForScaleFactor(i)(j), Data, Index)
+                Next
+            Next
         End Sub
     End Class
 
