@@ -70,6 +70,7 @@ Public Class TraceFile
     Public DateTime As String
     Public TimeStamp As Date
     Public Resolution As String
+    Public TraceData As PointPairList ' the points from ZeroOffset on, as LoadTraceFile reads them
 
     Public Node As TreeNode
     Public ScopeImageStream As MemoryStream

@@ -139,7 +139,7 @@ Partial Public Class frmMain
     Public Sub ConvertTRCToSOR(ByVal TRCPath As String)
         Dim NewFilePath As String
 
-        NewFilePath = System.IO.Path.GetDirectoryName(TRCPath) & "\" & System.IO.Path.GetFileNameWithoutExtension(TRCPath) & ".sor"
+        NewFilePath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(TRCPath), System.IO.Path.GetFileNameWithoutExtension(TRCPath) & ".sor")
 
         Dim tf As New TraceFile
 
@@ -151,6 +151,55 @@ Partial Public Class frmMain
         sr.Close()
 
         Me.LoadTraceFile(tf)
+
+        ' A new file: Save clears the bytes of the file and of its map first, so both start empty.
+        Dim sor As New Telcordia_SR4731_File(NewFilePath) With {.Data = {}}
+        sor.MapBlock.Data = {}
+        ' The supplier "TTI" has the reader space the points as LoadTraceFile does (KmPerPoint *
+        ' 1.499 / IOR) and take a sample as thousandths of a dB below its top level.
+        sor.SupplierParamsBlock.SupName = "TTI"
+        sor.GeneralParamsBlock.NominalWavelength = tf.Wavelength
+        Dim KmPerPoint As Single = MyGetKmPerPoint(tf.PulseWidth, tf.Range)
+        With sor.FixedParamsBlock
+            .UTC = (tf.TimeStamp - New Date(1970, 1, 1)).TotalSeconds
+            .DistanceUnit = "km"
+            .ActualWavelength = tf.Wavelength
+            .TotalPulseWidths = 1
+            ' The pulse widths in ns whose backscatter levels are the ones MyGetBSL gives.
+            Select Case tf.PulseWidth
+                Case "Short" : .PulseWidths = {20}
+                Case "Medium" : .PulseWidths = {100}
+                Case "Long" : .PulseWidths = {1000}
+                Case "Extended" : .PulseWidths = {10000}
+            End Select
+            .DataSpacings = {CInt(KmPerPoint * 1000 * 333564)}
+            .NumDataPoints = {tf.TraceData.Count}
+            .GroupIndex = tf.IOR * 100000
+            .NumAverages = tf.AverageMode
+            ' The range is the length the points span, in 100 ps of light in the fiber (IOR /
+            ' 0.0299792458 per metre), and in tenths of a km.
+            .AcquisitionRange = tf.TraceData.Count * KmPerPoint * 1000 * 1.499 / 0.0299792458
+            .AcquisitionRangeDistance = tf.TraceData.Count * KmPerPoint * 1.499 / tf.IOR * 10
+            .TraceType = "ST"
+        End With
+        With sor.DataPointsBlock
+            .NumDataPoints = tf.TraceData.Count
+            .NumScaleFactors = 1
+            .NumDataPointsUsingScaleFactor = {.NumDataPoints}
+            .ScaleFactors = {1000}
+            ' A .TRC level counts up from 0 and a .sor sample down from the top, both in
+            ' thousandths of a dB: 65535 minus the level keeps every level a UInt16 can hold.
+            .DataPointsForScaleFactor = {tf.TraceData.Select(Function(p) CUShort(65535 - p.Y * 1000)).ToArray()}
+        End With
+        sor.Custom2Block.CompleteAverages = tf.CurrentAverage
+        With sor.CustomBlock
+            .Month = tf.TimeStamp.Month
+            .Day = tf.TimeStamp.Day
+            .Year = tf.TimeStamp.Year
+            .Hour = tf.TimeStamp.Hour
+            .Minute = tf.TimeStamp.Minute
+        End With
+        sor.Save()
     End Sub
 
     ''' <summary>

@@ -392,6 +392,7 @@ Partial Public Class frmMain
                 ctr1 += 1
             End If
         Next
+        LoadTrace.TraceData = MyList
     End Sub
 
     Public Class ListViewItemComparer
