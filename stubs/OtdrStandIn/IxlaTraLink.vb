@@ -344,15 +344,26 @@ Public Class IxlaTraLink
     ' ---------------- what the instrument stores ----------------
 
     ''' <summary>
+    ''' The spacing of a 7500 record's samples, with its long pulse (1000 ns) and long range: 16 m at
+    ''' an IOR of 1.499, at the IOR the record carries.
+    ''' </summary>
+    Public ReadOnly Property TraceSpacingKm As Double
+        Get
+            Return 0.016 * 1.499 / (CInt(otdr.IOR * 1000) / 1000.0)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' One FTE-7500 trace record (8448 bytes): 4064 levels in 1/1000 dB above the noise floor, the
-    ''' name, wavelength, IOR, pulse and range codes, averages, zero offset and the time stamp.
+    ''' name, wavelength, IOR, pulse and range codes (long and long), averages, zero offset and the
+    ''' time stamp.
     ''' </summary>
     Public Function TraceRecord(wavelengthNm As Integer, k As Integer) As Byte()
         Dim r(8447) As Byte
-        Dim saved As Integer = otdr.WavelengthNm
-        otdr.WavelengthNm = wavelengthNm
+        Dim saved() As Integer = {otdr.WavelengthNm, otdr.PulseNs}
+        otdr.WavelengthNm = wavelengthNm : otdr.PulseNs = 1000
         Dim floor As Double = otdr.NoiseFloorDb - 20
-        Dim spacingKm As Double = 32.0 / 4064, rnd As New Random(wavelengthNm + k)
+        Dim spacingKm As Double = TraceSpacingKm, rnd As New Random(wavelengthNm + k)
         For i As Integer = 0 To 4063
             Dim spike As Double
             Dim y As Double = otdr.IdealLevel((i - 20) * spacingKm, spike, spacingKm / 2) + spike
@@ -360,14 +371,14 @@ Public Class IxlaTraLink
             Dim v As Integer = CInt(Math.Max(0, Math.Min(65535, (y - floor) * 1000)))
             r(2 * i) = CByte(v >> 8) : r(2 * i + 1) = CByte(v And &HFF)
         Next
-        otdr.WavelengthNm = saved
+        otdr.WavelengthNm = saved(0) : otdr.PulseNs = saved(1)
         Array.Copy(Ascii("FIBER0" & (k + 1) & "." & wavelengthNm \ 10), 0, r, 8128, 11)
         Dim t As Date = Date.Now
         Dim fields() As Integer = {wavelengthNm, CInt(otdr.IOR * 1000)}
         For i As Integer = 0 To 1
             r(8144 + 2 * i) = CByte(fields(i) >> 8) : r(8145 + 2 * i) = CByte(fields(i) And &HFF)
         Next
-        r(8148) = 1 : r(8149) = 1
+        r(8148) = 2 : r(8149) = 1
         r(8150) = 2048 >> 8 : r(8152) = 2048 >> 8
         r(8155) = 20
         r(8156) = CByte(t.Hour) : r(8157) = CByte(t.Minute) : r(8158) = CByte(t.Month) : r(8159) = CByte(t.Day) : r(8160) = CByte(t.Year Mod 100)
