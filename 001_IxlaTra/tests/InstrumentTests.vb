@@ -193,10 +193,10 @@ Public Class InstrumentTests
     End Function
 
     <Fact>
-    Public Sub ReceivesThe7500TraceRecords()
+    Public Sub ReceivesThe7500TraceRecordsAndConvertsThemToSorFiles()
         Plug("7500", "FTE-7500 (OTDR)")
         inst.Link.Command("start")
-        ProgramHarness.WaitFor(Function() File.Exists(Landed("FIBER02.155.TRC")) OrElse OpenDialogs() <> "", 60)
+        ProgramHarness.WaitFor(Function() File.Exists(Landed("FIBER02.155.sor")) OrElse OpenDialogs() <> "", 60)
         Thread.Sleep(2000)
         Assert.Equal("", OpenDialogs())
         Dim trc As String = File.ReadAllText(Landed("FIBER01.131.TRC"))
@@ -204,6 +204,17 @@ Public Class InstrumentTests
         Dim record As Byte() = inst.Link.TraceRecord(1310, 0)
         Dim samples As String() = trc.Substring(trc.IndexOf("[TraceData]")).Split({vbCrLf}, StringSplitOptions.None)
         Assert.Equal((record(200) * 256 + record(201)).ToString(), samples(101))
+        ' Listed after a refresh of the file list, the .sor beside it opens in the OTDR tab: 1310 nm,
+        ' the long pulse (1000 ns), the points from the zero offset (20) on, and the connector's
+        ' reflection at 12.4 km.
+        app.Run(Sub() app.Form.FileList_ContextMenuStrip_Refresh.PerformClick())
+        OpenFromFileList(Landed("FIBER01.131.sor"))
+        Dim t As OTDR_Trace_Class = app.Run(Function() app.Form.OTDR.Graph.PrimaryTrace)
+        Assert.Equal(1310000, t.WavelengthInPicometers)
+        Assert.Equal(1000, t.PulseWidthInNanoseconds)
+        Assert.Equal((4064 - 20) * inst.Link.TraceSpacingKm, t.RangeInMeters / 1000.0, 1)
+        Assert.Equal(12.4, t.ZedGraph.PointList.Where(Function(p) p.X > 12 AndAlso p.X < 13).OrderByDescending(Function(p) p.Y).First().X, 1)
+        app.Run(Sub() app.Form.ClearTraces())
     End Sub
 
     <Fact>
