@@ -12,28 +12,27 @@ passed=0; failed=0; skipped=0; status=0
 count() { sed -n "s/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p" "$out"; }
 for t in $TESTS; do
   dll=$(dirname "$t")/bin/Debug/net48/$(basename "$t").dll
-  args=(); total=0
-  # A failed test runs again alone, up to twice; Mono's libgdiplus now and then crashes natively
-  # (in fontconfig while fonts are freed): then the whole project runs again. A test that fails
-  # every time fails the run.
+  # Mono's libgdiplus now and then crashes natively (in fontconfig while fonts are freed): then the
+  # whole project runs again, up to twice. A test that fails fails the run.
   for try in 1 2 3; do
     rc=0
     # Into a file, not a pipe: a socat that a crashed test leaves running would hold a pipe open.
-    LD_PRELOAD=$PWD/stubs/ptyshim.so xvfb-run -a timeout -k 10 600 mono "$runner" "$dll" -noshadow "${args[@]}" "$@" > "$out" 2>&1 || rc=$?
+    # The run gets a session of its own, so that what it leaves running (socat) ends with it.
+    LD_PRELOAD=$PWD/stubs/ptyshim.so setsid xvfb-run -a timeout -k 10 600 mono "$runner" "$dll" -noshadow "$@" > "$out" 2>&1 &
+    sid=$!
+    wait $sid || rc=$?
+    pkill -s $sid || true
     grep -v "^	\|^  at \|^Pkilling" "$out" | head -400
     tt=0; e=0; f=0; s=0
     read -r tt e f s < <(count) || true
-    [ ${#args[@]} = 0 ] && total=$tt
     [ $rc = 0 ] && break
+    grep -q "Native Crash Reporting" "$out" || break
     [ $try = 3 ] && break
-    names=$(sed -n 's/^ *\([A-Za-z0-9_.]*\) \[FAIL\]$/\1/p' "$out")
-    if grep -q "Native Crash Reporting" "$out" || [ -z "$names" ]; then args=(); else args=(); for n in $names; do args+=(-method "$n"); done; fi
-    pkill -x socat || true
-    echo "running again: ${names:-all of $t}"
+    echo "running again after Mono's native crash: all of $t"
   done
   [ $rc = 0 ] || status=1
   [ $rc = 0 ] || [ $((e + f)) -gt 0 ] || f=$((f + 1))
-  failed=$((failed + e + f)); skipped=$((skipped + s)); passed=$((passed + total - e - f - s))
+  failed=$((failed + e + f)); skipped=$((skipped + s)); passed=$((passed + tt - e - f - s))
 done
 echo "$passed passed, $failed failed, $skipped skipped"
 rm -f "$out"

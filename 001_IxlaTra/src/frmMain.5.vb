@@ -521,8 +521,8 @@ Partial Public Class frmMain
                 End If
 
             ElseIf ext = ".osa" Then
-                ' Each OSA double-click builds a new data object. The stats table is filled only
-                ' when the load succeeds.
+                ' Each OSA double-click builds a new data object. The record is shown (graph, tables,
+                ' labels) only when the load succeeds.
                 For Each item As ListViewItem In ListView_FileList.Items
                     item.ForeColor = Color.Black
                 Next

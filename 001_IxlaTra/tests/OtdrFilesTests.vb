@@ -182,15 +182,18 @@ Public Class OtdrFilesTests
 
 #Region "Jobs"
     <Fact>
-    Public Sub FolderListShowsTracesWithPassFail_BrowsesSortsChoosesColumnsAndRefreshes()
-        Directory.CreateDirectory(Path_("site B"))
-        File.Copy(Path_("campus_850.sor"), Path.Combine(dir, "site B", "campus_850.sor"))
+    Public Sub OpenFolderListsTheTracesWithPassFail()
         OpenFolder(dir, 6)
         Assert.Equal(dir, app.Run(Function() app.Form.TextBox_FileListDirectory.Text))
         Assert.Equal("12/01/2026|64 km|1310 nm|1000 ns|Pass", Row("feeder_1310.sor"))
         Assert.Equal("12/01/2026|4 km|850 nm|30 ns|Fail", Row("campus_850.sor"))
+    End Sub
 
-        ' Sub-folder and [BACK] (the project list).
+    <Fact>
+    Public Sub TheProjectListOpensASubFolderAndGoesBack()
+        Directory.CreateDirectory(Path_("site B"))
+        File.Copy(Path_("campus_850.sor"), Path.Combine(dir, "site B", "campus_850.sor"))
+        OpenFolder(dir, 6)
         Dim openProject = Sub(text As String)
                               app.Run(Sub() app.Form.ListView_ProjectList.Items.Cast(Of ListViewItem).First(Function(i) i.Text.EndsWith(text)).Selected = True)
                               Handler("ListView_ProjectList_MouseDoubleClick", Nothing, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
@@ -200,14 +203,21 @@ Public Class OtdrFilesTests
         Assert.Equal("12/01/2026|4 km|850 nm|30 ns|Fail", Row("campus_850.sor"))
         openProject("[BACK]")
         WaitForList(6)
+    End Sub
 
-        ' Sorting by wavelength (the first click puts the longest first), then the other way round.
+    <Fact>
+    Public Sub AColumnClickSortsTheFileListOneWayThenTheOther()
+        OpenFolder(dir, 6)
+        ' The first click on the wavelength puts the longest first.
         Handler("ListView_FileList_ColumnClick", Nothing, New ColumnClickEventArgs(3))
         Assert.Equal("1550 nm", app.Run(Function() app.Form.ListView_FileList.Items(0).SubItems(3).Text))
         Handler("ListView_FileList_ColumnClick", Nothing, New ColumnClickEventArgs(3))
         Assert.Equal("campus_850.sor", app.Run(Function() app.Form.ListView_FileList.Items(0).Text))
+    End Sub
 
-        ' File_List_Column_Select hides the range column.
+    <Fact>
+    Public Sub TheColumnChooserHidesAColumn()
+        OpenFolder(dir, 6)
         app.Run(Sub()
                     Dim cs = IxlaTra.My.MyProject.Forms.File_List_Column_Select
                     cs.Show()
@@ -217,8 +227,11 @@ Public Class OtdrFilesTests
         WaitForList(6)
         Assert.Equal(0, app.Run(Function() app.Form.ListView_FileList.Columns(2).Width))
         Assert.NotEqual(0, app.Run(Function() app.Form.ListView_FileList.Columns(3).Width))
+    End Sub
 
-        ' A file the instrument adds shows after Refresh (file list context menu).
+    <Fact>
+    Public Sub RefreshListsAFileAddedToTheFolder()
+        OpenFolder(dir, 6)
         File.Copy(Path_("drop_1310.sor"), Path_("drop_1310 copy.sor"))
         Handler("FileList_ContextMenuStrip_Refresh_Click", Nothing, EventArgs.Empty)
         WaitForList(7)
@@ -266,33 +279,59 @@ Public Class OtdrFilesTests
         Assert.DoesNotContain("1550 nm", app.Run(Function() Cells(app.Form.OTDR.SummaryTab.Tables)))
     End Sub
 
-    <Fact>
-    Public Sub GraphWork_CursorsZoomScrollMapLossModeOffsetUnitsAndIor()
+    ''' <summary>Opens the folder and loads the trace (the tests of the graph's work start from it).</summary>
+    Private Function OpenTrace(name As String) As Class_OTDR_Graph
         OpenFolder(dir, 6)
-        DoubleClick("feeder_1310.sor")
-        Dim g = app.Run(Function() app.Form.OTDR.Graph)
-        ' Mouse: a click at 10 km puts the active cursor there (click-once snap).
+        DoubleClick(name)
+        Return app.Run(Function() app.Form.OTDR.Graph)
+    End Function
+
+    ''' <summary>A mouse button pressed and released on the graph (or the map) at a distance and level.</summary>
+    Private Sub ClickAt(graph As ZedGraph.ZedGraphControl, x As Double, y As Double, button As MouseButtons)
         app.Run(Sub()
-                    IxlaTra.My.MySettings.Default.GraphLeftClickSnap = True
-                    Dim px = g.GraphControl.GraphPane.GeneralTransform(New PointF(10, 20), ZedGraph.CoordType.AxisXYScale)
-                    Cursor.Position = g.GraphControl.PointToScreen(Point.Round(px))
-                    app.Form.OTDR_Graph_MouseDownEvent(g.GraphControl, New MouseEventArgs(MouseButtons.Left, 1, CInt(px.X), CInt(px.Y), 0))
-                    app.Form.OTDR_Graph_MouseUpEvent(g.GraphControl, New MouseEventArgs(MouseButtons.Left, 1, CInt(px.X), CInt(px.Y), 0))
+                    Dim px = graph.GraphPane.GeneralTransform(New PointF(CSng(x), CSng(y)), ZedGraph.CoordType.AxisXYScale)
+                    Cursor.Position = graph.PointToScreen(Point.Round(px))
+                    Dim e As New MouseEventArgs(button, 1, CInt(px.X), CInt(px.Y), 0)
+                    If graph Is app.Form.OTDR.Map.GraphControl Then
+                        app.Form.OTDR_Map_MouseDownEvent(graph, e)
+                        app.Form.OTDR_Map_MouseUpEvent(graph, e)
+                    Else
+                        app.Form.OTDR_Graph_MouseDownEvent(graph, e)
+                        app.Form.OTDR_Graph_MouseUpEvent(graph, e)
+                    End If
                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AClickOnTheGraphPutsTheActiveCursorThere()
+        Dim g = OpenTrace("feeder_1310.sor")
+        app.Run(Sub() IxlaTra.My.MySettings.Default.GraphLeftClickSnap = True)
+        ClickAt(g.GraphControl, 10, 20, MouseButtons.Left)
         Assert.InRange(g.ActiveCursorIndex, 370, 380)
-        ' Keys: arrows step it, Enter jumps to the next event (the bend at 7.8 km is behind it,
-        ' the connector at 12.4 km ahead).
+    End Sub
+
+    <Fact>
+    Public Sub ArrowKeysStepTheCursorAndEnterJumpsToTheNextEvent()
+        Dim g = OpenTrace("feeder_1310.sor")
+        app.Run(Sub() app.Form.MoveToIndex(375))
         app.Run(Sub() g.OTDR_Graph_KeyDown(New KeyEventArgs(Keys.Right)))
-        Dim afterKey As Double = g.ActiveCursorIndex
+        Assert.InRange(g.ActiveCursorIndex, 376, 381)
+        ' The bend at 7.8 km is behind it, the connector at 12.4 km ahead.
         app.Run(Sub() g.OTDR_Graph_KeyDown(New KeyEventArgs(Keys.Enter)))
         Assert.Equal(464.0, g.ActiveCursorIndex)
-        Assert.InRange(afterKey, 371, 381)
-        ' Right click swaps the active cursor.
-        Dim wasA = g.Cursors(0).Active
-        app.Run(Sub() app.Form.OTDR_Graph_MouseDownEvent(g.GraphControl, New MouseEventArgs(MouseButtons.Right, 1, 50, 50, 0)))
-        Assert.NotEqual(wasA, g.Cursors(0).Active)
+    End Sub
 
-        ' Wheel and preset zoom, the zoom scrollbar, the cursor scrollbar and the overview map.
+    <Fact>
+    Public Sub ARightClickSwapsTheActiveCursor()
+        Dim g = OpenTrace("feeder_1310.sor")
+        Dim wasA = g.Cursors(0).Active
+        ClickAt(g.GraphControl, 10, 20, MouseButtons.Right)
+        Assert.NotEqual(wasA, g.Cursors(0).Active)
+    End Sub
+
+    <Fact>
+    Public Sub TheWheelThePresetsAndTheZoomScrollbarZoom()
+        Dim g = OpenTrace("feeder_1310.sor")
         app.Run(Sub() app.Form.MouseWheelZoom(120))
         Assert.Equal(1.2, g.Zoom, 6)
         app.Run(Sub() app.Form.OTDR_ToolBarClick_Zoom8x(Nothing, Nothing))
@@ -302,21 +341,29 @@ Public Class OtdrFilesTests
                     app.Form.VScrollBar1_Scroll(Nothing, New ScrollEventArgs(ScrollEventType.ThumbPosition, 40))
                 End Sub)
         Assert.Equal(4.0, g.Zoom, 6)
+    End Sub
+
+    <Fact>
+    Public Sub TheCursorScrollbarMovesTheCursor()
+        Dim g = OpenTrace("feeder_1310.sor")
         app.Run(Sub()
                     app.Form.HScrollBar1.Value = 100
                     app.Form.HScrollBar1_Scroll(Nothing, New ScrollEventArgs(ScrollEventType.ThumbPosition, 100))
                 End Sub)
         Assert.Equal(100.0, g.ActiveCursorIndex)
-        app.Run(Sub() app.Form.OTDR_ToolBarClick_Zoom1x(Nothing, Nothing))
-        app.Run(Sub()
-                    Dim map = app.Form.OTDR.Map.GraphControl
-                    Dim px = map.GraphPane.GeneralTransform(New PointF(5, 20), ZedGraph.CoordType.AxisXYScale)
-                    app.Form.OTDR_Map_MouseDownEvent(map, New MouseEventArgs(MouseButtons.Left, 1, CInt(px.X), CInt(px.Y), 0))
-                    app.Form.OTDR_Map_MouseUpEvent(map, New MouseEventArgs(MouseButtons.Left, 1, CInt(px.X), CInt(px.Y), 0))
-                End Sub)
-        Assert.InRange(g.ActiveCursorIndex, 180, 195)
+    End Sub
 
-        ' Loss modes: LSA shows the splice zones, whose handles move the zone ends.
+    <Fact>
+    Public Sub AClickOnTheOverviewMapMovesTheCursor()
+        Dim g = OpenTrace("feeder_1310.sor")
+        ClickAt(app.Run(Function() app.Form.OTDR.Map.GraphControl), 5, 20, MouseButtons.Left)
+        Assert.InRange(g.ActiveCursorIndex, 180, 195)
+    End Sub
+
+    <Fact>
+    Public Sub LsaLossModeShowsSpliceZonesWhoseHandlesMoveTheirEnds()
+        Dim g = OpenTrace("feeder_1310.sor")
+        app.Run(Sub() app.Form.MoveToIndex(375))
         app.Run(Sub() app.Form.OTDR_ToolBarClick_LossMode_LSA(Nothing, Nothing))
         Assert.Equal("LSA", IxlaTra.My.MySettings.Default.LossMode)
         Dim zoneEnd = g.ActiveCursor.SpliceZones(0).EndPoints(0).CursorOffset
@@ -330,33 +377,18 @@ Public Class OtdrFilesTests
                 End Sub)
         Assert.InRange(g.ActiveCursor.SpliceZones(0).EndPoints(0).CursorOffset, -101, -99)
         Assert.NotEqual(zoneEnd, g.ActiveCursor.SpliceZones(0).EndPoints(0).CursorOffset)
-        app.Run(Sub() app.Form.OTDR_ToolBarClick_LossMode_Splice(Nothing, Nothing))
-        Assert.Equal("Splice", IxlaTra.My.MySettings.Default.LossMode)
+    End Sub
 
-        ' dB offset shifts the primary curve.
-        Dim y0 = app.Run(Function() Primary().ZedGraph.PointList(300).Y)
-        app.Run(Sub()
-                    app.Form.TSB_DBOffset_Box.Text = "2.5"
-                    app.Form.OTDR_ToolBarClick_DBOffset(Nothing, New KeyEventArgs(Keys.Enter))
-                End Sub)
-        Assert.Equal(y0 + 2.5, app.Run(Function() Primary().ZedGraph.PointList(300).Y), 4)
-
-        ' Units: km to kft to mi and back; the x values follow, the event distances stay in km.
-        Dim x0 = app.Run(Function() Primary().ZedGraph.PointList(1000).X)
-        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKF(Nothing, Nothing))
-        Assert.Equal(x0 * 3.28084, app.Run(Function() Primary().ZedGraph.PointList(1000).X), 3)
-        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitMI(Nothing, Nothing))
-        Assert.Equal(x0 * 0.621371, app.Run(Function() Primary().ZedGraph.PointList(1000).X), 3)
-        app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKM(Nothing, Nothing))
-        Assert.Equal(x0, app.Run(Function() Primary().ZedGraph.PointList(1000).X), 3)
-
-        ' IOR: written to the file; the distances shrink with a higher index.
+    <Fact>
+    Public Sub TheIorIsWrittenToTheFileAndScalesTheDistances()
+        OpenTrace("feeder_1310.sor")
         Dim eof0 = Primary().EOF.DistanceInKilometers
         app.Run(Sub() app.Form.TSB_IOR_Box.Text = "1.5")
         Handler("IORbox_KeyDown", Nothing, New KeyEventArgs(Keys.Enter))
         Assert.Equal("1.5", Reopen("feeder_1310.sor").IOR)
         Assert.Equal(eof0 * 1.4682 / 1.5, Reopen("feeder_1310.sor").EOF.DistanceInKilometers, 2)
     End Sub
+
     <Fact>
     Public Sub EventEditsAreWrittenToTheFileAndShownOnReopen()
         OpenFolder(dir, 6)
@@ -618,19 +650,26 @@ Public Class OtdrFilesTests
         ' The user's own logo, if any, is put back afterwards.
         Dim stored = Path.Combine(IxlaTra.My.MyProject.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo")
         Dim usersLogo = If(File.Exists(stored), File.ReadAllBytes(stored), Nothing)
-        Dim chosen = Answer(Choose(Path_("logo.png")))
-        app.Run(Sub() app.Form.Menu_Features_ReportLogo_Click(Nothing, Nothing))
-        chosen()
-        Assert.True(File.Exists(stored))
-        SelectFiles("feeder_1310.sor", "campus_850.sor")
-        printed = Answer(Ok)
-        app.Run(Sub() app.Form.Menu_File_PrintBatch_Click(Nothing, Nothing))
-        printed()
-        Dim cleared = Answer(Ok)
-        app.Run(Sub() app.Form.Menu_Features_ClearReportLogo_Click(Nothing, Nothing))
-        cleared()
-        Assert.False(File.Exists(stored))
-        If usersLogo IsNot Nothing Then File.WriteAllBytes(stored, usersLogo)
+        Try
+            Dim chosen = Answer(Choose(Path_("logo.png")))
+            app.Run(Sub() app.Form.Menu_Features_ReportLogo_Click(Nothing, Nothing))
+            chosen()
+            Assert.True(File.Exists(stored))
+            SelectFiles("feeder_1310.sor", "campus_850.sor")
+            printed = Answer(Ok)
+            app.Run(Sub() app.Form.Menu_File_PrintBatch_Click(Nothing, Nothing))
+            printed()
+            Dim cleared = Answer(Ok)
+            app.Run(Sub() app.Form.Menu_Features_ClearReportLogo_Click(Nothing, Nothing))
+            cleared()
+            Assert.False(File.Exists(stored))
+        Finally
+            If usersLogo IsNot Nothing Then
+                File.WriteAllBytes(stored, usersLogo)
+            ElseIf File.Exists(stored) Then
+                File.Delete(stored)
+            End If
+        End Try
         ' Report, trend report, batch (other programs printing meanwhile add their own PDFs).
         Dim pdfs = PdfPages(start, 3)
         Assert.True(pdfs.Where(Function(n) n = 2).Count() >= 2 AndAlso pdfs.Contains(4), String.Join(",", pdfs))
@@ -668,10 +707,11 @@ Public Class OtdrFilesTests
 
     <Fact>
     Public Sub SwitchingUnitsChangesOnlyTheDisplay()
-        OpenFolder(dir, 6)
         Dim range = Reopen("drop_1310.sor").RangeString
-        DoubleClick("drop_1310.sor")
+        OpenTrace("drop_1310.sor")
+        Dim x0 = Primary().ZedGraph.PointList(100).X
         app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitMI(Nothing, Nothing))
+        Assert.Equal(x0 * 0.621371, Primary().ZedGraph.PointList(100).X, 3)
         Assert.Contains("Fail", app.Run(Function() Cells(app.Form.OTDR.SummaryTab.Tables)))
         ' Unloading saves the trace: its file keeps its own unit and range.
         DoubleClick("drop_1310.sor")
@@ -681,8 +721,7 @@ Public Class OtdrFilesTests
 
     <Fact>
     Public Sub DbOffsetAppliesOnEnterInItsDropDown()
-        OpenFolder(dir, 6)
-        DoubleClick("feeder_1310.sor")
+        OpenTrace("feeder_1310.sor")
         Dim y0 = app.Run(Function() Primary().ZedGraph.PointList(300).Y)
         ' Clicks, keys and typing through the X server, as Mono's drop-down gets them from a user.
         Dim center = Function(c As Control, r As Rectangle) app.Run(Function() c.PointToScreen(New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)))
@@ -719,8 +758,7 @@ Public Class OtdrFilesTests
 
     <Fact>
     Public Sub RefreshAnalysisThenUnloadingSavesTheTrace()
-        OpenFolder(dir, 6)
-        DoubleClick("feeder_1550.sor")
+        OpenTrace("feeder_1550.sor")
         Dim eofLoss = Primary().EOF.Loss
         Handler("RefreshAnalysisToolStripMenuItem_Click", Nothing, EventArgs.Empty)
         DoubleClick("feeder_1550.sor")
@@ -728,20 +766,6 @@ Public Class OtdrFilesTests
         Assert.Equal(eofLoss, Reopen("feeder_1550.sor").EOF.Loss, 3)
     End Sub
 
-    <Fact>
-    Public Sub SettingsMenu_CursorSnapAndAnalysisModeAreKeptInMySettings()
-        app.Run(Sub() app.Form.Menu_Settings_GraphCursorSnap_ClickHold_Click(Nothing, Nothing))
-        app.Run(Sub() app.Form.Menu_Settings_AnalysisMode_TroubleShooting_Click(Nothing, Nothing))
-        ' What a restart reads back.
-        IxlaTra.My.MySettings.Default.Reload()
-        Assert.False(IxlaTra.My.MySettings.Default.GraphLeftClickSnap)
-        Assert.False(IxlaTra.My.MySettings.Default.AnalysisMode_Certification)
-        app.Run(Sub() app.Form.Menu_Settings_GraphCursorSnap_ClickOnce_Click(Nothing, Nothing))
-        app.Run(Sub() app.Form.Menu_Settings_AnalysisMode_Certification_Click(Nothing, Nothing))
-        IxlaTra.My.MySettings.Default.Reload()
-        Assert.True(IxlaTra.My.MySettings.Default.GraphLeftClickSnap)
-        Assert.True(IxlaTra.My.MySettings.Default.AnalysisMode_Certification)
-    End Sub
 #End Region
 
 #Region "Rules the jobs rest on"

@@ -1,7 +1,7 @@
 ' Stands in for the fiber under test and the OTDR's optical front end: a simulated fiber (backscatter
 ' slope per wavelength, splices, connectors, a bend, the fiber end, a noise floor) and an acquisition
 ' that turns the instrument's settings into a trace, cursor readings and an event table. Nothing here
-' knows a wire protocol; TorvaRiaLink.vb (and later other links) encode what this computes.
+' knows a wire protocol; TorvaRiaLink.vb and IxlaTraLink.vb encode what this computes.
 
 Public Enum EventKind
     Splice
@@ -97,7 +97,7 @@ Public Class Otdr
 
     Public Trace(Samples - 1) As Double
     Public Spike(Samples - 1) As Boolean
-    Public Noise As New Random()        ' seeded for a file set that is the same on every run
+    Public Noise As New Random()        ' SorWriter.Acquired seeds it, for a file set that is the same on every run
 
     Public Sub New(fiber As Fiber)
         Me.Fiber = fiber
