@@ -457,12 +457,12 @@ Partial Public Class Main
 
     Private Sub ReadDualUpdate()
 
-        ' Both parts, 368 bytes, are buffered before reading, so neither Read starts on partial
+        ' Both parts, 640 bytes, are buffered before reading, so neither Read starts on partial
         ' data.
-        While (SerialPort1.BytesToRead < 240 + 128)
+        While (SerialPort1.BytesToRead < 512 + 128)
             Sleep(1)
         End While
-        SerialPort1.Read(OTDR.DualTraceData, 0, 240)
+        SerialPort1.Read(OTDR.DualTraceData, 0, 512)
         SerialPort1.Read(OTDR.DualmapData, 0, 128)
 
         ' Set only after both the trace and the map have been read.
