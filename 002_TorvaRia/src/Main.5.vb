@@ -584,6 +584,20 @@ Partial Public Class Main
 
     End Sub
 
+    ' ZedGraph's MouseDown and MouseUp hide the Control events and are never raised; its
+    ' MouseDownEvent and MouseUpEvent are, and False lets ZedGraph carry on with the click.
+    Private Function Graph_MouseDownEvent(ByVal sender As ZedGraph.ZedGraphControl, ByVal e As System.Windows.Forms.MouseEventArgs) As Boolean Handles Graph.MouseDownEvent
+        If e.Button = MouseButtons.Left Then ScrollTimer.Start()
+    End Function
+
+    Private Function Graph_MouseUpEvent(ByVal sender As ZedGraph.ZedGraphControl, ByVal e As System.Windows.Forms.MouseEventArgs) As Boolean Handles Graph.MouseUpEvent
+        ScrollTimer.Stop()
+    End Function
+
+    Private Sub Graph_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Graph.MouseWheel
+        NextCommand = New Command(91, e.Delta)
+    End Sub
+
     ''' <summary>
     ''' The whole file is read into memory to compute the checksum.
     ''' </summary>

@@ -2215,6 +2215,7 @@ Partial Class Main
         Me.Controls.Add(Me.Label_2Point)
         Me.Controls.Add(Me.Label_dBPerKm)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.MinimumSize = New System.Drawing.Size(806, 494)
         Me.Name = "Main"
