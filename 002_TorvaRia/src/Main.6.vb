@@ -352,6 +352,12 @@ Partial Public Class Main
         End If
     End Sub
 
+    Private Sub LSAOffsetTextBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LSAP0OffsetTextBox.Click, LSAP1OffsetTextBox.Click, LSAP2OffsetTextBox.Click
+        ' Under Mono, Enter in a box the pointer has selected clicks the box and closes the menu
+        ' before KeyDown runs, so the click stands for that Enter.
+        LSAOffsetTextBox_KeyDown(sender, New KeyEventArgs(Keys.Enter))
+    End Sub
+
     Private Sub AutoRangeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Me.NextCommand = New Command(116)
     End Sub
