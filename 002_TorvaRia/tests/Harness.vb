@@ -5,9 +5,11 @@ Imports TorvaRia
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Main joined to one end of a socat pty pair; the test plays the instrument on the other end.
-''' Main_Load runs as the program runs it; the port it names (the command line's first argument,
-''' here the test assembly) fails to open, so the pty is opened after it.
+''' Main joined to one end of a socat pty pair (or to a given port); the test plays the instrument
+''' on the other end. Main_Load runs as the program runs it; the port it names (the command line's
+''' first argument, here the test assembly) fails to open, so the pty is opened after it. Started
+''' (start, or a given port), the window shows and Main_Load opens the port handed to it as
+''' PortName and starts COMThread, as at the program's start.
 ''' </summary>
 Public Class Harness
     Implements IDisposable
@@ -17,7 +19,7 @@ Public Class Harness
     Private socat As Process
     Private peerIn, peerOut As FileStream
 
-    Public Sub New(Optional portPath As String = Nothing)
+    Public Sub New(Optional portPath As String = Nothing, Optional start As Boolean = False)
         If portPath Is Nothing Then
             Directory.CreateDirectory(Dir)
             portPath = Path.Combine(Dir, "pc")
@@ -25,6 +27,13 @@ Public Class Harness
             WaitFor(Function() File.Exists(portPath) AndAlso File.Exists(portPath & "-otdr"))
             peerIn = New FileStream(portPath & "-otdr", FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
             peerOut = New FileStream(portPath & "-otdr", FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
+        Else
+            start = True
+        End If
+        If start Then
+            Form.PortName = portPath
+            Form.Show()
+            Return
         End If
         Dim handle As IntPtr = Form.Handle
         Try
@@ -72,12 +81,20 @@ Public Class Harness
         Return buffer
     End Function
 
-    ''' <summary>Runs Main's COM thread, as Main_Load starts it after its Open.</summary>
-    Public Sub StartComThread()
-        Dim method As MethodInfo = GetType(Main).GetMethod("COMThreadMethod", BindingFlags.Instance Or BindingFlags.NonPublic)
-        Form.COMThread = New Threading.Thread(DirectCast([Delegate].CreateDelegate(GetType(Threading.ThreadStart), Form, method), Threading.ThreadStart))
-        Form.COMThread.IsBackground = True
-        Form.COMThread.Start()
+    ''' <summary>Polls as the instrument does and returns the code of the answer.</summary>
+    Public Function Poll() As Byte
+        Send(1)
+        Return Receive(1)(0)
+    End Function
+
+    ''' <summary>
+    ''' A key pressed on a control, as Mono's message loop hands it on: first to the menu that holds
+    ''' the keyboard while it is open, then, unless that menu took it, to the control's window.
+    ''' </summary>
+    Public Shared Sub Press(key As Keys, target As Control, Optional menu As ToolStrip = Nothing)
+        Dim m As Message = Message.Create(target.Handle, &H100, New IntPtr(key), IntPtr.Zero)
+        If menu IsNot Nothing AndAlso menu.PreProcessControlMessage(m) = PreProcessControlState.MessageProcessed Then Return
+        GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {m})
     End Sub
 
     ''' <summary>Sends a packet and dispatches it on a thread of its own, as the COM thread does.</summary>
@@ -117,6 +134,8 @@ Public Class Harness
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' A started COMThread that was never told to close would poll the closed port for good.
+        If Form.COMThread IsNot Nothing Then Form.COMThread.Abort()
         If Port.IsOpen Then Port.Close()
         If socat IsNot Nothing Then socat.Kill()
         If peerIn IsNot Nothing Then peerIn.Dispose() : peerOut.Dispose()

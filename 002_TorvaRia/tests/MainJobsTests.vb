@@ -48,9 +48,14 @@ Public Class MainJobsTests
 
     <Fact>
     Public Sub LsaOffsetBoxSendsAllThreeOffsetsAndClearsTheBoxes()
-        Using h As New Harness()
+        ' Mono disposes no drop-down with its menu item (a finalizer would), so the shown one is disposed here.
+        Using h As New Harness(), menu As ToolStripDropDown = h.Ctl("OffsetPoint1ToolStripMenuItem").DropDown
+            h.Ctl("SetLossModeToolStripMenuItem").ShowDropDown()
+            h.Ctl("OffsetPoint1ToolStripMenuItem").ShowDropDown()
+            ' The pointer on the box selects it; Enter then goes to the open menu first.
+            h.Ctl("LSAP1OffsetTextBox").Select()
             h.Ctl("LSAP1OffsetTextBox").Text = "-3"
-            Harness.Raise(h.Ctl("LSAP1OffsetTextBox"), "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            Harness.Press(Keys.Enter, h.Ctl("LSAP1OffsetTextBox").TextBox, menu)
             h.Push(1)
             Assert.Equal("71 80 00 7F FD 80 00", Hex(h.Receive(7)))
             Assert.Equal("", h.Ctl("LSAP1OffsetTextBox").Text)
@@ -160,15 +165,45 @@ Public Class MainJobsTests
     End Sub
 
     <Fact>
-    Public Sub ExitSendsCloseOnTheNextPoll()
+    Public Sub KeyOnTheFocusedGraphAnswersTheNextPoll()
+        Using h As New Harness(start:=True)
+            Harness.Raise(h.Ctl("Graph"), "OnMouseEnter", EventArgs.Empty)
+            Harness.Press(Keys.NumPad6, h.Form.ActiveControl)
+            h.Send(1)
+            Assert.Equal("5B 00 01", Hex(h.Receive(3)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LeftButtonHeldOnTheGraphSendsThePointersPosition()
+        Using h As New Harness(start:=True)
+            Dim graph As Control = h.Ctl("Graph")
+            Cursor.Position = graph.PointToScreen(New Drawing.Point(48, 100))
+            Harness.Raise(graph, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 48, 100, 0))
+            Harness.WaitFor(Function() h.Poll() = &H5A)
+            Assert.Equal("00 30", Hex(h.Receive(2)))
+            Harness.Raise(graph, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 48, 100, 0))
+            Assert.False(h.Ctl("ScrollTimer").Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WheelTurnOverTheGraphMovesTheCursorANotch()
         Using h As New Harness()
-            h.StartComThread()
+            Harness.Raise(h.Ctl("Graph"), "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 48, 100, -120))
+            h.Push(1)
+            Assert.Equal("5B FF FF", Hex(h.Receive(3)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExitSendsCloseOnTheNextPoll()
+        Using h As New Harness(start:=True)
             Dim received As New List(Of Byte)
             Dim poller = Threading.Tasks.Task.Run(
                 Sub()
                     While h.Form.COMThread.IsAlive
-                        h.Send(1)
-                        received.Add(h.Receive(1)(0))
+                        received.Add(h.Poll())
                     End While
                 End Sub)
             Harness.Raise(h.Ctl("ExitToolStripMenuItem"), "OnClick", EventArgs.Empty)
@@ -190,7 +225,6 @@ Public Class MainJobsTests
         Try
             Harness.WaitFor(Function() seen("ready"))
             Using h As New Harness(port)
-                h.StartComThread()
                 Harness.WaitFor(Function() h.Ctl("FirmwareVersionLabel").Text = "FW: 1.07" AndAlso h.Ctl("Range_Label").Text = "Range: 64km")
                 Harness.Raise(h.Ctl("KmToolStripMenuItem1"), "OnClick", EventArgs.Empty)
                 Harness.WaitFor(Function() h.Ctl("Range_Label").Text = "Range: 4km" AndAlso h.Ctl("KmPerDiv").Text = "0.4Km/Div")
