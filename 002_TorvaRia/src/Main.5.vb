@@ -457,12 +457,12 @@ Partial Public Class Main
 
     Private Sub ReadDualUpdate()
 
-        ' Both parts, 368 bytes, are buffered before reading, so neither Read starts on partial
+        ' Both parts, 640 bytes, are buffered before reading, so neither Read starts on partial
         ' data.
-        While (SerialPort1.BytesToRead < 240 + 128)
+        While (SerialPort1.BytesToRead < 512 + 128)
             Sleep(1)
         End While
-        SerialPort1.Read(OTDR.DualTraceData, 0, 240)
+        SerialPort1.Read(OTDR.DualTraceData, 0, 512)
         SerialPort1.Read(OTDR.DualmapData, 0, 128)
 
         ' Set only after both the trace and the map have been read.
@@ -582,6 +582,20 @@ Partial Public Class Main
     Private Sub Graph_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Graph.MouseEnter
         Graph.Focus()
 
+    End Sub
+
+    ' ZedGraph's MouseDown and MouseUp hide the Control events and are never raised; its
+    ' MouseDownEvent and MouseUpEvent are, and False lets ZedGraph carry on with the click.
+    Private Function Graph_MouseDownEvent(ByVal sender As ZedGraph.ZedGraphControl, ByVal e As System.Windows.Forms.MouseEventArgs) As Boolean Handles Graph.MouseDownEvent
+        If e.Button = MouseButtons.Left Then ScrollTimer.Start()
+    End Function
+
+    Private Function Graph_MouseUpEvent(ByVal sender As ZedGraph.ZedGraphControl, ByVal e As System.Windows.Forms.MouseEventArgs) As Boolean Handles Graph.MouseUpEvent
+        ScrollTimer.Stop()
+    End Function
+
+    Private Sub Graph_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Graph.MouseWheel
+        NextCommand = New Command(91, e.Delta)
     End Sub
 
     ''' <summary>
