@@ -1,7 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports TorvaRia
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

@@ -1,9 +1,3 @@
-Imports System.IO
-Imports System.Collections
-Imports System.Text
-Imports TorvaRia
-Imports ZedGraph
-
 Public Class MainJobsTests
 
     ' Payloads as the readers in Main.7.vb lay them out.
