@@ -17,7 +17,6 @@ Public Class OsaLtsTests
     Private ReadOnly app As ProgramHarness
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "h9-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly oldDir As String = Global.IxlaTra.My.MySettings.Default.FileDirectory
-    Private ReadOnly taken As New Date(2026, 11, 3)
 
     Public Sub New(app As ProgramHarness)
         Me.app = app
@@ -45,47 +44,6 @@ Public Class OsaLtsTests
         ProgramHarness.WaitFor(Function() app.Run(Function() app.Form.ListView_FileList.Items.Count > 0 AndAlso Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
     End Sub
 
-    ''' <summary>Double-clicks the file's row in the file list (with the other rows selected too, when given).</summary>
-    Private Sub DoubleClick(name As String, ParamArray alsoSelected() As String)
-        app.Run(Sub()
-                    For Each item As ListViewItem In app.Form.ListView_FileList.Items
-                        Dim f As String = Path.GetFileName(item.Name)
-                        item.Selected = f = name OrElse alsoSelected.Contains(f)
-                    Next
-                    If name IsNot Nothing Then GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app.Form.ListView_FileList, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
-                End Sub)
-    End Sub
-
-    ''' <summary>Answers the next window that opens (a dialog) with act, run on the UI thread.</summary>
-    Private Sub Answer(act As Action(Of Form))
-        Dim before As List(Of Form) = app.Run(Function() Application.OpenForms.Cast(Of Form).ToList())
-        Dim t As New Thread(Sub()
-                                Dim f As Form = Nothing
-                                ProgramHarness.WaitFor(Function()
-                                                           f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not before.Contains(x) AndAlso x.Visible))
-                                                           Return f IsNot Nothing
-                                                       End Function)
-                                Thread.Sleep(500)
-                                app.Run(Sub() act(f))
-                            End Sub)
-        t.IsBackground = True
-        t.Start()
-    End Sub
-
-    ''' <summary>Answers the file dialog that opens next as a user does: the path typed into its name box, then its Open/Save button.</summary>
-    Private Sub AnswerFile(dialog As FileDialog, file As String)
-        Answer(Sub(d)
-                   Dim field = Function(n As String) GetType(FileDialog).GetField(n, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dialog)
-                   CType(field("fileNameComboBox"), ComboBox).Text = file
-                   CType(field("openSaveButton"), Button).PerformClick()
-               End Sub)
-    End Sub
-
-    ''' <summary>Clicks a toolbar button as the mouse does: the toolbar reports the clicked item.</summary>
-    Private Sub ToolBarClick(index As Integer)
-        app.Run(Sub() GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app.Form.MainToolStrip, {New ToolStripItemClickedEventArgs(app.Form.MainToolStrip.Items(index))}))
-    End Sub
-
     Private Function Cells(grid As DataGridView, row As Integer) As String
         Return app.Run(Function() String.Join("|", grid.Rows(row).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value))))
     End Function
@@ -93,7 +51,7 @@ Public Class OsaLtsTests
     ''' <summary>Runs print, answers its print dialog with OK after choosing print to file, and counts the pages printed.</summary>
     Private Function PrintedPages(dialog As PrintDialog, print As Action) As Integer
         Dim ps As String = Path.Combine(dir, "printed.ps")
-        Answer(Sub(d)
+        app.Answer(Sub(d)
                    dialog.PrinterSettings.PrintToFile = True
                    dialog.PrinterSettings.PrintFileName = ps
                    d.DialogResult = DialogResult.OK
@@ -115,7 +73,7 @@ Public Class OsaLtsTests
         OpenTab(1)
         Dim p() As Double = OsaWriter.DwdmPowers(1)
         Dim low As Integer = Array.IndexOf(p, p.Min()) + 1
-        DoubleClick("DWDM_1.osa")
+        app.DoubleClickFile("DWDM_1.osa")
         Dim f As frmMain = app.Form
         Dim bars = app.Run(Function() f.OSA_Graph.GraphPane.CurveList(0).Points)
         Assert.Equal(p(0), bars(1).Y, 2)
@@ -135,7 +93,7 @@ Public Class OsaLtsTests
         Assert.Equal(Color.Red, app.Run(Function() f.StatsExpanded.Rows(low - 1).Cells(4).Style.ForeColor))
 
         ' A CWDM record: 18 channels by wavelength; the dark ones under the scale count for nothing.
-        DoubleClick("CWDM_2.osa")
+        app.DoubleClickFile("CWDM_2.osa")
         Dim c() As Double = OsaWriter.CwdmPowers(2)
         Assert.Equal("14 Ch's. (5-18)", Label("NumChannels"))
         Assert.Equal("Total = N/A or LOW", Label("TotalPower"))
@@ -146,11 +104,11 @@ Public Class OsaLtsTests
     <Fact>
     Public Sub AFileOsaCannotReadLeavesTheShownFile()
         OpenTab(1)
-        DoubleClick("DWDM_2.osa")
+        app.DoubleClickFile("DWDM_2.osa")
         Dim damaged As Byte() = File.ReadAllBytes(Path.Combine(dir, "DWDM_1.osa"))
         damaged(9) = AscW("X"c)
         File.WriteAllBytes(Path.Combine(dir, "DWDM_1.osa"), damaged)
-        DoubleClick("DWDM_1.osa")
+        app.DoubleClickFile("DWDM_1.osa")
         Assert.Equal(OsaWriter.DwdmPowers(2)(0), app.Run(Function() app.Form.OSA_Graph.GraphPane.CurveList(0).Points(1).Y), 2)
         Assert.Equal(0, app.Run(Function() app.Form.OSAFileData.NumChannels))
     End Sub
@@ -158,7 +116,7 @@ Public Class OsaLtsTests
     <Fact>
     Public Sub StatisticsExpandAndCollapseAndAGraphClickSelectsTheChannel()
         OpenTab(1)
-        DoubleClick("DWDM_1.osa")
+        app.DoubleClickFile("DWDM_1.osa")
         Dim f As frmMain = app.Form
         Dim click = GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic)
         app.Run(Sub() click.Invoke(f.StatsExpandButton, {EventArgs.Empty}))
@@ -180,35 +138,35 @@ Public Class OsaLtsTests
     <Fact>
     Public Sub TheHeaderEditorSavesTheHeaderIntoTheFile()
         OpenTab(1)
-        DoubleClick("CWDM_1.osa")
+        app.DoubleClickFile("CWDM_1.osa")
         Dim f As frmMain = app.Form
-        Answer(Sub(h)
+        app.Answer(Sub(h)
                    CType(h, frmOSAHeader).txtCustomer.Text = "Harbour Telecom"
                    CType(h, frmOSAHeader).txtFiberID.Text = "F-17"
                    CType(h, frmOSAHeader).SaveChanges.PerformClick()
                End Sub)
-        ToolBarClick(3)
+        app.ClickToolBarButton(app.Form.MainToolStrip.Items(3))
         ProgramHarness.WaitFor(Function() app.Run(Function() Not Application.OpenForms.OfType(Of frmOSAHeader).Any()))
-        DoubleClick("CWDM_2.osa")
-        DoubleClick("CWDM_1.osa")
+        app.DoubleClickFile("CWDM_2.osa")
+        app.DoubleClickFile("CWDM_1.osa")
         Assert.Equal("Harbour Telecom F-17", app.Run(Function() f.OSAFileData.HeaderData.Customer & " " & f.OSAFileData.HeaderData.FiberID))
         Assert.Equal("14 Ch's. (5-18)", Label("NumChannels"))
-        Answer(Sub(h)
+        app.Answer(Sub(h)
                    Assert.Equal("Harbour Telecom", CType(h, frmOSAHeader).txtCustomer.Text)
                    h.Close()
                End Sub)
-        ToolBarClick(3)
+        app.ClickToolBarButton(app.Form.MainToolStrip.Items(3))
         ProgramHarness.WaitFor(Function() app.Run(Function() Not Application.OpenForms.OfType(Of frmOSAHeader).Any()))
     End Sub
 
     <Fact>
     Public Sub OsaPrintPrintsTheReportAndPreviewShowsIt()
         OpenTab(1)
-        DoubleClick("DWDM_2.osa")
+        app.DoubleClickFile("DWDM_2.osa")
         Dim f As frmMain = app.Form
         Assert.Equal(1, PrintedPages(f.OSA_PrintDialog, Sub() f.Menu_File_Print_Click(Nothing, Nothing)))
         Dim shown As String = Nothing
-        Answer(Sub(d)
+        app.Answer(Sub(d)
                    shown = (CType(d, PrintPreviewDialog).Document Is f.OSA_PrintDocument).ToString()
                    d.Close()
                End Sub)
@@ -222,7 +180,7 @@ Public Class OsaLtsTests
     Public Sub OpeningLtsFilesShowsMeasurementsImagesAndHeader()
         OpenTab(2)
         Dim f As frmMain = app.Form
-        DoubleClick("LTS_1.lts")
+        app.DoubleClickFile("LTS_1.lts")
         Dim rel As Double = LtsWriter.Absolute(1, 1550) - LtsWriter.Reference(1, 1550)
         Assert.Equal(4, app.Run(Function() f.LTS_DataGridView.Rows.Count))
         Assert.Equal("1550|" & LtsWriter.Absolute(1, 1550) & " dBm|" & rel.ToString("F3") & " dB|" & LtsWriter.Reference(1, 1550) & " dBm", Cells(f.LTS_DataGridView, 2))
@@ -230,7 +188,7 @@ Public Class OsaLtsTests
         Assert.Equal("Metro Fiber Co.|F01|End face A|File - LTS_1", app.Run(Function() f.TextBox_LTS_Customer.Text & "|" & f.TextBox_LTS_FiberID.Text & "|" & f.TextBox_LTS_Image1_Label.Text & "|" & f.GroupBox_LTS_File.Text))
 
         ' Without a header section the date comes from the instrument record; without images the boxes are empty.
-        DoubleClick("LTS_2.lts")
+        app.DoubleClickFile("LTS_2.lts")
         Assert.Equal("11/04/2026||True", app.Run(Function() f.TextBox_LTS_Date.Text & "|" & f.TextBox_LTS_Customer.Text & "|" & (f.PictureBox_LTS_Image1.Image Is Nothing)))
         Assert.Equal((LtsWriter.Absolute(2, 1310) - LtsWriter.Reference(2, 1310)).ToString("F3") & " dB", app.Run(Function() CStr(f.LTS_DataGridView.Rows(0).Cells(2).Value)))
     End Sub
@@ -242,7 +200,7 @@ Public Class OsaLtsTests
         Dim b As Byte() = File.ReadAllBytes(bad)
         b(6) = AscW("X"c)
         File.WriteAllBytes(bad, b)
-        DoubleClick("LTS_2.lts")
+        app.DoubleClickFile("LTS_2.lts")
         Assert.Equal("0 File - [None]:", app.Run(Function() app.Form.LTS_DataGridView.Rows.Count & " " & app.Form.GroupBox_LTS_File.Text))
         Assert.False(New LTS(False).loadFile(bad))
     End Sub
@@ -255,9 +213,9 @@ Public Class OsaLtsTests
         Using b As New Bitmap(New MemoryStream(LtsWriter.EndFace(4)))
             b.Save(bmp, Imaging.ImageFormat.Bmp)
         End Using
-        DoubleClick("LTS_2.lts")
+        app.DoubleClickFile("LTS_2.lts")
         Dim saved As New LTS(False)
-        AnswerFile(f.OpenFileDialog_LTS, bmp)
+        app.Answer(ProgramHarness.Choose(bmp))
         app.Run(Sub() f.Button_LTS_Image2_SelectClear.PerformClick())
         saved.loadFile(Path.Combine(dir, "LTS_2.lts"))
         Assert.Equal("160 Clear Image 2", saved.getImage2().Width & " " & app.Run(Function() f.Button_LTS_Image2_SelectClear.Text))
@@ -284,8 +242,8 @@ Public Class OsaLtsTests
     Public Sub ExportCsvWritesTheSelectedFilesMeasurements()
         OpenTab(2)
         Dim csv As String = Path.Combine(dir, "out.csv")
-        DoubleClick(Nothing, "LTS_1.lts", "LTS_2.lts")
-        AnswerFile(app.Form.SaveFileDialog1, csv)
+        app.SelectFiles("LTS_1.lts", "LTS_2.lts")
+        app.Answer(ProgramHarness.Choose(csv))
         app.Run(Sub() app.Form.Menu_File_Export_CSV(Nothing, Nothing))
         Dim lines() As String = File.ReadAllLines(csv)
         Assert.Equal(9, lines.Length)
@@ -298,12 +256,12 @@ Public Class OsaLtsTests
     <Fact>
     Public Sub LtsPrintPrintsAPagePerFileAndPreviewShowsIt()
         OpenTab(2)
-        DoubleClick(Nothing, "LTS_1.lts", "LTS_2.lts")
+        app.SelectFiles("LTS_1.lts", "LTS_2.lts")
         Assert.Equal(2, PrintedPages(app.Form.PrintDialog1, Sub() app.Form.Menu_File_Print_Click(Nothing, Nothing)))
-        DoubleClick("LTS_1.lts")
+        app.DoubleClickFile("LTS_1.lts")
         Assert.Equal(1, PrintedPages(app.Form.PrintDialog1, Sub() app.Form.Menu_File_Print_Click(Nothing, Nothing)))
         Dim shown As Boolean
-        Answer(Sub(d)
+        app.Answer(Sub(d)
                    shown = TypeOf d Is PrintPreviewDialog
                    d.Close()
                End Sub)

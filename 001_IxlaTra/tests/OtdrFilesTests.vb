@@ -50,54 +50,9 @@ Public Class OtdrFilesTests
         Return app.Run(Function() GetType(frmMain).GetMethod(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(app.Form, args))
     End Function
 
-    ''' <summary>
-    ''' Answers the next window the program opens (a dialog or message box, which blocks the call
-    ''' that opened it): act runs on it once it shows; its text (or a message box's) is kept.
-    ''' </summary>
-    Private Function Answer(act As Action(Of Form)) As Func(Of String)
-        Dim before = app.Run(Function() Application.OpenForms.Cast(Of Form).ToList())
-        Dim text As String = Nothing
-        Dim t As New Thread(Sub()
-                                Dim f As Form = Nothing
-                                Try
-                                    ProgramHarness.WaitFor(Function()
-                                                               f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not before.Contains(x) AndAlso x.Visible AndAlso x.Modal))
-                                                               Return f IsNot Nothing
-                                                           End Function)
-                                Catch ex As TimeoutException
-                                    Return ' no window came: the caller sees Nothing
-                                End Try
-                                Thread.Sleep(200)
-                                Dim msg = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-                                text = If(msg Is Nothing, f.Text, CStr(msg.GetValue(f)))
-                                app.Run(Sub() act(f))
-                            End Sub) With {.IsBackground = True}
-        t.Start()
-        Return Function()
-                   t.Join(30000)
-                   Return text
-               End Function
-    End Function
-
-    Private Shared ReadOnly Ok As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.OK
-
-    ''' <summary>A file dialog: types the path in its file name box and presses its accept button.</summary>
-    Private Shared Function Choose(file As String) As Action(Of Form)
-        Return Sub(f)
-                   Dim boxes As New List(Of Control)
-                   Dim q As New Queue(Of Control)({f})
-                   While q.Count > 0
-                       Dim c = q.Dequeue() : boxes.Add(c)
-                       For Each k As Control In c.Controls : q.Enqueue(k) : Next
-                   End While
-                   boxes.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                   CType(f.AcceptButton, Button).PerformClick()
-               End Sub
-    End Function
-
     ''' <summary>File > Open Folder, choosing folder in the folder dialog; waits for the list.</summary>
     Private Sub OpenFolder(folder As String, count As Integer)
-        Dim done = Answer(Sub(f)
+        Dim done = app.Answer(Sub(f)
                               app.Form.FolderBrowserDialog.SelectedPath = folder
                               f.DialogResult = DialogResult.OK
                           End Sub)
@@ -115,23 +70,6 @@ Public Class OtdrFilesTests
         Return app.Run(Function() String.Join("|", app.Form.ListView_FileList.Items.Cast(Of ListViewItem).First(Function(i) i.Text = name).SubItems.Cast(Of ListViewItem.ListViewSubItem).Skip(1).Select(Function(s) s.Text)))
     End Function
 
-    Private Sub SelectFiles(ParamArray names() As String)
-        ' An action that refreshed the list lets it fill first (a refill drops the selection: again).
-        ProgramHarness.WaitFor(Function() app.Run(Function()
-                                                      If app.Form.BackgroundWorker_UpdateFileList.IsBusy Then Return False
-                                                      For Each i As ListViewItem In app.Form.ListView_FileList.Items
-                                                          i.Selected = names.Contains(i.Text)
-                                                      Next
-                                                      Return app.Form.ListView_FileList.SelectedItems.Count = names.Length
-                                                  End Function))
-    End Sub
-
-    ''' <summary>Double-clicks a file in the list (loads it, or unloads it when loaded).</summary>
-    Private Sub DoubleClick(name As String)
-        SelectFiles(name)
-        Handler("ListView_FileList_MouseDoubleClick", Nothing, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
-    End Sub
-
     ''' <summary>Selects a row of the Event Table sub-tab, as a click on it does.</summary>
     Private Sub SelectEventRow(text As String)
         app.Run(Sub()
@@ -143,9 +81,9 @@ Public Class OtdrFilesTests
     ''' <summary>Loads two files (primary, then secondary), runs a Features item and answers the box it shows.</summary>
     Private Function OnPair(primaryName As String, secondaryName As String, feature As Action, answerWith As Action(Of Form)) As String
         app.Run(Sub() app.Form.ClearTraces())
-        DoubleClick(primaryName)
-        DoubleClick(secondaryName)
-        Dim shown = Answer(answerWith)
+        app.DoubleClickFile(primaryName)
+        app.DoubleClickFile(secondaryName)
+        Dim shown = app.Answer(answerWith)
         app.Run(feature)
         Return shown()
     End Function
@@ -240,8 +178,8 @@ Public Class OtdrFilesTests
     <Fact>
     Public Sub OpeningTracesFillsGraphMapAndSubTabs_UnloadingKeepsTheView()
         OpenFolder(dir, 6)
-        DoubleClick("feeder_1550.sor")
-        DoubleClick("feeder_1550_BA.sor")
+        app.DoubleClickFile("feeder_1550.sor")
+        app.DoubleClickFile("feeder_1550_BA.sor")
         app.Run(Sub()
                     Dim g = app.Form.OTDR.Graph
                     Assert.Equal(Path_("feeder_1550.sor"), g.PrimaryTrace.FilePath)
@@ -271,10 +209,10 @@ Public Class OtdrFilesTests
 
         ' Unloading the primary writes its cursors into the file; the secondary becomes primary.
         app.Run(Sub() app.Form.MoveToIndex(640))
-        DoubleClick("feeder_1550.sor")
+        app.DoubleClickFile("feeder_1550.sor")
         Assert.Equal(Path_("feeder_1550_BA.sor"), Primary().FilePath)
         Assert.Contains(640, {Reopen("feeder_1550.sor").CursorAIndex, Reopen("feeder_1550.sor").CursorBIndex})
-        DoubleClick("feeder_1550_BA.sor")
+        app.DoubleClickFile("feeder_1550_BA.sor")
         Assert.Null(Primary())
         Assert.DoesNotContain("1550 nm", app.Run(Function() Cells(app.Form.OTDR.SummaryTab.Tables)))
     End Sub
@@ -282,7 +220,7 @@ Public Class OtdrFilesTests
     ''' <summary>Opens the folder and loads the trace (the tests of the graph's work start from it).</summary>
     Private Function OpenTrace(name As String) As Class_OTDR_Graph
         OpenFolder(dir, 6)
-        DoubleClick(name)
+        app.DoubleClickFile(name)
         Return app.Run(Function() app.Form.OTDR.Graph)
     End Function
 
@@ -392,7 +330,7 @@ Public Class OtdrFilesTests
     <Fact>
     Public Sub EventEditsAreWrittenToTheFileAndShownOnReopen()
         OpenFolder(dir, 6)
-        DoubleClick("drop_1550.sor")
+        app.DoubleClickFile("drop_1550.sor")
         ' Add Event at the active cursor (frmAddEvent, a splice).
         app.Run(Sub() app.Form.MoveToIndex(350))
         Handler("Button_AddEvent_Click", Nothing, EventArgs.Empty)
@@ -434,17 +372,17 @@ Public Class OtdrFilesTests
     <Fact>
     Public Sub BatchLaunchReceiveAndTestStandards_ForPrimarySelectionAndFolder()
         OpenFolder(dir, 6)
-        DoubleClick("drop_1310.sor")
+        app.DoubleClickFile("drop_1310.sor")
         app.Run(Sub() app.Form.Menu_Edit_SetLaunch_Primary_Click(Nothing, Nothing))
         Assert.True(Spans(Reopen("drop_1310.sor"))(0).Flags.Launch)
         app.Run(Sub() app.Form.ClearTraces())
-        SelectFiles("feeder_1310.sor", "feeder_1550.sor")
-        Dim msg = Answer(Ok)
+        app.SelectFiles("feeder_1310.sor", "feeder_1550.sor")
+        Dim msg = app.Answer(ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub() app.Form.Menu_Edit_SetReceive_Selected_Click(Nothing, Nothing))
         Assert.Equal("Complete", msg())
         Assert.True(Spans(Reopen("feeder_1550.sor")).Last().Flags.Receive)
         Assert.False(Spans(Reopen("feeder_1550_BA.sor")).Last().Flags.Receive)
-        msg = Answer(Ok)
+        msg = app.Answer(ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub() app.Form.Menu_Edit_SetLaunchReceive_Folder_Click(Nothing, Nothing))
         msg()
         For Each f In Directory.GetFiles(dir, "*.sor")
@@ -453,18 +391,18 @@ Public Class OtdrFilesTests
         Next
 
         ' Test standards are kept in the certification (TREND) block.
-        DoubleClick("campus_850.sor")
+        app.DoubleClickFile("campus_850.sor")
         app.Run(Sub() app.Form.Menu_Edit_SetTestStandard_Primary_1G_SX_OM1_Click(Nothing, Nothing))
         Assert.Equal("1G-SX OM1", Reopen("campus_850.sor").TestStandard.Name)
         Assert.Equal("1G-SX OM1", Primary().TestStandard.Name)
         app.Run(Sub() app.Form.ClearTraces())
-        SelectFiles("drop_1310.sor", "drop_1550.sor")
-        msg = Answer(Ok)
+        app.SelectFiles("drop_1310.sor", "drop_1550.sor")
+        msg = app.Answer(ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub() app.Form.Menu_Edit_SetTestStandard_Selection_1G_LX_SM_Click(Nothing, Nothing))
         msg()
         Assert.Equal("1G-LX SM", Reopen("drop_1550.sor").TestStandard.Name)
         Assert.Equal("1G-SX OM1", Reopen("campus_850.sor").TestStandard.Name)
-        msg = Answer(Ok)
+        msg = app.Answer(ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub() app.Form.Menu_Edit_SetTestStandard_Folder_1G_SX_OM1_Click(Nothing, Nothing))
         msg()
         Assert.Equal("1G-SX OM1", Reopen("drop_1310.sor").TestStandard.Name)
@@ -473,7 +411,7 @@ Public Class OtdrFilesTests
     <Fact>
     Public Sub ThresholdAndHeaderEditorsWriteFiles_AnalysisModeRejudgesTheList()
         OpenFolder(dir, 6)
-        DoubleClick("campus_850.sor")
+        app.DoubleClickFile("campus_850.sor")
         Assert.False(Events(Primary())(1).Flags.Pass.Overall)
         ' A click on the Thresholds tables opens the editor; a custom splice limit of 0.6 dB.
         app.Run(Sub()
@@ -489,7 +427,7 @@ Public Class OtdrFilesTests
         Assert.True(Events(Reopen("campus_850.sor"))(1).Flags.Pass.Overall)
         Assert.True(Events(Primary())(1).Flags.Pass.Overall)
         ' A preset applied to the selected files.
-        SelectFiles("drop_1310.sor")
+        app.SelectFiles("drop_1310.sor")
         app.Run(Sub()
                     Dim te = IxlaTra.My.MyProject.Forms.Form_Threshold_Editor
                     te.Show()
@@ -509,13 +447,13 @@ Public Class OtdrFilesTests
                 End Sub)
         Dim t = Reopen("campus_850.sor")
         Assert.Equal({"Fibre Works", "spliced 2026-12", "MM-CAMPUS"}, {t.Header.Company, t.Header.Notes, t.Header.CableID})
-        Dim yes = Answer(Sub(f) f.DialogResult = DialogResult.Yes)
         app.Run(Sub()
                     Dim he = IxlaTra.My.MyProject.Forms.Form_TelcordiaHeaderEditor
                     he.Show()
                     he.txtCustomer.Text = "Campus Estates"
-                    he.BtnApplyToFolder.PerformClick()
                 End Sub)
+        Dim yes = app.Answer(ProgramHarness.Result(DialogResult.Yes))
+        app.Run(Sub() IxlaTra.My.MyProject.Forms.Form_TelcordiaHeaderEditor.BtnApplyToFolder.PerformClick())
         yes()
         t = Reopen("feeder_1550_BA.sor")
         Assert.Equal({"Campus Estates", "Fibre Works", "CBL-01"}, {t.Header.Customer, t.Header.Company, t.Header.CableID})
@@ -535,13 +473,13 @@ Public Class OtdrFilesTests
     Public Sub BidirectionalAnalysisAveragesTheEventLossesOfBothDirections()
         OpenFolder(dir, 6)
         Dim bidirectional = Sub() app.Form.Menu_Features_Bidirectional_Click(Nothing, Nothing)
-        Assert.Contains("wavelength", OnPair("feeder_1310.sor", "feeder_1550_BA.sor", bidirectional, Ok))
+        Assert.Contains("wavelength", OnPair("feeder_1310.sor", "feeder_1550_BA.sor", bidirectional, ProgramHarness.Result(DialogResult.OK)))
         Dim a As List(Of OTDR_Event_Class) = Nothing, b As List(Of OTDR_Event_Class) = Nothing
         OnPair("feeder_1550.sor", "feeder_1550_BA.sor", Sub()
                                                             a = Events(Primary())
                                                             b = Events(app.Form.OTDR.Graph.SecondaryTrace)
                                                             bidirectional()
-                                                        End Sub, Choose(Path_("bidi.sor")))
+                                                        End Sub, ProgramHarness.Choose(Path_("bidi.sor")))
         WaitForList(7)
         Dim bidi = Events(Reopen("bidi.sor"))
         ' The gainer at 15.1 km reads -0.07 dB from A and 0.21 dB from B; the 12.4 km connector 0.55 both ways.
@@ -555,12 +493,12 @@ Public Class OtdrFilesTests
     Public Sub MacroBendIsFlaggedWhereThe1550nmSpliceLossExceedsThe1310nmOne()
         OpenFolder(dir, 6)
         Dim macroBend = Sub() app.Form.Menu_Features_MacroBend_Click(Nothing, Nothing)
-        Assert.Equal("No macro bends found", OnPair("feeder_1550.sor", "feeder_1310.sor", macroBend, Ok))
-        Assert.Equal("One macro bend found", OnPair("drop_1550.sor", "drop_1310.sor", macroBend, Ok))
+        Assert.Equal("No macro bends found", OnPair("feeder_1550.sor", "feeder_1310.sor", macroBend, ProgramHarness.Result(DialogResult.OK)))
+        Assert.Equal("One macro bend found", OnPair("drop_1550.sor", "drop_1310.sor", macroBend, ProgramHarness.Result(DialogResult.OK)))
         Assert.Equal({False, False, True, False}, Events(Reopen("drop_1550.sor")).Select(Function(e) e.Flags.Macro))
         Assert.False(Events(Reopen("drop_1310.sor")).Any(Function(e) e.Flags.Macro))
         ' A second run offers to clear the flags.
-        Dim msg = Answer(Sub(f) f.DialogResult = DialogResult.Yes)
+        Dim msg = app.Answer(ProgramHarness.Result(DialogResult.Yes))
         app.Run(macroBend)
         msg()
         Assert.False(Events(Reopen("drop_1550.sor")).Any(Function(e) e.Flags.Macro))
@@ -581,23 +519,23 @@ Public Class OtdrFilesTests
         Next
         File.WriteAllBytes(Path_("link.lts"), lts.ToArray())
         OpenFolder(dir, 6)
-        DoubleClick("feeder_1310.sor")
-        Dim chosen = Answer(Choose(Path_("endface.bmp")))
+        app.DoubleClickFile("feeder_1310.sor")
+        Dim chosen = app.Answer(ProgramHarness.Choose(Path_("endface.bmp")))
         Handler("PictureBox_Scope_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
         chosen()
-        chosen = Answer(Choose(Path_("link.lts")))
+        chosen = app.Answer(ProgramHarness.Choose(Path_("link.lts")))
         Handler("Button_LTS_Measurement_Link_Click", Nothing, EventArgs.Empty)
         chosen()
         Assert.Equal(2, app.Run(Function() app.Form.DataGridView_LTS.Rows.Count))
-        DoubleClick("feeder_1310.sor")
+        app.DoubleClickFile("feeder_1310.sor")
         Dim t = Reopen("feeder_1310.sor")
         Assert.Equal(New Size(64, 48), t.ScopeImage.Size)
         Assert.Equal({1310, 1550}, t.LTSFile.measurements.Take(2).Select(Function(m) CInt(m.wavelength)))
         Assert.Equal(-9.34, t.LTSFile.measurements(0).relative, 2)
         ' A right click clears the image.
-        DoubleClick("feeder_1310.sor")
+        app.DoubleClickFile("feeder_1310.sor")
         Handler("PictureBox_Scope_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
-        DoubleClick("feeder_1310.sor")
+        app.DoubleClickFile("feeder_1310.sor")
         Assert.Null(Reopen("feeder_1310.sor").ScopeImage)
     End Sub
 
@@ -617,13 +555,13 @@ Public Class OtdrFilesTests
     Public Sub ReportsPrintToPdf_PreviewBatchTrendAndLogo()
         Dim start = Now.AddSeconds(-1)
         OpenFolder(dir, 6)
-        DoubleClick("feeder_1550.sor")
-        Dim printed = Answer(Ok)
+        app.DoubleClickFile("feeder_1550.sor")
+        Dim printed = app.Answer(ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub() app.Form.Menu_File_Print_Click(Nothing, Nothing))
         printed()
         ' Print preview draws the same pages.
         Dim pages As Integer
-        Dim shown = Answer(Sub(f)
+        Dim shown = app.Answer(Sub(f)
                                AddHandler app.Form.PrintPreviewDialog1.Document.PrintPage, Sub() pages += 1
                                app.Form.PrintPreviewDialog1.PrintPreviewControl.InvalidatePreview()
                                Dim until = Now.AddSeconds(20)
@@ -637,8 +575,8 @@ Public Class OtdrFilesTests
         Assert.Equal(2, pages)
         ' A certification file prints the trend report; then a batch of two with a report logo.
         app.Run(Sub() app.Form.ClearTraces())
-        DoubleClick("drop_1550.sor")
-        printed = Answer(Ok)
+        app.DoubleClickFile("drop_1550.sor")
+        printed = app.Answer(ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub() app.Form.Menu_File_Print_Click(Nothing, Nothing))
         printed()
         Using logo As New Bitmap(120, 30)
@@ -651,15 +589,15 @@ Public Class OtdrFilesTests
         Dim stored = Path.Combine(IxlaTra.My.MyProject.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo")
         Dim usersLogo = If(File.Exists(stored), File.ReadAllBytes(stored), Nothing)
         Try
-            Dim chosen = Answer(Choose(Path_("logo.png")))
+            Dim chosen = app.Answer(ProgramHarness.Choose(Path_("logo.png")))
             app.Run(Sub() app.Form.Menu_Features_ReportLogo_Click(Nothing, Nothing))
             chosen()
             Assert.True(File.Exists(stored))
-            SelectFiles("feeder_1310.sor", "campus_850.sor")
-            printed = Answer(Ok)
+            app.SelectFiles("feeder_1310.sor", "campus_850.sor")
+            printed = app.Answer(ProgramHarness.Result(DialogResult.OK))
             app.Run(Sub() app.Form.Menu_File_PrintBatch_Click(Nothing, Nothing))
             printed()
-            Dim cleared = Answer(Ok)
+            Dim cleared = app.Answer(ProgramHarness.Result(DialogResult.OK))
             app.Run(Sub() app.Form.Menu_Features_ClearReportLogo_Click(Nothing, Nothing))
             cleared()
             Assert.False(File.Exists(stored))
@@ -714,7 +652,7 @@ Public Class OtdrFilesTests
         Assert.Equal(x0 * 0.621371, Primary().ZedGraph.PointList(100).X, 3)
         Assert.Contains("Fail", app.Run(Function() Cells(app.Form.OTDR.SummaryTab.Tables)))
         ' Unloading saves the trace: its file keeps its own unit and range.
-        DoubleClick("drop_1310.sor")
+        app.DoubleClickFile("drop_1310.sor")
         Assert.Equal(range, Reopen("drop_1310.sor").RangeString)
         Assert.Equal("km", Reopen("drop_1310.sor").DistanceUnit)
     End Sub
@@ -736,7 +674,7 @@ Public Class OtdrFilesTests
         enter("2.5")
         ProgramHarness.WaitFor(Function() Math.Abs(app.Run(Function() Primary().ZedGraph.PointList(300).Y) - (y0 + 2.5)) < 0.0001)
         ' A non-number gets the program's message and leaves the offset.
-        Dim shown = Answer(Ok)
+        Dim shown = app.Answer(ProgramHarness.Result(DialogResult.OK))
         enter("x")
         Assert.Equal(IxlaTra.My.Resources.Resources.str_Please_enter_only_numbers_in_the_offset_field, shown())
         Assert.Equal(y0 + 2.5, app.Run(Function() Primary().ZedGraph.PointList(300).Y), 4)
@@ -745,13 +683,13 @@ Public Class OtdrFilesTests
     <Fact>
     Public Sub FileListJudgesWithTheWindowsTestStandards()
         OpenFolder(dir, 6)
-        SelectFiles("campus_850.sor")
-        Dim msg = Answer(Ok)
+        app.SelectFiles("campus_850.sor")
+        Dim msg = app.Answer(ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub() app.Form.Menu_Edit_SetTestStandard_Selection_100G_SR4_OM3_Click(Nothing, Nothing))
         msg()
         Handler("FileList_ContextMenuStrip_Refresh_Click", Nothing, EventArgs.Empty)
         WaitForList(6)
-        DoubleClick("campus_850.sor")
+        app.DoubleClickFile("campus_850.sor")
         Assert.Contains("Fail", app.Run(Function() Cells(app.Form.OTDR.SummaryTab.Tables)))
         Assert.EndsWith("|Fail", Row("campus_850.sor"))
     End Sub
@@ -761,7 +699,7 @@ Public Class OtdrFilesTests
         OpenTrace("feeder_1550.sor")
         Dim eofLoss = Primary().EOF.Loss
         Handler("RefreshAnalysisToolStripMenuItem_Click", Nothing, EventArgs.Empty)
-        DoubleClick("feeder_1550.sor")
+        app.DoubleClickFile("feeder_1550.sor")
         Assert.Null(Primary())
         Assert.Equal(eofLoss, Reopen("feeder_1550.sor").EOF.Loss, 3)
     End Sub
@@ -834,7 +772,7 @@ Public Class OtdrFilesTests
         t.FilePath = Path_("feeder_kf.sor")
         app.Run(Function() t.Save())
         OpenFolder(dir, 7)
-        DoubleClick("feeder_kf.sor")
+        app.DoubleClickFile("feeder_kf.sor")
         Assert.Equal(UoM.Unit.KILOFEET, UoM.GetCurrent())
         Assert.Equal(x0 * 3.28084, Primary().ZedGraph.PointList(1000).X, 0.0001)
         app.Run(Sub() app.Form.OTDR_ToolBarClick_UnitKM(Nothing, Nothing))
