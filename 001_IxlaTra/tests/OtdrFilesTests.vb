@@ -638,7 +638,13 @@ Public Class OtdrFilesTests
         Assert.Equal(CheckState.Checked, app.Run(Function()
                                                      Using restarted As New frmMain()
                                                          restarted.InitializeMenus()
-                                                         Return CType(restarted.TSB_LossMode.DropDownItems(0), ToolStripMenuItem).CheckState
+                                                         Dim checked = CType(restarted.TSB_LossMode.DropDownItems(0), ToolStripMenuItem).CheckState
+                                                         ' Its toolbar items are on no toolbar, so the window's Dispose leaves them (and
+                                                         ' Mono's finalizer fails on a drop-down's text box at exit).
+                                                         For Each field In GetType(frmMain).GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Where(Function(x) GetType(ToolStripItem).IsAssignableFrom(x.FieldType))
+                                                             CType(field.GetValue(restarted), ToolStripItem)?.Dispose()
+                                                         Next
+                                                         Return checked
                                                      End Using
                                                  End Function))
     End Sub
