@@ -259,8 +259,6 @@ Partial Public Class frmMain
 
 #Region " DOWNLOAD Variables "
 
-    Private VI_8100 As New frm8100VI
-
     Private ChangingSpliceZones As Boolean = False
     Public CursorOnSplicePoint As Integer = -1
 #End Region

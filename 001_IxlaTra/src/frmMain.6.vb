@@ -140,7 +140,8 @@ Partial Public Class frmMain
             End If
 
             If Connection.InstrumentModel = ModelName_13 Or Connection.InstrumentModel = "FIS OSR-80 (OSA)" Or Connection.InstrumentModel = "PRO OFT-DWDM-2" Or Connection.InstrumentModel = "PPC NT2-210018" Then
-                VI_8100.Show()
+                Dim Frm As New frm8100VI
+                Frm.Show()
             End If
 
             ' Names are compared as exact strings, so "FTE 7000-A" and "FTE 7000-A (OTDR)" each

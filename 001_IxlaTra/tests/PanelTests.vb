@@ -10,11 +10,15 @@ Partial Public Class InstrumentTests
         Return app.Run(Function() GetType(TorvaRia.Main).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(panel))
     End Function
 
+    ''' <summary>A click on the toolbar's Connect button (Mono's PerformClick does not reach the strip's ItemClicked).</summary>
+    Private Sub ClickConnect()
+        app.Run(Sub() GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app.Form.MainToolStrip, {New ToolStripItemClickedEventArgs(app.Form.TSB_Connect)}))
+    End Sub
+
     <Fact>
     Public Sub ConnectOpensThe7000APanelOnTheInstrumentsPortAndClosingItConnectsAgain()
         Plug("7000a", "FTE-7000-A (OTDR)")
-        ' A click on the toolbar button (Mono's PerformClick does not reach the strip's ItemClicked).
-        app.Run(Sub() GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app.Form.MainToolStrip, {New ToolStripItemClickedEventArgs(app.Form.TSB_Connect)}))
+        ClickConnect()
         Dim panel As frmOTR700VI = app.Run(Function() Application.OpenForms.OfType(Of frmOTR700VI).Single())
         Assert.StartsWith("Disconnected|", Status())
         ' The stand-in's trace and events, over the remote-panel protocol.
@@ -25,6 +29,18 @@ Partial Public Class InstrumentTests
         ProgramHarness.WaitFor(Function() PanelCtl(panel, "EventTable").Rows(0).Cells(2).Value = "1.2500 Km")
         app.Run(Sub() panel.Close())
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("PC is closing the port") AndAlso Status().StartsWith("Connected|") AndAlso Status().EndsWith("FTE-7000-A (OTDR)") AndAlso inst.Link.Connected, 40)
+    End Sub
+
+    <Fact>
+    Public Sub ConnectOpensThe8100PanelAgainOnceItWasClosed()
+        Plug("8100", "FTE-8100 (OSA)")
+        Dim times = Function(line As String) inst.Logged.Split({line}, StringSplitOptions.None).Length - 1
+        For i As Integer = 1 To 2
+            ClickConnect()
+            Dim panel As frm8100VI = app.Run(Function() Application.OpenForms.OfType(Of frm8100VI).Single())
+            app.Run(Sub() panel.Close())
+            ProgramHarness.WaitFor(Function() times("PC is closing the port") = i AndAlso times("PC connected") = i + 1 AndAlso Status().StartsWith("Connected|") AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
+        Next
     End Sub
 
 End Class
