@@ -42,6 +42,7 @@ Public Class _7000A_FirmwareUpgradeUI
         For Each b As Byte In image
             crc = CByte((CInt(crc) + b) And &HFF)
         Next
+        crc = CByte(((crc Xor &HFF) + 1) And &HFF) ' the two's complement, as TorvaRia's CalculateFileCRC: image and checksum add to 0
 
         Button_Upgrade.Enabled = False
         ProgressBar_Image.Maximum = image.Length

@@ -235,7 +235,7 @@ Public Class IxlaTraLink
         Loop
     End Sub
 
-    ''' <summary>After 0x20: the CRC byte (sum of the image bytes mod 256), then the image; 'K' if they agree.</summary>
+    ''' <summary>After 0x20: the CRC byte (the two's complement of the image's byte sum), then the image; 'K' if image and CRC add to 0 mod 256.</summary>
     Private Sub ReceiveFirmware()
         Dim crc As Integer = port.ReadByte(3000)
         Dim image As Byte() = ReadBytes(FirmwareSize, 3000)
@@ -248,12 +248,12 @@ Public Class IxlaTraLink
         For Each b As Byte In image
             sum = (sum + b) And &HFF
         Next
-        If sum = crc Then
+        If ((sum + crc) And &HFF) = 0 Then
             Firmware = image
             log.WriteLine("firmware image of {0} bytes accepted (CRC 0x{1:X2})", image.Length, crc)
             port.Write({&H4B})
         Else
-            log.WriteLine("firmware image rejected: CRC 0x{0:X2}, sent 0x{1:X2}", sum, crc)
+            log.WriteLine("firmware image rejected: bytes sum to 0x{0:X2}, CRC 0x{1:X2} does not make it 0", sum, crc)
             port.Write({CByte(AscW("E"c))})
         End If
     End Sub
