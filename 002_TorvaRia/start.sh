@@ -10,7 +10,7 @@ port=${1:-/tmp/torvaria-port}
 gcc -shared -fPIC -O2 -o stubs/ptyshim.so stubs/ptyshim.c -ldl
 dotnet build -nologo -v q 002_TorvaRia/src/TorvaRia.vbproj
 dotnet build -nologo -v q stubs/OtdrStandIn/OtdrStandIn.vbproj
-rm -f "$port" "$port-otdr"
+rm -f "$port"
 (
   while [ ! -e "$port" ]; do sleep 0.2; done
   LD_PRELOAD=$PWD/stubs/ptyshim.so exec mono 002_TorvaRia/src/bin/Debug/net48/TorvaRia.exe "$port"

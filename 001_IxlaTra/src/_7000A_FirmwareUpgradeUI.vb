@@ -28,7 +28,7 @@ Public Class _7000A_FirmwareUpgradeUI
         If OpenFileDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then
             Return
         End If
-        If frmMain.SerialPort1 Is Nothing OrElse frmMain.SerialPort1.IsOpen = False Then
+        If Not frmMain.Connection.Connected OrElse frmMain.SerialPort1 Is Nothing OrElse frmMain.SerialPort1.IsOpen = False Then
             ClosingMessage = "No instrument is connected. The firmware was not sent."
             Me.Close()
             Return

@@ -244,7 +244,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region " CONNECTION Variables "
-    Private Connection As New ConnectionStruct()
+    Friend Connection As New ConnectionStruct()
 
     Private PortNameIndexSave As Integer = 0
 

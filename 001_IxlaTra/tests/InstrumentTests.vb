@@ -68,20 +68,28 @@ Public Class InstrumentTests
         Return app.Run(Function() app.Form.TSB_ConnectionStatus.Text & "|" & app.Form.TSB_ConnectionStatus.ToolTipText & "|" & app.Form.TSB_Connect.ToolTipText)
     End Function
 
+    ''' <summary>The status icon says the instrument is connected (not only pending authentication, as while a plugged port is tried).</summary>
+    Private Function ShowsConnected() As Boolean
+        Return Status().StartsWith("Connected|" & IxlaTra.My.Resources.Resources.str_Connected_to_Instrument & "|")
+    End Function
+
     ''' <summary>Plugs the model in and waits until the program shows it connected and listens.</summary>
     Private Sub Plug(model As String, modelName As String)
         inst = New Instrument(model)
         Try
-            ProgramHarness.WaitFor(Function() Status().StartsWith("Connected|") AndAlso Status().EndsWith(modelName) AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
+            ProgramHarness.WaitFor(Function() ShowsConnected() AndAlso Status().EndsWith(modelName) AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
         Catch ex As TimeoutException
             Throw New TimeoutException(Status() & " / stand-in: " & inst.Logged)
         End Try
     End Sub
 
-    ''' <summary>Clicks the status icon (which asks to unplug the cable) and unplugs the stand-in.</summary>
+    ''' <summary>Clicks the status icon, which asks to unplug the cable before OK: unplugs the stand-in, then OK.</summary>
     Private Sub Unplug()
-        If Status().StartsWith("Connected|") Then
-            Answer(Result(DialogResult.OK))
+        If ShowsConnected() Then
+            Answer(Sub(f)
+                       inst.Dispose()
+                       f.DialogResult = DialogResult.OK
+                   End Sub)
             app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
             ProgramHarness.WaitFor(Function() Status().StartsWith("Disconnected"))
         End If
@@ -223,7 +231,10 @@ Public Class InstrumentTests
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("SCOPE2.bmp")), 60)
         ' Unplugged, the program asks again about the scope (the model stays until another connects): No.
         ' The unplug message and that prompt may come in either order.
-        Dim unplugThenNo As Action(Of Form) = Sub(f) f.DialogResult = If(f.Text = "Video Scope", DialogResult.No, DialogResult.OK)
+        Dim unplugThenNo As Action(Of Form) = Sub(f)
+                                                  If f.Text <> "Video Scope" Then inst.Dispose()
+                                                  f.DialogResult = If(f.Text = "Video Scope", DialogResult.No, DialogResult.OK)
+                                              End Sub
         Dim answers As Thread = Answer(unplugThenNo, unplugThenNo)
         app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
         Assert.True(answers.Join(30000))
@@ -324,6 +335,21 @@ Public Class InstrumentTests
         Assert.Contains("firmware image of 262144 bytes accepted", inst.Logged)
         Assert.Equal(image.Take(200000).Concat(New Byte(62143) {}), inst.Link.Firmware)
         Assert.Equal("Complete", shown)
+    End Sub
+
+    <Fact>
+    Public Sub FirmwareUpgradeWithNoInstrumentConnectedSendsNothingAndSaysSo()
+        File.WriteAllBytes(Path.Combine(dir, "fw.bin"), {1, 2, 3})
+        Dim ui As _7000A_FirmwareUpgradeUI = Nothing
+        Answer(Sub(f)
+                   ui = CType(f, _7000A_FirmwareUpgradeUI)
+                   ui.OpenFileDialog1.InitialDirectory = dir
+                   f.BeginInvoke(Sub() ui.Button_Upgrade.PerformClick())
+               End Sub,
+               Choose(Path.Combine(dir, "fw.bin")),
+               Result(DialogResult.OK))
+        app.Run(Sub() app.Form.Menu_Help_7000AFirmwareUpdate_Click(Nothing, EventArgs.Empty))
+        Assert.Equal("No instrument is connected. The firmware was not sent.", ui.ClosingMessage)
     End Sub
 
     <Fact>

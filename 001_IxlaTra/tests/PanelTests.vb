@@ -28,7 +28,7 @@ Partial Public Class InstrumentTests
         Assert.True(trace(10).Y > trace(200).Y)
         ProgramHarness.WaitFor(Function() PanelCtl(panel, "EventTable").Rows(0).Cells(2).Value = "1.2500 Km")
         app.Run(Sub() panel.Close())
-        ProgramHarness.WaitFor(Function() inst.Logged.Contains("PC is closing the port") AndAlso Status().StartsWith("Connected|") AndAlso Status().EndsWith("FTE-7000-A (OTDR)") AndAlso inst.Link.Connected, 40)
+        ProgramHarness.WaitFor(Function() inst.Logged.Contains("PC is closing the port") AndAlso ShowsConnected() AndAlso Status().EndsWith("FTE-7000-A (OTDR)") AndAlso inst.Link.Connected, 40)
     End Sub
 
     <Fact>
@@ -38,8 +38,9 @@ Partial Public Class InstrumentTests
         For i As Integer = 1 To 2
             ClickConnect()
             Dim panel As frm8100VI = app.Run(Function() Application.OpenForms.OfType(Of frm8100VI).Single())
+            ProgramHarness.WaitFor(Function() PanelCtl(panel, "Graph").GraphPane.CurveList.Count > 0)
             app.Run(Sub() panel.Close())
-            ProgramHarness.WaitFor(Function() times("PC is closing the port") = i AndAlso times("PC connected") = i + 1 AndAlso Status().StartsWith("Connected|") AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
+            ProgramHarness.WaitFor(Function() times("PC is closing the port") = i AndAlso times("PC connected") = i + 1 AndAlso ShowsConnected() AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
         Next
     End Sub
 

@@ -1,5 +1,6 @@
 ' Stands in for the serial cable between the PC and the instrument: socat makes a pair of linked
-' pseudo terminals; the PC opens PcPath, this program talks on the other end (PcPath & "-otdr").
+' pseudo terminals; the PC opens PcPath, this program talks on the other end, a unique link in the
+' temp folder, where no port scan looks (a link beside PcPath, under /dev, is listed as a port).
 Imports System.Collections.Concurrent
 Imports System.Diagnostics
 
@@ -15,7 +16,7 @@ Public Class VirtualPort
 
     Public Sub New(path As String)
         PcPath = System.IO.Path.GetFullPath(path)
-        InstrumentPath = PcPath & "-otdr"
+        InstrumentPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "otdr-standin-" & Guid.NewGuid().ToString("N"))
     End Sub
 
     Public Sub Open()
