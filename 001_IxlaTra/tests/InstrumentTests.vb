@@ -223,10 +223,12 @@ Public Class InstrumentTests
         Plug("scope", "Video Scope")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scope") AndAlso File.Exists(Landed("PORT-3.bmp")), 120)
         Thread.Sleep(500)
-        Dim bmp As Byte() = File.ReadAllBytes(Landed("PORT-2.bmp"))
-        Dim gray As Byte() = inst.Link.Gray(240, 229, 2, 160, 255)
-        Assert.Equal(54 + 3 * 54889, bmp.Length)
-        Assert.Equal(app.Form.ScopeToRGBConvert(gray(5000)), bmp(54 + 3 * 5000))
+        ' The image is the scope's picture as the program's BMP header declares it.
+        Dim gray As Byte() = inst.Link.Gray(240, 228, 2, 160, 255)
+        Using bmp As New Bitmap(Landed("PORT-2.bmp"))
+            Assert.Equal(New Size(240, 228), bmp.Size)
+            Assert.Equal(0, Enumerable.Range(0, 240 * 228).Count(Function(i) bmp.GetPixel(i Mod 240, i \ 240).G <> app.Form.ScopeToRGBConvert(gray(i))))
+        End Using
         inst.Link.Command("scp")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("SCOPE2.bmp")), 60)
         ' Unplugged, the program asks again about the scope (the model stays until another connects): No.

@@ -313,7 +313,13 @@ Public Class IxlaTraLink
                     If k < 3 Then
                         record(0) = &HAA
                         Array.Copy(Ascii(("PORT-" & (k + 1)).PadRight(12)), 0, record, 1, 12)
-                        Array.Copy(Gray(240, 229, k + 1, 160, 255), 0, record, 23, 54889)
+                        ' The image the PC's BMP header declares: 240 x 228, rows from the bottom; the
+                        ' record's last 169 pixel bytes are black.
+                        Dim face As Byte() = Gray(240, 228, k + 1, 160, 255)
+                        For y As Integer = 0 To 227
+                            Array.Copy(face, (227 - y) * 240, record, 23 + y * 240, 240)
+                        Next
+                        Array.Copy(Filled(169, 160), 0, record, 23 + 240 * 228, 169)
                     End If
                     all.AddRange(record)
                 Next
