@@ -131,12 +131,12 @@ Partial Public Class frmMain
             Loop
             oklength = SerialPort1.ReadByte
             If oklength = &H4B Then Exit Do
-            SerialPort1.ReadExisting()
+            SerialPort1.DiscardInBuffer() ' Mono's ReadExisting waits for a byte when none has come
         Loop
         ' Anything that follows the acknowledgement within 250 ms is discarded, so the length
         ' header is expected to start after this pause.
         System.Threading.Thread.Sleep(250)
-        SerialPort1.ReadExisting()
+        SerialPort1.DiscardInBuffer()
         ' DoEvents keeps the form responsive while first the header and then the whole block are
         ' buffered, so Read below gets all length bytes at once.
         Do While SerialPort1.BytesToRead < 4

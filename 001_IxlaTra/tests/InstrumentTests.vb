@@ -244,15 +244,26 @@ Public Class InstrumentTests
         inst = Nothing
     End Sub
 
-    <Fact>
-    Public Sub DumpsTheDataflashFromTheDebugConsole()
-        Plug("7000a", "FTE-7000-A (OTDR)")
-        Dim first As Integer = inst.Link.Files(0).Address - 100
+    ''' <summary>Types dbg in the main window, which opens the debug console.</summary>
+    Private Function OpenDebugConsole() As frmDebug
         For Each c As Char In "dbg"
             app.Run(Sub() GetType(Form).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(app.Form, {New KeyPressEventArgs(c)}))
         Next
         Dim debug As frmDebug = app.Run(Function() IxlaTra.My.MyProject.Forms.frmDebug)
         Assert.True(app.Run(Function() debug.Visible))
+        Return debug
+    End Function
+
+    ''' <summary>How many times the stand-in has logged the line.</summary>
+    Private Function Times(line As String) As Integer
+        Return inst.Logged.Split({line}, StringSplitOptions.None).Length - 1
+    End Function
+
+    <Fact>
+    Public Sub DumpsTheDataflashFromTheDebugConsole()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim first As Integer = inst.Link.Files(0).Address - 100
+        Dim debug As frmDebug = OpenDebugConsole()
         Answer(Choose(Path.Combine(dir, "flash.bin")), Result(DialogResult.OK))
         app.Run(Sub()
                     debug.TextBox_DumpDataflash_From.Text = first.ToString()
@@ -264,6 +275,26 @@ Public Class InstrumentTests
         Assert.Equal(Enumerable.Range(first, 1000).Select(Function(a) inst.Link.Dataflash(a)), dump)
         Assert.Equal(&HFF, dump(0))
         Assert.Equal(inst.Link.Files(0).Data(0), dump(100))
+    End Sub
+
+    <Fact>
+    Public Sub DownloadsTheRamCodeFromTheDebugConsole()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim debug As frmDebug = OpenDebugConsole()
+        Dim handshakes As Integer = Times("got 0xF3")
+        ' "Close this window then begin code download on OTDR", then the outcome.
+        Dim answers As Thread = Answer(Result(DialogResult.OK), Result(DialogResult.OK))
+        app.Form.BeginInvoke(Sub() debug.Button_DownloadRAMCode.PerformClick())
+        ProgramHarness.WaitFor(Function() Times("got 0xF3") > handshakes)
+        ' While it waits for the OTDR to begin, the program still answers.
+        Dim answering As Boolean = app.Form.BeginInvoke(Sub() Return).AsyncWaitHandle.WaitOne(5000)
+        inst.Link.Command("code")
+        Assert.True(answers.Join(30000))
+        Assert.True(answering)
+        Dim code As String = Path.GetFullPath("c:\code.bin")
+        Assert.Equal(inst.Link.RamCode(), File.ReadAllBytes(code))
+        File.Delete(code)
+        app.Run(Sub() debug.Close())
     End Sub
 
     <Fact>

@@ -34,13 +34,12 @@ Partial Public Class InstrumentTests
     <Fact>
     Public Sub ConnectOpensThe8100PanelAgainOnceItWasClosed()
         Plug("8100", "FTE-8100 (OSA)")
-        Dim times = Function(line As String) inst.Logged.Split({line}, StringSplitOptions.None).Length - 1
         For i As Integer = 1 To 2
             ClickConnect()
             Dim panel As frm8100VI = app.Run(Function() Application.OpenForms.OfType(Of frm8100VI).Single())
             ProgramHarness.WaitFor(Function() PanelCtl(panel, "Graph").GraphPane.CurveList.Count > 0)
             app.Run(Sub() panel.Close())
-            ProgramHarness.WaitFor(Function() times("PC is closing the port") = i AndAlso times("PC connected") = i + 1 AndAlso ShowsConnected() AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
+            ProgramHarness.WaitFor(Function() Times("PC is closing the port") = i AndAlso Times("PC connected") = i + 1 AndAlso ShowsConnected() AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
         Next
     End Sub
 

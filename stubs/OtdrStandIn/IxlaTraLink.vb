@@ -3,7 +3,8 @@
 ' Scope (model 4). It beacons "TTI"<BRR> until the PC logs in (0xCB -> 4D model verHi verLo), answers
 ' the hot-plug check (0x04), F3 ('K'), the file browser ('F' projects, 'G' files, 0x48 fetch), the
 ' resource upload (0x07, "TTI" c c len data -> 'K'), the scope request (0x10), the dataflash dump
-' (0x3C from to) and the firmware image (0x20 crc image -> 'K'), and pushes files on operator words.
+' (0x3C from to) and the firmware image (0x20 crc image -> 'K'), and pushes files on operator words
+' (the OTDRs' "code": length, RAM code and its sum, which the debug console reads back after F3).
 ' On 100 it speaks the remote front panel's protocol (TorvaRiaLink.vb) until the panel closes (0xFE).
 ' Every byte is computed from the simulated fiber of Fiber.vb and the instrument's own files.
 
@@ -22,7 +23,7 @@ Public Class IxlaTraLink
 
     ''' <summary>The pushes each model makes, as operator words.</summary>
     Public Shared ReadOnly Pushes As New Dictionary(Of Integer, String()) From {
-        {12, {"sor", "lts", "scp", "pjt"}}, {0, {"start"}}, {13, {"osa"}}, {4, {"scope", "scp"}}}
+        {12, {"sor", "lts", "scp", "pjt", "code"}}, {0, {"start", "code"}}, {13, {"osa"}}, {4, {"scope", "scp"}}}
 
     Public Class StoredFile
         Public Address As Integer
@@ -47,6 +48,7 @@ Public Class IxlaTraLink
     Public Stopping As Boolean
     Private ReadOnly queue As New ConcurrentQueue(Of String)
     Private identifiedUntil As Date
+    Private lastHandshake As Date
 
     Public Sub New(port As VirtualPort, otdr As Otdr, log As TextWriter, modelName As String)
         Me.port = port
@@ -126,6 +128,8 @@ Public Class IxlaTraLink
                 identifiedUntil = Date.Now.AddSeconds(2)
             Case &HF3
                 port.Write({&H4B})
+                lastHandshake = Date.Now
+                log.WriteLine("got 0xF3: 'K'")
                 If Not Connected AndAlso Date.Now <= identifiedUntil Then log.WriteLine("PC connected")
                 Connected = Connected OrElse Date.Now <= identifiedUntil
             Case &H4
@@ -300,6 +304,15 @@ Public Class IxlaTraLink
                 Next
                 all.Add(&HFF)
                 Send(all.ToArray(), 10)
+            Case "code"
+                ' The operator began the code download. The PC discards what comes within 250 ms
+                ' of its F3 handshake, so the code goes no sooner than 500 ms after it.
+                Thread.Sleep(CInt(Math.Max(0, 500 - (Date.Now - lastHandshake).TotalMilliseconds)))
+                Dim code As Byte() = RamCode()
+                Dim all As New List(Of Byte)
+                BE(all, code.Length, 4)
+                all.AddRange(code)
+                Send(all.ToArray(), 4)
             Case "osa"
                 ' The PC takes a pushed record as its first 1056 bytes.
                 Dim osa As Byte() = OsaFile("SPECTRUM-1").Take(1056).ToArray()
@@ -418,6 +431,23 @@ Public Class IxlaTraLink
             data(50 + (i Xor 1)) = CByte(255 - (255 - px(i)) \ 3)
         Next
         Return data
+    End Function
+
+    ''' <summary>
+    ''' The code in the OTDR's RAM as the debug console reads it back: model, version and the start
+    ''' of the firmware image it runs (erased flash before any upgrade), then the 16-bit sum of its
+    ''' big-endian words; 4094 bytes in all, as the PC waits until its port holds them and a pty
+    ''' holds no more than 4095.
+    ''' </summary>
+    Public Function RamCode() As Byte()
+        Dim code As New List(Of Byte) From {CByte(Model), CByte(Version >> 8), CByte(Version And &HFF), 0}
+        code.AddRange(If(Firmware, Filled(FirmwareSize, &HFF)).Take(4088))
+        Dim sum As Integer
+        For i As Integer = 0 To code.Count - 1 Step 2
+            sum = (sum + code(i) * 256 + code(i + 1)) And &HFFFF
+        Next
+        BE(code, sum, 2)
+        Return code.ToArray()
     End Function
 
     ''' <summary>A stored 7000-A OTDR file: a 41-byte header, the .sor, "EOF".</summary>
