@@ -845,7 +845,8 @@ Public Class File_Selection_Interface
         Init()
     End Sub
 
-    Private Sub TextBox_FileTransfer_SavePath_Resize(sender As Object, e As EventArgs) Handles TextBox_FileTransfer_SavePath.Resize
+    ' On the list's own resize: the path box resizes before the list has its size (about 5 px a column).
+    Private Sub TextBox_FileTransfer_SavePath_Resize(sender As Object, e As EventArgs) Handles ListView_FileTransfer_FilesOnInstrument.Resize
         ListView_FileTransfer_FilesOnInstrument.Columns(0).Width = 22
         ListView_FileTransfer_FilesOnInstrument.Columns(1).Width = 60
         ' Columns 0 and 1 are fixed, and the remaining width is split three ways. For example, a

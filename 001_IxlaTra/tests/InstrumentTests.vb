@@ -306,8 +306,12 @@ Public Class InstrumentTests
         Dim rows As String = app.Run(Function() String.Join(",", browser.ListView_FileTransfer_ProjectsOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text)) & "|" &
                                          String.Join(",", browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & ":" & i.SubItems(2).Text & ":" & i.SubItems(3).Text)))
         Assert.Equal("[DEFAULT],RING-NORTH,CAMPUS|" & String.Join(",", inst.Link.Files.Select(Function(f) f.Type & ":" & inst.Link.Projects(f.Project) & ":" & f.Name)), rows)
+        app.Run(Sub() browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files"))
+        ' The project, name and date columns are wide enough for their text.
+        Dim cut As String = app.Run(Function() String.Join(",", From i In browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem), c In {2, 3, 4}
+                                                                Where TextRenderer.MeasureText(i.SubItems(c).Text, i.ListView.Font).Width > i.ListView.Columns(c).Width Select i.SubItems(c).Text))
+        Assert.Equal("", cut)
         app.Run(Sub()
-                    browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files")
                     browser.TextBox_FileTransfer_SavePath.Text = dir
                     For Each i As ListViewItem In browser.ListView_FileTransfer_FilesOnInstrument.Items
                         i.Checked = True
