@@ -311,6 +311,7 @@ Public Class InstrumentTests
         Dim cut As String = app.Run(Function() String.Join(",", From i In browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem), c In {2, 3, 4}
                                                                 Where TextRenderer.MeasureText(i.SubItems(c).Text, i.ListView.Font).Width > i.ListView.Columns(c).Width Select i.SubItems(c).Text))
         Assert.Equal("", cut)
+        Dim leaves As Integer = Times("got 0x04")
         app.Run(Sub()
                     browser.TextBox_FileTransfer_SavePath.Text = dir
                     For Each i As ListViewItem In browser.ListView_FileTransfer_FilesOnInstrument.Items
@@ -319,7 +320,7 @@ Public Class InstrumentTests
                     browser.Button_TransferFiles.PerformClick()
                 End Sub)
         ProgramHarness.WaitFor(Function() app.Run(Function() Not browser.Visible), 60)
-        Assert.Contains("got 0x04", inst.Logged)
+        ProgramHarness.WaitFor(Function() Times("got 0x04") > leaves)
         Dim stored As Byte() = inst.Link.Files.First(Function(f) f.Name = "RING1550").Data
         Assert.Equal(stored.Skip(41).Take(stored.Length - 44), File.ReadAllBytes(Landed("RING1550.sor")))
         Assert.Equal(inst.Link.Files.First(Function(f) f.Name = "CAMP-LOSS").Data, File.ReadAllBytes(Landed("CAMP-LOSS.lts")))
