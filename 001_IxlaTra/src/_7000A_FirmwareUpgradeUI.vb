@@ -28,7 +28,7 @@ Public Class _7000A_FirmwareUpgradeUI
         If OpenFileDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then
             Return
         End If
-        If frmMain.SerialPort1 Is Nothing OrElse frmMain.SerialPort1.IsOpen = False Then
+        If Not frmMain.Connection.Connected OrElse frmMain.SerialPort1 Is Nothing OrElse frmMain.SerialPort1.IsOpen = False Then
             ClosingMessage = "No instrument is connected. The firmware was not sent."
             Me.Close()
             Return
@@ -42,6 +42,7 @@ Public Class _7000A_FirmwareUpgradeUI
         For Each b As Byte In image
             crc = CByte((CInt(crc) + b) And &HFF)
         Next
+        crc = CByte(((crc Xor &HFF) + 1) And &HFF) ' the two's complement, as TorvaRia's CalculateFileCRC: image and checksum add to 0
 
         Button_Upgrade.Enabled = False
         ProgressBar_Image.Maximum = image.Length

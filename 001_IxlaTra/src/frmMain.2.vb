@@ -244,7 +244,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region " CONNECTION Variables "
-    Private Connection As New ConnectionStruct()
+    Friend Connection As New ConnectionStruct()
 
     Private PortNameIndexSave As Integer = 0
 
@@ -258,8 +258,6 @@ Partial Public Class frmMain
 #End Region
 
 #Region " DOWNLOAD Variables "
-
-    Private VI_8100 As New frm8100VI
 
     Private ChangingSpliceZones As Boolean = False
     Public CursorOnSplicePoint As Integer = -1

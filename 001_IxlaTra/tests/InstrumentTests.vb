@@ -68,20 +68,28 @@ Public Class InstrumentTests
         Return app.Run(Function() app.Form.TSB_ConnectionStatus.Text & "|" & app.Form.TSB_ConnectionStatus.ToolTipText & "|" & app.Form.TSB_Connect.ToolTipText)
     End Function
 
+    ''' <summary>The status icon says the instrument is connected (not only pending authentication, as while a plugged port is tried).</summary>
+    Private Function ShowsConnected() As Boolean
+        Return Status().StartsWith("Connected|" & IxlaTra.My.Resources.Resources.str_Connected_to_Instrument & "|")
+    End Function
+
     ''' <summary>Plugs the model in and waits until the program shows it connected and listens.</summary>
     Private Sub Plug(model As String, modelName As String)
         inst = New Instrument(model)
         Try
-            ProgramHarness.WaitFor(Function() Status().StartsWith("Connected|") AndAlso Status().EndsWith(modelName) AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
+            ProgramHarness.WaitFor(Function() ShowsConnected() AndAlso Status().EndsWith(modelName) AndAlso app.Run(Function() app.Form.SerialPort1?.IsOpen), 40)
         Catch ex As TimeoutException
             Throw New TimeoutException(Status() & " / stand-in: " & inst.Logged)
         End Try
     End Sub
 
-    ''' <summary>Clicks the status icon (which asks to unplug the cable) and unplugs the stand-in.</summary>
+    ''' <summary>Clicks the status icon, which asks to unplug the cable before OK: unplugs the stand-in, then OK.</summary>
     Private Sub Unplug()
-        If Status().StartsWith("Connected|") Then
-            Answer(Result(DialogResult.OK))
+        If ShowsConnected() Then
+            Answer(Sub(f)
+                       inst.Dispose()
+                       f.DialogResult = DialogResult.OK
+                   End Sub)
             app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
             ProgramHarness.WaitFor(Function() Status().StartsWith("Disconnected"))
         End If
@@ -226,15 +234,20 @@ Public Class InstrumentTests
         Plug("scope", "Video Scope")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scope") AndAlso File.Exists(Landed("PORT-3.bmp")), 120)
         Thread.Sleep(500)
-        Dim bmp As Byte() = File.ReadAllBytes(Landed("PORT-2.bmp"))
-        Dim gray As Byte() = inst.Link.Gray(240, 229, 2, 160, 255)
-        Assert.Equal(54 + 3 * 54889, bmp.Length)
-        Assert.Equal(app.Form.ScopeToRGBConvert(gray(5000)), bmp(54 + 3 * 5000))
+        ' The image is the scope's picture as the program's BMP header declares it.
+        Dim gray As Byte() = inst.Link.Gray(240, 228, 2, 160, 255)
+        Using bmp As New Bitmap(Landed("PORT-2.bmp"))
+            Assert.Equal(New Size(240, 228), bmp.Size)
+            Assert.Equal(0, Enumerable.Range(0, 240 * 228).Count(Function(i) bmp.GetPixel(i Mod 240, i \ 240).G <> app.Form.ScopeToRGBConvert(gray(i))))
+        End Using
         inst.Link.Command("scp")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("SCOPE2.bmp")), 60)
         ' Unplugged, the program asks again about the scope (the model stays until another connects): No.
         ' The unplug message and that prompt may come in either order.
-        Dim unplugThenNo As Action(Of Form) = Sub(f) f.DialogResult = If(f.Text = "Video Scope", DialogResult.No, DialogResult.OK)
+        Dim unplugThenNo As Action(Of Form) = Sub(f)
+                                                  If f.Text <> "Video Scope" Then inst.Dispose()
+                                                  f.DialogResult = If(f.Text = "Video Scope", DialogResult.No, DialogResult.OK)
+                                              End Sub
         Dim answers As Thread = Answer(unplugThenNo, unplugThenNo)
         app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
         Assert.True(answers.Join(30000))
@@ -242,15 +255,26 @@ Public Class InstrumentTests
         inst = Nothing
     End Sub
 
-    <Fact>
-    Public Sub DumpsTheDataflashFromTheDebugConsole()
-        Plug("7000a", "FTE-7000-A (OTDR)")
-        Dim first As Integer = inst.Link.Files(0).Address - 100
+    ''' <summary>Types dbg in the main window, which opens the debug console.</summary>
+    Private Function OpenDebugConsole() As frmDebug
         For Each c As Char In "dbg"
             app.Run(Sub() GetType(Form).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(app.Form, {New KeyPressEventArgs(c)}))
         Next
         Dim debug As frmDebug = app.Run(Function() IxlaTra.My.MyProject.Forms.frmDebug)
         Assert.True(app.Run(Function() debug.Visible))
+        Return debug
+    End Function
+
+    ''' <summary>How many times the stand-in has logged the line.</summary>
+    Private Function Times(line As String) As Integer
+        Return inst.Logged.Split({line}, StringSplitOptions.None).Length - 1
+    End Function
+
+    <Fact>
+    Public Sub DumpsTheDataflashFromTheDebugConsole()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim first As Integer = inst.Link.Files(0).Address - 100
+        Dim debug As frmDebug = OpenDebugConsole()
         Answer(Choose(Path.Combine(dir, "flash.bin")), Result(DialogResult.OK))
         app.Run(Sub()
                     debug.TextBox_DumpDataflash_From.Text = first.ToString()
@@ -265,6 +289,26 @@ Public Class InstrumentTests
     End Sub
 
     <Fact>
+    Public Sub DownloadsTheRamCodeFromTheDebugConsole()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim debug As frmDebug = OpenDebugConsole()
+        Dim handshakes As Integer = Times("got 0xF3")
+        ' "Close this window then begin code download on OTDR", then the outcome.
+        Dim answers As Thread = Answer(Result(DialogResult.OK), Result(DialogResult.OK))
+        app.Form.BeginInvoke(Sub() debug.Button_DownloadRAMCode.PerformClick())
+        ProgramHarness.WaitFor(Function() Times("got 0xF3") > handshakes)
+        ' While it waits for the OTDR to begin, the program still answers.
+        Dim answering As Boolean = app.Form.BeginInvoke(Sub() Return).AsyncWaitHandle.WaitOne(5000)
+        inst.Link.Command("code")
+        Assert.True(answers.Join(30000))
+        Assert.True(answering)
+        Dim code As String = Path.GetFullPath("c:\code.bin")
+        Assert.Equal(inst.Link.RamCode(), File.ReadAllBytes(code))
+        File.Delete(code)
+        app.Run(Sub() debug.Close())
+    End Sub
+
+    <Fact>
     Public Sub FileTransferListsProjectsAndFilesAndFetchesTheChosenOnes()
         Plug("7000a", "FTE-7000-A (OTDR)")
         app.Run(Sub() app.Form.Menu_Features_FileTransfer_Click(Nothing, EventArgs.Empty))
@@ -273,8 +317,13 @@ Public Class InstrumentTests
         Dim rows As String = app.Run(Function() String.Join(",", browser.ListView_FileTransfer_ProjectsOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text)) & "|" &
                                          String.Join(",", browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & ":" & i.SubItems(2).Text & ":" & i.SubItems(3).Text)))
         Assert.Equal("[DEFAULT],RING-NORTH,CAMPUS|" & String.Join(",", inst.Link.Files.Select(Function(f) f.Type & ":" & inst.Link.Projects(f.Project) & ":" & f.Name)), rows)
+        app.Run(Sub() browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files"))
+        ' The project, name and date columns are wide enough for their text.
+        Dim cut As String = app.Run(Function() String.Join(",", From i In browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem), c In {2, 3, 4}
+                                                                Where TextRenderer.MeasureText(i.SubItems(c).Text, i.ListView.Font).Width > i.ListView.Columns(c).Width Select i.SubItems(c).Text))
+        Assert.Equal("", cut)
+        Dim leaves As Integer = Times("got 0x04")
         app.Run(Sub()
-                    browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files")
                     browser.TextBox_FileTransfer_SavePath.Text = dir
                     For Each i As ListViewItem In browser.ListView_FileTransfer_FilesOnInstrument.Items
                         i.Checked = True
@@ -282,7 +331,7 @@ Public Class InstrumentTests
                     browser.Button_TransferFiles.PerformClick()
                 End Sub)
         ProgramHarness.WaitFor(Function() app.Run(Function() Not browser.Visible), 60)
-        Assert.Contains("got 0x04", inst.Logged)
+        ProgramHarness.WaitFor(Function() Times("got 0x04") > leaves)
         Dim stored As Byte() = inst.Link.Files.First(Function(f) f.Name = "RING1550").Data
         Assert.Equal(stored.Skip(41).Take(stored.Length - 44), File.ReadAllBytes(Landed("RING1550.sor")))
         Assert.Equal(inst.Link.Files.First(Function(f) f.Name = "CAMP-LOSS").Data, File.ReadAllBytes(Landed("CAMP-LOSS.lts")))
@@ -335,6 +384,21 @@ Public Class InstrumentTests
         Assert.Contains("firmware image of 262144 bytes accepted", inst.Logged)
         Assert.Equal(image.Take(200000).Concat(New Byte(62143) {}), inst.Link.Firmware)
         Assert.Equal("Complete", shown)
+    End Sub
+
+    <Fact>
+    Public Sub FirmwareUpgradeWithNoInstrumentConnectedSendsNothingAndSaysSo()
+        File.WriteAllBytes(Path.Combine(dir, "fw.bin"), {1, 2, 3})
+        Dim ui As _7000A_FirmwareUpgradeUI = Nothing
+        Answer(Sub(f)
+                   ui = CType(f, _7000A_FirmwareUpgradeUI)
+                   ui.OpenFileDialog1.InitialDirectory = dir
+                   f.BeginInvoke(Sub() ui.Button_Upgrade.PerformClick())
+               End Sub,
+               Choose(Path.Combine(dir, "fw.bin")),
+               Result(DialogResult.OK))
+        app.Run(Sub() app.Form.Menu_Help_7000AFirmwareUpdate_Click(Nothing, EventArgs.Empty))
+        Assert.Equal("No instrument is connected. The firmware was not sent.", ui.ClosingMessage)
     End Sub
 
     <Fact>

@@ -3,7 +3,8 @@
 ' Scope (model 4). It beacons "TTI"<BRR> until the PC logs in (0xCB -> 4D model verHi verLo), answers
 ' the hot-plug check (0x04), F3 ('K'), the file browser ('F' projects, 'G' files, 0x48 fetch), the
 ' resource upload (0x07, "TTI" c c len data -> 'K'), the scope request (0x10), the dataflash dump
-' (0x3C from to) and the firmware image (0x20 crc image -> 'K'), and pushes files on operator words.
+' (0x3C from to) and the firmware image (0x20 crc image -> 'K'), and pushes files on operator words
+' (the OTDRs' "code": length, RAM code and its sum, which the debug console reads back after F3).
 ' On 100 it speaks the remote front panel's protocol (TorvaRiaLink.vb) until the panel closes (0xFE).
 ' Every byte is computed from the simulated fiber of Fiber.vb and the instrument's own files.
 
@@ -22,7 +23,7 @@ Public Class IxlaTraLink
 
     ''' <summary>The pushes each model makes, as operator words.</summary>
     Public Shared ReadOnly Pushes As New Dictionary(Of Integer, String()) From {
-        {12, {"sor", "lts", "scp", "pjt"}}, {0, {"start"}}, {13, {"osa"}}, {4, {"scope", "scp"}}}
+        {12, {"sor", "lts", "scp", "pjt", "code"}}, {0, {"start", "code"}}, {13, {"osa"}}, {4, {"scope", "scp"}}}
 
     Public Class StoredFile
         Public Address As Integer
@@ -47,6 +48,7 @@ Public Class IxlaTraLink
     Public Stopping As Boolean
     Private ReadOnly queue As New ConcurrentQueue(Of String)
     Private identifiedUntil As Date
+    Private lastHandshake As Date
 
     Public Sub New(port As VirtualPort, otdr As Otdr, log As TextWriter, modelName As String)
         Me.port = port
@@ -126,6 +128,8 @@ Public Class IxlaTraLink
                 identifiedUntil = Date.Now.AddSeconds(2)
             Case &HF3
                 port.Write({&H4B})
+                lastHandshake = Date.Now
+                log.WriteLine("got 0xF3: 'K'")
                 If Not Connected AndAlso Date.Now <= identifiedUntil Then log.WriteLine("PC connected")
                 Connected = Connected OrElse Date.Now <= identifiedUntil
             Case &H4
@@ -235,7 +239,7 @@ Public Class IxlaTraLink
         Loop
     End Sub
 
-    ''' <summary>After 0x20: the CRC byte (sum of the image bytes mod 256), then the image; 'K' if they agree.</summary>
+    ''' <summary>After 0x20: the CRC byte (the two's complement of the image's byte sum), then the image; 'K' if image and CRC add to 0 mod 256.</summary>
     Private Sub ReceiveFirmware()
         Dim crc As Integer = port.ReadByte(3000)
         Dim image As Byte() = ReadBytes(FirmwareSize, 3000)
@@ -248,12 +252,12 @@ Public Class IxlaTraLink
         For Each b As Byte In image
             sum = (sum + b) And &HFF
         Next
-        If sum = crc Then
+        If ((sum + crc) And &HFF) = 0 Then
             Firmware = image
             log.WriteLine("firmware image of {0} bytes accepted (CRC 0x{1:X2})", image.Length, crc)
             port.Write({&H4B})
         Else
-            log.WriteLine("firmware image rejected: CRC 0x{0:X2}, sent 0x{1:X2}", sum, crc)
+            log.WriteLine("firmware image rejected: bytes sum to 0x{0:X2}, CRC 0x{1:X2} does not make it 0", sum, crc)
             port.Write({CByte(AscW("E"c))})
         End If
     End Sub
@@ -300,6 +304,15 @@ Public Class IxlaTraLink
                 Next
                 all.Add(&HFF)
                 Send(all.ToArray(), 10)
+            Case "code"
+                ' The operator began the code download. The PC discards what comes within 250 ms
+                ' of its F3 handshake, so the code goes no sooner than 500 ms after it.
+                Thread.Sleep(CInt(Math.Max(0, 500 - (Date.Now - lastHandshake).TotalMilliseconds)))
+                Dim code As Byte() = RamCode()
+                Dim all As New List(Of Byte)
+                BE(all, code.Length, 4)
+                all.AddRange(code)
+                Send(all.ToArray(), 4)
             Case "osa"
                 ' The PC takes a pushed record as its first 1056 bytes.
                 Dim osa As Byte() = OsaFile("SPECTRUM-1").Take(1056).ToArray()
@@ -313,7 +326,13 @@ Public Class IxlaTraLink
                     If k < 3 Then
                         record(0) = &HAA
                         Array.Copy(Ascii(("PORT-" & (k + 1)).PadRight(12)), 0, record, 1, 12)
-                        Array.Copy(Gray(240, 229, k + 1, 160, 255), 0, record, 23, 54889)
+                        ' The image the PC's BMP header declares: 240 x 228, rows from the bottom; the
+                        ' record's last 169 pixel bytes are black.
+                        Dim face As Byte() = Gray(240, 228, k + 1, 160, 255)
+                        For y As Integer = 0 To 227
+                            Array.Copy(face, (227 - y) * 240, record, 23 + y * 240, 240)
+                        Next
+                        Array.Copy(Filled(169, 160), 0, record, 23 + 240 * 228, 169)
                     End If
                     all.AddRange(record)
                 Next
@@ -423,6 +442,23 @@ Public Class IxlaTraLink
             data(50 + (i Xor 1)) = CByte(255 - (255 - px(i)) \ 3)
         Next
         Return data
+    End Function
+
+    ''' <summary>
+    ''' The code in the OTDR's RAM as the debug console reads it back: model, version and the start
+    ''' of the firmware image it runs (erased flash before any upgrade), then the 16-bit sum of its
+    ''' big-endian words; 4094 bytes in all, as the PC waits until its port holds them and a pty
+    ''' holds no more than 4095.
+    ''' </summary>
+    Public Function RamCode() As Byte()
+        Dim code As New List(Of Byte) From {CByte(Model), CByte(Version >> 8), CByte(Version And &HFF), 0}
+        code.AddRange(If(Firmware, Filled(FirmwareSize, &HFF)).Take(4088))
+        Dim sum As Integer
+        For i As Integer = 0 To code.Count - 1 Step 2
+            sum = (sum + code(i) * 256 + code(i + 1)) And &HFFFF
+        Next
+        BE(code, sum, 2)
+        Return code.ToArray()
     End Function
 
     ''' <summary>A stored 7000-A OTDR file: a 41-byte header, the .sor, "EOF".</summary>
