@@ -1,17 +1,11 @@
-Imports System.Drawing
-Imports System.IO
-Imports System.Threading
-Imports IxlaTra
-Imports OtdrStandIn
-
 ''' <summary>
 ''' The stand-in instrument (stubs/OtdrStandIn, IxlaTraLink) as one model on a virtual port the
-''' program lists (/dev/ttyUSB7, a socat pty), with what it logs.
+''' program lists (/dev/ttyUSB47, the tests' own, a socat pty), with what it logs.
 ''' </summary>
 Public Class Instrument
     Implements IDisposable
 
-    Public Const PortPath As String = "/dev/ttyUSB7"
+    Public Const PortPath As String = "/dev/ttyUSB47"
     Public ReadOnly Port As New VirtualPort(PortPath)
     Public ReadOnly Link As IxlaTraLink
     Private ReadOnly log As New StringWriter
@@ -86,7 +80,7 @@ Public Class InstrumentTests
     ''' <summary>Clicks the status icon, which asks to unplug the cable before OK: unplugs the stand-in, then OK.</summary>
     Private Sub Unplug()
         If ShowsConnected() Then
-            Answer(Sub(f)
+            app.Answer(Sub(f)
                        inst.Dispose()
                        f.DialogResult = DialogResult.OK
                    End Sub)
@@ -97,63 +91,9 @@ Public Class InstrumentTests
         inst = Nothing
     End Sub
 
-    ''' <summary>
-    ''' Answers the next dialogs (message boxes and file dialogs, on whichever thread shows them)
-    ''' in turn: each step gets the dialog and sets its DialogResult.
-    ''' </summary>
-    Private Function Answer(ParamArray steps As Action(Of Form)()) As Thread
-        Dim seen As List(Of Form) = app.Run(Function() Application.OpenForms.Cast(Of Form).ToList())
-        Dim t As New Thread(Sub()
-                                For Each [step] As Action(Of Form) In steps
-                                    Dim f As Form = Nothing
-                                    Try
-                                        ProgramHarness.WaitFor(Function()
-                                                                   f = app.Run(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) Not seen.Contains(x) AndAlso x.Visible AndAlso x.IsHandleCreated))
-                                                                   Return f IsNot Nothing
-                                                               End Function, 120)
-                                    Catch ex As TimeoutException
-                                        Return ' the test fails on its own
-                                    End Try
-                                    seen.Add(f)
-                                    Thread.Sleep(200)
-                                    f.Invoke([step], f)
-                                Next
-                            End Sub)
-        t.IsBackground = True
-        t.Start()
-        Return t
-    End Function
-
-    ''' <summary>Types a path into a file dialog's name box and presses its accept button.</summary>
-    Private Shared Function Choose(file As String) As Action(Of Form)
-        Return Sub(f)
-                   Dim boxes As New List(Of Control)({f})
-                   Dim i As Integer
-                   While i < boxes.Count
-                       boxes.AddRange(boxes(i).Controls.Cast(Of Control))
-                       i += 1
-                   End While
-                   boxes.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                   CType(f.AcceptButton, Button).PerformClick()
-               End Sub
-    End Function
-
-    Private Shared Function Result(r As DialogResult) As Action(Of Form)
-        Return Sub(f) f.DialogResult = r
-    End Function
-
     Private Function Landed(name As String) As String
         Return Path.Combine(dir, name)
     End Function
-
-    ''' <summary>Waits until the file list shows the file, then double-clicks its row as a user does.</summary>
-    Private Sub OpenFromFileList(file As String)
-        ProgramHarness.WaitFor(Function() app.Run(Function() app.Form.ListView_FileList.Items.ContainsKey(file) AndAlso Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
-        app.Run(Sub()
-                    app.Form.ListView_FileList.Items(file).Selected = True
-                    GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(app.Form.ListView_FileList, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
-                End Sub)
-    End Sub
 
     <Fact>
     Public Sub ConnectsIdentifiesTheModelAndDisconnectsOnTheIconClick()
@@ -180,7 +120,7 @@ Public Class InstrumentTests
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(project & "FACE-1.bmp"))
         Assert.Equal(inst.Link.LtsFile(1), File.ReadAllBytes(project & "LOSS-1.lts"))
         ' The .sor is listed in the OTDR tab and opens in its graph.
-        OpenFromFileList(project & "FIBER1550.sor")
+        app.DoubleClickFile("FIBER1550.sor")
         Assert.Equal(1550000, app.Run(Function() app.Form.OTDR.Graph.PrimaryTrace.WavelengthInPicometers))
         app.Run(Sub()
                     app.Form.ClearTraces()
@@ -216,7 +156,7 @@ Public Class InstrumentTests
         ' the long pulse (1000 ns), the points from the zero offset (20) on, and the connector's
         ' reflection at 12.4 km.
         app.Run(Sub() app.Form.FileList_ContextMenuStrip_Refresh.PerformClick())
-        OpenFromFileList(Landed("FIBER01.131.sor"))
+        app.DoubleClickFile("FIBER01.131.sor")
         Dim t As OTDR_Trace_Class = app.Run(Function() app.Form.OTDR.Graph.PrimaryTrace)
         Assert.Equal(1310000, t.WavelengthInPicometers)
         Assert.Equal(1000, t.PulseWidthInNanoseconds)
@@ -227,7 +167,7 @@ Public Class InstrumentTests
 
     <Fact>
     Public Sub DownloadsTheVideoScopesImagesWhenAskedAndTakesItsScpPush()
-        Answer(Result(DialogResult.Yes), Sub(f)
+        app.Answer(ProgramHarness.Result(DialogResult.Yes), Sub(f)
                                              app.Form.FolderBrowserDialog_ScopeSave.SelectedPath = dir
                                              f.DialogResult = DialogResult.OK
                                          End Sub)
@@ -248,9 +188,9 @@ Public Class InstrumentTests
                                                   If f.Text <> "Video Scope" Then inst.Dispose()
                                                   f.DialogResult = If(f.Text = "Video Scope", DialogResult.No, DialogResult.OK)
                                               End Sub
-        Dim answers As Thread = Answer(unplugThenNo, unplugThenNo)
+        Dim answers = app.Answer(unplugThenNo, unplugThenNo)
         app.Run(Sub() app.Form.TSB_ConnectionStatus.PerformClick())
-        Assert.True(answers.Join(30000))
+        answers()
         inst.Dispose()
         inst = Nothing
     End Sub
@@ -275,7 +215,7 @@ Public Class InstrumentTests
         Plug("7000a", "FTE-7000-A (OTDR)")
         Dim first As Integer = inst.Link.Files(0).Address - 100
         Dim debug As frmDebug = OpenDebugConsole()
-        Answer(Choose(Path.Combine(dir, "flash.bin")), Result(DialogResult.OK))
+        app.Answer(ProgramHarness.Choose(Path.Combine(dir, "flash.bin")), ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub()
                     debug.TextBox_DumpDataflash_From.Text = first.ToString()
                     debug.TextBox_DumpDataflash_To.Text = (first + 1000).ToString()
@@ -294,13 +234,13 @@ Public Class InstrumentTests
         Dim debug As frmDebug = OpenDebugConsole()
         Dim handshakes As Integer = Times("got 0xF3")
         ' "Close this window then begin code download on OTDR", then the outcome.
-        Dim answers As Thread = Answer(Result(DialogResult.OK), Result(DialogResult.OK))
+        Dim answers = app.Answer(ProgramHarness.Result(DialogResult.OK), ProgramHarness.Result(DialogResult.OK))
         app.Form.BeginInvoke(Sub() debug.Button_DownloadRAMCode.PerformClick())
         ProgramHarness.WaitFor(Function() Times("got 0xF3") > handshakes)
         ' While it waits for the OTDR to begin, the program still answers.
         Dim answering As Boolean = app.Form.BeginInvoke(Sub() Return).AsyncWaitHandle.WaitOne(5000)
         inst.Link.Command("code")
-        Assert.True(answers.Join(30000))
+        answers()
         Assert.True(answering)
         Dim code As String = Path.GetFullPath("c:\code.bin")
         Assert.Equal(inst.Link.RamCode(), File.ReadAllBytes(code))
@@ -353,7 +293,7 @@ Public Class InstrumentTests
         IO.Compression.ZipFile.CreateFromDirectory(src, Path.Combine(dir, "res.zip"))
         app.Run(Sub() app.Form.Menu_Help_LoadResourceFiles_Click(Nothing, EventArgs.Empty))
         Dim upload As UploadResourcesUI = app.Run(Function() IxlaTra.My.MyProject.Forms.UploadResourcesUI)
-        Answer(Choose(Path.Combine(dir, "res.zip")), Result(DialogResult.OK))
+        app.Answer(ProgramHarness.Choose(Path.Combine(dir, "res.zip")), ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub()
                     upload.OpenFileDialog1.InitialDirectory = dir
                     upload.Button_Go.PerformClick()
@@ -371,11 +311,11 @@ Public Class InstrumentTests
         inst.Link.Gray(512, 512, 3, 0, 255).CopyTo(image, 0)
         File.WriteAllBytes(Path.Combine(dir, "fw.bin"), image.Take(200000).ToArray())
         Dim shown As String = Nothing
-        Answer(Sub(f)
+        app.Answer(Sub(f)
                    CType(f, _7000A_FirmwareUpgradeUI).OpenFileDialog1.InitialDirectory = dir
                    f.BeginInvoke(Sub() CType(f, _7000A_FirmwareUpgradeUI).Button_Upgrade.PerformClick())
                End Sub,
-               Choose(Path.Combine(dir, "fw.bin")),
+               ProgramHarness.Choose(Path.Combine(dir, "fw.bin")),
                Sub(f)
                    shown = f.Text
                    f.DialogResult = DialogResult.OK
@@ -390,13 +330,13 @@ Public Class InstrumentTests
     Public Sub FirmwareUpgradeWithNoInstrumentConnectedSendsNothingAndSaysSo()
         File.WriteAllBytes(Path.Combine(dir, "fw.bin"), {1, 2, 3})
         Dim ui As _7000A_FirmwareUpgradeUI = Nothing
-        Answer(Sub(f)
+        app.Answer(Sub(f)
                    ui = CType(f, _7000A_FirmwareUpgradeUI)
                    ui.OpenFileDialog1.InitialDirectory = dir
                    f.BeginInvoke(Sub() ui.Button_Upgrade.PerformClick())
                End Sub,
-               Choose(Path.Combine(dir, "fw.bin")),
-               Result(DialogResult.OK))
+               ProgramHarness.Choose(Path.Combine(dir, "fw.bin")),
+               ProgramHarness.Result(DialogResult.OK))
         app.Run(Sub() app.Form.Menu_Help_7000AFirmwareUpdate_Click(Nothing, EventArgs.Empty))
         Assert.Equal("No instrument is connected. The firmware was not sent.", ui.ClosingMessage)
     End Sub
@@ -413,7 +353,7 @@ Public Class InstrumentTests
                     app.Form.Tab_Control.SelectedIndex = 1
                     app.Form.FileList_Refresh()
                 End Sub)
-        OpenFromFileList(Landed("SPECTRUM-1.osa"))
+        app.DoubleClickFile("SPECTRUM-1.osa")
         Dim p() As Double = OsaWriter.DwdmPowers(1)
         Assert.Equal(p.Length, app.Run(Function() app.Form.OSAFileData.NumChannels))
         Assert.Equal(p(0), app.Run(Function() app.Form.OSA_Graph.GraphPane.CurveList(0).Points(1).Y), 2)

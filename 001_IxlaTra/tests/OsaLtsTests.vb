@@ -1,11 +1,3 @@
-Imports System.Drawing
-Imports System.Drawing.Printing
-Imports System.IO
-Imports System.Reflection
-Imports System.Threading
-Imports IxlaTra
-Imports OtdrStandIn
-
 ''' <summary>
 ''' The OSA and LTS tabs' jobs on files the stand-in writes (OsaWriter, LtsWriter), each run as the
 ''' user starts it: a folder, a double-click in the file list, toolbar and menu items, dialogs answered.

@@ -1,10 +1,3 @@
-Imports System.Drawing
-Imports System.IO
-Imports System.Reflection
-Imports System.Threading
-Imports IxlaTra
-Imports OtdrStandIn
-
 ''' <summary>
 ''' The OTDR tab's file, graph, analysis and print jobs, run in the program's own window on .sor
 ''' files the stand-in instrument writes (SorWriter: feeder 1310/1550 nm and its far-end 1550 nm

@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports IxlaTra
-
 ' The Connect button's job (the instrument's remote front panel), with the instrument helpers of
 ' InstrumentTests.vb.
 Partial Public Class InstrumentTests
@@ -10,15 +7,10 @@ Partial Public Class InstrumentTests
         Return app.Run(Function() GetType(TorvaRia.Main).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(panel))
     End Function
 
-    ''' <summary>A click on the toolbar's Connect button (Mono's PerformClick does not reach the strip's ItemClicked).</summary>
-    Private Sub ClickConnect()
-        app.Run(Sub() GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app.Form.MainToolStrip, {New ToolStripItemClickedEventArgs(app.Form.TSB_Connect)}))
-    End Sub
-
     <Fact>
     Public Sub ConnectOpensThe7000APanelOnTheInstrumentsPortAndClosingItConnectsAgain()
         Plug("7000a", "FTE-7000-A (OTDR)")
-        ClickConnect()
+        app.ClickToolBarButton(app.Form.TSB_Connect)
         Dim panel As frmOTR700VI = app.Run(Function() Application.OpenForms.OfType(Of frmOTR700VI).Single())
         Assert.StartsWith("Disconnected|", Status())
         ' The stand-in's trace and events, over the remote-panel protocol.
@@ -35,7 +27,7 @@ Partial Public Class InstrumentTests
     Public Sub ConnectOpensThe8100PanelAgainOnceItWasClosed()
         Plug("8100", "FTE-8100 (OSA)")
         For i As Integer = 1 To 2
-            ClickConnect()
+            app.ClickToolBarButton(app.Form.TSB_Connect)
             Dim panel As frm8100VI = app.Run(Function() Application.OpenForms.OfType(Of frm8100VI).Single())
             ProgramHarness.WaitFor(Function() PanelCtl(panel, "Graph").GraphPane.CurveList.Count > 0)
             app.Run(Sub() panel.Close())

@@ -1,5 +1,3 @@
-Imports IxlaTra
-
 Public Class PassFailTests
 
     <Fact>

@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports System.Threading
-Imports IxlaTra
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

@@ -1,5 +1,3 @@
-Imports IxlaTra
-
 <Collection("frmMain")>
 Public Class StartTests
 
