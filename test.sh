@@ -31,8 +31,10 @@ for t in $TESTS; do
     echo "running again after Mono's native crash: all of $t"
   done
   [ $rc = 0 ] || status=1
+  passed=$((passed + tt - e - f - s)); skipped=$((skipped + s))
+  # A run that fails with no failed test (a crash after the tests) counts as one failure.
   [ $rc = 0 ] || [ $((e + f)) -gt 0 ] || f=$((f + 1))
-  failed=$((failed + e + f)); skipped=$((skipped + s)); passed=$((passed + tt - e - f - s))
+  failed=$((failed + e + f))
 done
 echo "$passed passed, $failed failed, $skipped skipped"
 rm -f "$out"

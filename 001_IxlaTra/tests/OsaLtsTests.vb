@@ -22,7 +22,7 @@ Public Class OsaLtsTests
                     Global.IxlaTra.My.MySettings.Default.FileDirectory = oldDir
                     app.Form.Tab_Control.SelectedIndex = 0
                 End Sub)
-        ProgramHarness.WaitFor(Function() app.Run(Function() Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
+        app.WaitForFileList()
         Directory.Delete(dir, True)
     End Sub
 

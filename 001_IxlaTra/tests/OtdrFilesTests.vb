@@ -34,7 +34,7 @@ Public Class OtdrFilesTests
                     app.Form.Tab_Control.SelectedIndex = 0
                     app.Form.FileList_Refresh()
                 End Sub)
-        ProgramHarness.WaitFor(Function() app.Run(Function() Not app.Form.BackgroundWorker_UpdateFileList.IsBusy))
+        app.WaitForFileList()
     End Sub
 
 #Region "Driving the window"
@@ -78,7 +78,11 @@ Public Class OtdrFilesTests
         app.DoubleClickFile(secondaryName)
         Dim shown = app.Answer(answerWith)
         app.Run(feature)
-        Return shown()
+        Dim text = shown()
+        ' A feature that saves refreshes the list; the next unloading saves again, so wait for the
+        ' list as the user sees it (its worker reads an empty file in the instant a save begins).
+        app.WaitForFileList()
+        Return text
     End Function
 
     Private Function Primary() As OTDR_Trace_Class
@@ -632,11 +636,7 @@ Public Class OtdrFilesTests
                                                      Using restarted As New frmMain()
                                                          restarted.InitializeMenus()
                                                          Dim checked = CType(restarted.TSB_LossMode.DropDownItems(0), ToolStripMenuItem).CheckState
-                                                         ' Its toolbar items are on no toolbar, so the window's Dispose leaves them (and
-                                                         ' Mono's finalizer fails on a drop-down's text box at exit).
-                                                         For Each field In GetType(frmMain).GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Where(Function(x) GetType(ToolStripItem).IsAssignableFrom(x.FieldType))
-                                                             CType(field.GetValue(restarted), ToolStripItem)?.Dispose()
-                                                         Next
+                                                         ProgramHarness.DisposeToolStripItems(restarted)
                                                          Return checked
                                                      End Using
                                                  End Function))

@@ -100,6 +100,11 @@ Public Class ProgramHarness
                End Sub
     End Function
 
+    ''' <summary>Waits until the file list's refresh (a worker reading each file) is over.</summary>
+    Public Sub WaitForFileList()
+        WaitFor(Function() Run(Function() Not Form.BackgroundWorker_UpdateFileList.IsBusy))
+    End Sub
+
     ''' <summary>Selects these files' rows in the file list (once it has them and is not refilling).</summary>
     Public Sub SelectFiles(ParamArray names() As String)
         WaitFor(Function() Run(Function()
@@ -130,8 +135,22 @@ Public Class ProgramHarness
         Thread.Sleep(300)
     End Sub
 
+    ''' <summary>
+    ''' Disposes the window's toolbar items. The items of the tabs not shown are on no toolbar, so the
+    ''' window's Dispose leaves them, and Mono's finalizer of a drop-down's text box measures its text
+    ''' with GDI+ on the finalizer thread, which fails and ends the test run.
+    ''' </summary>
+    Public Shared Sub DisposeToolStripItems(window As frmMain)
+        For Each field In GetType(frmMain).GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Where(Function(x) GetType(ToolStripItem).IsAssignableFrom(x.FieldType))
+            CType(field.GetValue(window), ToolStripItem)?.Dispose()
+        Next
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
-        Run(Sub() Form.Close())
+        Run(Sub()
+                AddHandler Form.FormClosed, Sub() DisposeToolStripItems(Form)
+                Form.Close()
+            End Sub)
         ui.Join(20000)
     End Sub
 
