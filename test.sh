@@ -18,7 +18,9 @@ for t in $TESTS; do
     rc=0
     # Into a file, not a pipe: a socat that a crashed test leaves running would hold a pipe open.
     # The run gets a session of its own, so that what it leaves running (socat) ends with it.
-    LD_PRELOAD=$PWD/stubs/ptyshim.so setsid xvfb-run -a timeout -k 10 600 mono "$runner" "$dll" -noshadow "$@" > "$out" 2>&1 &
+    # MONO_DEBUG=no-gdb-backtrace: after a native crash Mono prints its report and exits; its
+    # debugger and telemetry dump could hang until the timeout.
+    LD_PRELOAD=$PWD/stubs/ptyshim.so MONO_DEBUG=no-gdb-backtrace setsid xvfb-run -a timeout -k 10 600 mono "$runner" "$dll" -noshadow "$@" > "$out" 2>&1 &
     sid=$!
     wait $sid || rc=$?
     pkill -s $sid || true

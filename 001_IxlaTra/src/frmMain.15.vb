@@ -77,9 +77,11 @@ Partial Public Class frmMain
                                 Next
 
                                 ' See if the instrument is connected by sending it some information and looking for a response
+                                Invoke(New MethodInvoker(Sub() ' the status icon on the window's thread, as MenuBar_Update
                                 TSB_ConnectionStatus.Image = My.Resources.Connect_Pending
                                 TSB_ConnectionStatus.Text = My.Resources.str_Connected
                                 TSB_ConnectionStatus.ToolTipText = My.Resources.str_Connection_pending_authentication
+                                End Sub))
                                 Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), TSB_ConnectionStatus.ToolTipText, TSB_ConnectionStatus.Bounds.X - 141, TSB_ConnectionStatus.Bounds.Y + 27)
 
                                 SerialPort1.BaudRate = 115600
@@ -252,6 +254,7 @@ Partial Public Class frmMain
                                         Connection.InstrumentModel = ModelName
                                         Connection.Connected = True
                                         Invoke(New MethodInvoker(AddressOf MenuBar_Update)) ' on the window's thread: Mono's controls break when another thread changes them
+                                        Invoke(New MethodInvoker(Sub() ' the status icon on the window's thread, as MenuBar_Update
                                         TSB_ConnectionStatus.Image = My.Resources.Connected
                                         TSB_Connect.ToolTipText = My.Resources.str_Start_VI & " " & Connection.InstrumentModel
                                         MainToolStrip.Refresh()
@@ -259,6 +262,7 @@ Partial Public Class frmMain
                                         ' Tell the PC GUI to update it's connection icon
                                         TSB_ConnectionStatus.Text = My.Resources.str_Connected
                                         TSB_ConnectionStatus.ToolTipText = My.Resources.str_Connected_to_Instrument
+                                        End Sub))
 
                                         ' Update connection tooltip
                                         Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), TSB_ConnectionStatus.ToolTipText, TSB_ConnectionStatus.Bounds.X - 139, TSB_ConnectionStatus.Bounds.Y + 27)
@@ -269,10 +273,12 @@ Partial Public Class frmMain
                                         Connection.BaudRate = 115200
                                     End If
                                 ElseIf TSB_ConnectionStatus.Text = My.Resources.str_Connected Then
+                                    Invoke(New MethodInvoker(Sub() ' the status icon on the window's thread, as MenuBar_Update
                                     TSB_ConnectionStatus.Image = My.Resources.Disconnected
                                     TSB_ConnectionStatus.Text = My.Resources.str_Disconnected
                                     ' Update connection tooltip
                                     TSB_ConnectionStatus.ToolTipText = My.Resources.str_Connection_Failed
+                                    End Sub))
                                     ScopeConnectionCheckTimer.Enabled = True
                                     Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), TSB_ConnectionStatus.ToolTipText, TSB_ConnectionStatus.Bounds.X - 141, TSB_ConnectionStatus.Bounds.Y + 27)
                                 End If
@@ -353,9 +359,11 @@ Partial Public Class frmMain
                 SafeBaseStream = Nothing
             End If
 
+            Invoke(New MethodInvoker(Sub() ' the status icon on the window's thread, as MenuBar_Update
             TSB_ConnectionStatus.Image = My.Resources.Disconnected
             TSB_ConnectionStatus.Text = My.Resources.str_Disconnected
             TSB_ConnectionStatus.ToolTipText = My.Resources.str_Disconnected & vbCr & My.Resources.str_Click_to_manually_connect
+            End Sub))
             ScopeConnectionCheckTimer.Enabled = True
 
             ' Update connection tooltip
@@ -363,7 +371,7 @@ Partial Public Class frmMain
 
             Connection.Connected = False
             Invoke(New MethodInvoker(AddressOf MenuBar_Update))
-            TSB_Connect.ToolTipText = My.Resources.str_Start_VI__Instrument_not_connected
+            Invoke(New MethodInvoker(Sub() TSB_Connect.ToolTipText = My.Resources.str_Start_VI__Instrument_not_connected))
         End Try
     End Sub
 
