@@ -58,14 +58,19 @@ Public Class Class_OTDR
     End Sub
     Public Sub ReloadPrimaryTrace()
         If Graph.PrimaryTrace Is Nothing Then Exit Sub
+        Dim unloaded As Boolean = False
         Try
             ' The path is read before the unload, so the reload does not depend on
             ' Graph.PrimaryTrace after the trace is removed.
             Dim filePath As String = Graph.PrimaryTrace.FilePath
             frmMain.UnloadTraceFromGraph(Graph.PrimaryTrace)
-            frmMain.LoadTelcordiaTraceFromPath(filePath)
+            unloaded = True
+            If Not frmMain.LoadTelcordiaTraceFromPath(filePath) Then MsgBox("The trace could not be reloaded: " & filePath, MsgBoxStyle.Exclamation)
         Catch ex As Exception
             ' can easily be that only one is loaded yet, so exiting here
+            If unloaded Then
+                MsgBox("The trace could not be reloaded: " & ex.Message, MsgBoxStyle.Exclamation)
+            End If
         End Try
     End Sub
 End Class
