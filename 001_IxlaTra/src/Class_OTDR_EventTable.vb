@@ -126,9 +126,9 @@ Public Class Class_OTDR_EventTable
         ListView.Columns(4).Text = My.Resources.str_Cumulative_Loss
         ListView.Font = New Font(ListView.Font.FontFamily.Name, 10)
 
-        ' Up to seven attempts are made. The first three shorten headers, then the font steps down
+        ' Up to eight attempts are made. The first three shorten headers, then the font steps down
         ' from 9 to 6 points, stopping at the first layout that fits.
-        For i As Integer = 0 To 6 ' shorten the headers, then the font, until the columns fit
+        For i As Integer = 0 To 7 ' shorten the headers, then the font, until the columns fit
 
             ' Get the total width of the listview header
             Dim total_header_width As Integer = AutoSize_Inner()
