@@ -386,8 +386,8 @@ Public Class Class_OTDR_Graph
             Cursors(1).Active = True
             'Cursor A inactive. 'We have to change the line and point to Cursor B
             Try
-                GraphControl.GraphPane.CurveList("SpliceCurve1").Color = Color.DarkRed
-                GraphControl.GraphPane.CurveList("SpliceCurve2").Color = Color.DarkRed
+                Cursors(1).SpliceZones(0).MyCurve.Color = Color.DarkRed
+                Cursors(1).SpliceZones(1).MyCurve.Color = Color.DarkRed
             Catch ex As Exception
 
             End Try
@@ -401,8 +401,8 @@ Public Class Class_OTDR_Graph
             Cursors(1).Active = False
             'Cursor B inactive. We have to change the line and point to Cursor A
             Try
-                GraphControl.GraphPane.CurveList("SpliceCurve1").Color = Color.DarkBlue
-                GraphControl.GraphPane.CurveList("SpliceCurve2").Color = Color.DarkBlue
+                Cursors(0).SpliceZones(0).MyCurve.Color = Color.DarkBlue
+                Cursors(0).SpliceZones(1).MyCurve.Color = Color.DarkBlue
             Catch ex As Exception
 
             End Try
