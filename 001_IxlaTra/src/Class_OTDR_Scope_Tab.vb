@@ -1,6 +1,8 @@
 Public Class Class_OTDR_Scope_Tab
     Public ScopeImage As PictureBox
     Public ScopeImage2 As PictureBox
+    Private PathImage As Image
+    Private PathImage2 As Image
 
     ''' <summary>
     ''' Both picture boxes come from the main form, which must exist when this object is built.
@@ -16,13 +18,19 @@ Public Class Class_OTDR_Scope_Tab
     ''' keeps that file open while the bitmap lives.
     ''' </summary>
     Public Sub SetImage(ByVal Path As String)
-        ScopeImage.Image = New Bitmap(Path)
+        Dim OldImage As Image = PathImage
+        PathImage = New Bitmap(Path)
+        ScopeImage.Image = PathImage
+        If OldImage IsNot Nothing Then OldImage.Dispose()
         ScopeImage.Size = ScopeImage.Image.Size
         ScopeImage2.Location = New Point(ScopeImage.Location.X + ScopeImage.Size.Width + 25, ScopeImage.Location.Y)
     End Sub
 
     Public Sub SetImage2(ByVal Path As String)
-        ScopeImage2.Image = New Bitmap(Path)
+        Dim OldImage As Image = PathImage2
+        PathImage2 = New Bitmap(Path)
+        ScopeImage2.Image = PathImage2
+        If OldImage IsNot Nothing Then OldImage.Dispose()
         ScopeImage2.Size = ScopeImage2.Image.Size
     End Sub
 
