@@ -167,22 +167,22 @@ Public Class Class_OTDR_Thresholds_Tab
                 ' here leaves Attenuation and Link Loss blank.
                 If t.WavelengthInPicometers = 850000 Then
                     If t.TestStandard.maxAttenuationAt850.Enabled = True Then UpdateCell(Cells.Attenuation, t.TestStandard.maxAttenuationAt850.Value.ToString("f2") & " dB/Km")
-                    If t.TestStandard.maxLinkLossAt850.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt850.Value.ToString("f2") & " dB/Km")
+                    If t.TestStandard.maxLinkLossAt850.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt850.Value.ToString("f2") & " dB")
                 ElseIf t.WavelengthInPicometers = 1300000 Then
                     If t.TestStandard.maxAttenuationAt1300.Enabled = True Then UpdateCell(Cells.Attenuation, t.TestStandard.maxAttenuationAt1300.Value.ToString("f2") & " dB/Km")
-                    If t.TestStandard.maxLinkLossAt1300.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1300.Value.ToString("f2") & " dB/Km")
+                    If t.TestStandard.maxLinkLossAt1300.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1300.Value.ToString("f2") & " dB")
                 ElseIf t.WavelengthInPicometers = 1310000 Then
                     If t.TestStandard.maxAttenuationAt1310.Enabled = True Then UpdateCell(Cells.Attenuation, t.TestStandard.maxAttenuationAt1310.Value.ToString("f2") & " dB/Km")
-                    If t.TestStandard.maxLinkLossAt1310.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1310.Value.ToString("f2") & " dB/Km")
+                    If t.TestStandard.maxLinkLossAt1310.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1310.Value.ToString("f2") & " dB")
                 ElseIf t.WavelengthInPicometers = 1490000 Then
                     If t.TestStandard.maxAttenuationAt1490.Enabled = True Then UpdateCell(Cells.Attenuation, t.TestStandard.maxAttenuationAt1490.Value.ToString("f2") & " dB/Km")
-                    If t.TestStandard.maxLinkLossAt1490.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1490.Value.ToString("f2") & " dB/Km")
+                    If t.TestStandard.maxLinkLossAt1490.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1490.Value.ToString("f2") & " dB")
                 ElseIf t.WavelengthInPicometers = 1550000 Then
                     If t.TestStandard.maxAttenuationAt1550.Enabled = True Then UpdateCell(Cells.Attenuation, t.TestStandard.maxAttenuationAt1550.Value.ToString("f2") & " dB/Km")
-                    If t.TestStandard.maxLinkLossAt1550.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1550.Value.ToString("f2") & " dB/Km")
+                    If t.TestStandard.maxLinkLossAt1550.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1550.Value.ToString("f2") & " dB")
                 ElseIf t.WavelengthInPicometers = 1625000 Then
                     If t.TestStandard.maxAttenuationAt1625.Enabled = True Then UpdateCell(Cells.Attenuation, t.TestStandard.maxAttenuationAt1625.Value.ToString("f2") & " dB/Km")
-                    If t.TestStandard.maxLinkLossAt1625.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1625.Value.ToString("f2") & " dB/Km")
+                    If t.TestStandard.maxLinkLossAt1625.Enabled = True Then UpdateCell(Cells.LinkLoss, t.TestStandard.maxLinkLossAt1625.Value.ToString("f2") & " dB")
                 End If
 
             ElseIf t.TrendData.TrendFile = True Then
