@@ -171,9 +171,12 @@ Public Class File_Selection_Interface
         Public Sub Load(path As String)
             Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(InstrumentProject))
             Dim fs As New System.IO.FileStream(path, System.IO.FileMode.Open)
-            Dim p As InstrumentProject = serializer.Deserialize(fs)
-            Copy(p)
-            fs.Close()
+            Try
+                Dim p As InstrumentProject = serializer.Deserialize(fs)
+                Copy(p)
+            Finally
+                fs.Close()
+            End Try
             ProcessRaw()
         End Sub
         ''' <summary>
@@ -237,6 +240,11 @@ Public Class File_Selection_Interface
                 Thresholds.ReflectivityThreshold = "?"
             End Try
             Try
+                Thresholds.EOFLossThreshold = (Thresholds.Raw.EOFLossThreshold / 1000).ToString("f2") + " dB"
+            Catch ex As Exception
+                Thresholds.EOFLossThreshold = "?"
+            End Try
+            Try
                 Thresholds.LinkLossThreshold = (Thresholds.Raw.LinkLossThreshold / 1000).ToString("f2") + " dB"
             Catch ex As Exception
                 Thresholds.LinkLossThreshold = "?"
@@ -287,6 +295,7 @@ Public Class File_Selection_Interface
             Dim fileSize As UInt32
 
             port.Open()
+            Try
             ' The 100 ms pauses space the command bytes out on the link.
             Threading.Thread.Sleep(100)
             port.Write({&H48}, 0, 1)                                                                                        ' write command
@@ -312,7 +321,9 @@ Public Class File_Selection_Interface
             ReDim Preserve Data(pk.data.Length - 1)
             Array.Copy(pk.data, Data, pk.data.Length)
 
-            port.Close()
+            Finally
+                port.Close()
+            End Try
         End Sub
         ''' <summary>
         ''' Returns "" on success or an error message. An existing file is never overwritten:
@@ -371,6 +382,9 @@ Public Class File_Selection_Interface
                         Continue For
                     End If
                     For x As Integer = 0 To 32
+                        If i + 7 + x >= Data.Length Then
+                            Exit For
+                        End If
                         Dim char1 As Char = ChrW(Data(i + 7 + x))
                         If char1 = vbNullChar Then
                             Exit For
@@ -653,7 +667,7 @@ Public Class File_Selection_Interface
     ''' list.
     ''' </summary>
     Private Function ReadFileFromInstrument(ByRef Addr As UInt32, ByRef GUID As UInt32, ByRef fileName As String, ByRef Type As String, ByRef pGUID As UInt32, ByRef _date As Date) As Boolean
-        Dim _name(16) As Byte
+        Dim _name(15) As Byte
         Dim type_(8) As Byte
         Dim day As UInt16
         Dim month As UInt16
@@ -947,9 +961,9 @@ Public Class File_Selection_Interface
     End Sub
 
     Private Sub SelectAllFromThisDateToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SelectAllFromThisDateToolStripMenuItem.Click
-        Dim datestring As String = ListView_FileTransfer_FilesOnInstrument.SelectedItems(0).SubItems(4).Text
+        Dim datestring As String = Date.Parse(ListView_FileTransfer_FilesOnInstrument.SelectedItems(0).SubItems(4).Text).ToShortDateString
         For Each i As ListViewItem In ListView_FileTransfer_FilesOnInstrument.Items
-            If i.SubItems(4).Text = datestring Then
+            If Date.Parse(i.SubItems(4).Text).ToShortDateString = datestring Then
                 i.Checked = True
             Else
                 i.Checked = False
