@@ -43,13 +43,13 @@ Public Class Form_Fiber_ID_Generation
         ' Go through the list of traces in the current operation
         For Each f In traces
             ' If the file doesn't exist
-            If Not IO.File.Exists(f) Then Return
+            If Not IO.File.Exists(f) Then Continue For
 
             ' Load the trace data into memory
             Dim trace As New OTDR_Trace_Class(f)
-            ' A missing or unloadable file ends the method here, so later files get no row and the
-            ' grid is neither sorted nor given IDs.
-            If Not trace.Load() = True Then Return
+            ' A missing or unloadable file gets no row, and the remaining files are still listed,
+            ' sorted and given IDs.
+            If Not trace.Load() = True Then Continue For
 
             ' Add a row to the data grid
             Dim rowId As Integer = DataGridView_Example.Rows.Add
@@ -106,12 +106,12 @@ Public Class Form_Fiber_ID_Generation
                 ' Count up how many fibers we should skip
                 For i = 0 To skips
                     ' Increment the fiber count that we are on
-                    fiberCount += 1
+                    If i > 0 Then fiberCount += 1
 
                     ' If this is the last fiber in this cable, increment to the next cable ID
-                    If fiberCount > fibersPerCable Then
+                    If fiberCount >= fibersPerCable Then
                         ' Reached only inside the skip loop, so each row advances fiberCount by
-                        ' fiberIncrement + 1 and the cable changes once the count passes
+                        ' fiberIncrement and the cable changes once the count reaches
                         ' fibersPerCable. Example: start 1, increment 2, 6 per cable gives fibers
                         ' 1, 3, 5 on cable 1, then fiber 1 on cable 2. With increment 0 the loop
                         ' never runs, so neither the fiber nor the cable ID changes.
