@@ -56,8 +56,10 @@ Public Class Form_TelcordiaHeaderEditor
     End Sub
 
     Private Sub btnSaveChanges_Click(sender As Object, e As EventArgs) Handles btnSaveChanges.Click
-        ApplyHeaderToTrace(frmMain.OTDR.Graph.PrimaryTrace)
-        SaveHeader(frmMain.OTDR.Graph.PrimaryTrace.FilePath)
+        If frmMain.OTDR.Graph.PrimaryTrace IsNot Nothing Then
+            ApplyHeaderToTrace(frmMain.OTDR.Graph.PrimaryTrace)
+            SaveHeader(frmMain.OTDR.Graph.PrimaryTrace.FilePath)
+        End If
         Me.Close()
     End Sub
 
@@ -67,18 +69,19 @@ Public Class Form_TelcordiaHeaderEditor
 
     Private Sub BtnApplyToFolder_Click(sender As Object, e As EventArgs) Handles BtnApplyToFolder.Click
         If MessageBox.Show(My.Resources.str_Are_you_sure_you_want_to_apply_this_header_info_to_all_files_in_same_directory, My.Resources.str_Confirm_mass_header_change, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.No Then Exit Sub
+        If frmMain.OTDR.Graph.PrimaryTrace Is Nothing Then Me.Close() : Exit Sub
         ' The in-memory primary trace is updated too, so the open trace matches what is written to
         ' disk.
         ApplyHeaderToTrace(frmMain.OTDR.Graph.PrimaryTrace)
-        ' The first exception ends the loop, so the files after it keep their old headers, and no
-        ' message is shown.
-        Try
-            ' Item names hold file paths. Entries whose file no longer exists are skipped.
-            For Each item As ListViewItem In frmMain.ListView_FileList.Items
+        ' A file that fails is reported, and the files after it still get the header.
+        ' Item names hold file paths. Entries whose file no longer exists are skipped.
+        For Each item As ListViewItem In frmMain.ListView_FileList.Items
+            Try
                 If IO.File.Exists(item.Name) Then SaveHeader(item.Name)
-            Next
-        Catch ex As Exception
-        End Try
+            Catch ex As Exception
+                MessageBox.Show(item.Name & Environment.NewLine & ex.Message, My.Resources.str_Error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
+        Next
         Me.Close()
     End Sub
 
@@ -89,14 +92,15 @@ Public Class Form_TelcordiaHeaderEditor
             Exit Sub
         End If
         If MessageBox.Show(My.Resources.str_Are_you_sure_you_want_to_apply_this_header_to_all_selected_files, My.Resources.str_Confirm_mass_header_change, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.No Then Exit Sub
+        If frmMain.OTDR.Graph.PrimaryTrace Is Nothing Then Me.Close() : Exit Sub
         ApplyHeaderToTrace(frmMain.OTDR.Graph.PrimaryTrace)
-        Try
-            For Each item As ListViewItem In frmMain.ListView_FileList.SelectedItems
+        For Each item As ListViewItem In frmMain.ListView_FileList.SelectedItems
+            Try
                 If IO.File.Exists(item.Name) Then SaveHeader(item.Name)
-            Next
-        Catch ex As Exception
-
-        End Try
+            Catch ex As Exception
+                MessageBox.Show(item.Name & Environment.NewLine & ex.Message, My.Resources.str_Error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
+        Next
         Me.Close()
     End Sub
 
