@@ -394,6 +394,8 @@ Public Class Form_Threshold_Editor
         frmMain.FileList_Refresh_PassStatus()
         frmMain.ThresholdsChanged()
 
+        If resp <> "" Then MessageBox.Show(resp, My.Resources.str_File_not_found, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+
         Me.Close()
 
     End Sub
@@ -430,6 +432,8 @@ Public Class Form_Threshold_Editor
         frmMain.FileList_Refresh_PassStatus()
         frmMain.ThresholdsChanged()
 
+        If resp <> "" Then MessageBox.Show(resp, My.Resources.str_File_not_found, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+
         Me.Close()
 
     End Sub
@@ -457,6 +461,9 @@ Public Class Form_Threshold_Editor
 
         t.TrendData.SystemORLEnabled = False
         t.TrendData.SystemORLMax = 0
+
+        t.TrendData.AttenuationEnabled = False
+        t.TrendData.AttenuationMax = 0
 
         ' Any entry after index 0 is treated as a preset. Index 0 and no selection (-1) take the
         ' custom path. A name that GetTestStandardFromName does not know stores Nothing as the
@@ -522,12 +529,21 @@ Public Class Form_Threshold_Editor
         Me.Close()
     End Sub
 
+    ''' <summary>
+    ''' Shows "Custom" in the combo after an edit by hand. The flag keeps the preset handler from
+    ''' running Init, which would reload the limits and undo the edit.
+    ''' </summary>
+    Private Sub SetCustom()
+        programmaticInput = True
+        ComboBox_Presets.SelectedItem = "Custom"
+        programmaticInput = False
+    End Sub
     Private Sub TextBox_SpliceLoss_TextChanged(sender As Object, e As EventArgs) Handles TextBox_SpliceLoss.TextChanged
 
         If programmaticInput Then Exit Sub
 
         ' An edit by hand means the values no longer follow the preset shown in the combo.
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
         Verify_SpliceLoss()
 
@@ -536,7 +552,7 @@ Public Class Form_Threshold_Editor
 
         If programmaticInput Then Exit Sub
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
         Verify_ConnectorLoss()
 
@@ -545,7 +561,7 @@ Public Class Form_Threshold_Editor
 
         If programmaticInput Then Exit Sub
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
         Verify_Reflectance()
 
@@ -555,7 +571,7 @@ Public Class Form_Threshold_Editor
 
         If programmaticInput Then Exit Sub
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
         Verify_SystemORL()
 
@@ -565,7 +581,7 @@ Public Class Form_Threshold_Editor
 
         If programmaticInput Then Exit Sub
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
         Verify_IntegratedORL()
 
@@ -575,7 +591,7 @@ Public Class Form_Threshold_Editor
 
         If programmaticInput Then Exit Sub
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
         Verify_LinkLoss()
 
@@ -584,7 +600,7 @@ Public Class Form_Threshold_Editor
 
         If programmaticInput Then Exit Sub
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
         Verify_LinkLength()
 
@@ -593,7 +609,7 @@ Public Class Form_Threshold_Editor
 
         If programmaticInput Then Exit Sub
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
         Verify_Attenuation()
 
@@ -609,7 +625,7 @@ Public Class Form_Threshold_Editor
             TextBox_SpliceLoss.Enabled = False
         End If
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
     End Sub
     Private Sub CheckBox_ConnectorLoss_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_ConnectorLoss.CheckedChanged
@@ -622,7 +638,7 @@ Public Class Form_Threshold_Editor
             TextBox_ConnectorLoss.Enabled = False
         End If
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
     End Sub
     Private Sub CheckBox_Reflectance_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_Reflectance.CheckedChanged
@@ -635,7 +651,7 @@ Public Class Form_Threshold_Editor
             TextBox_Reflectance.Enabled = False
         End If
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
     End Sub
     Private Sub CheckBox_LinkLoss_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_LinkLoss.CheckedChanged
@@ -648,7 +664,7 @@ Public Class Form_Threshold_Editor
             TextBox_LinkLoss.Enabled = False
         End If
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
     End Sub
     Private Sub CheckBox_SystemORL_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_SystemORL.CheckedChanged
@@ -661,7 +677,7 @@ Public Class Form_Threshold_Editor
             TextBox_SystemORL.Enabled = False
         End If
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
     End Sub
     Private Sub CheckBox_LinkLength_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_LinkLength.CheckedChanged
@@ -674,7 +690,7 @@ Public Class Form_Threshold_Editor
             TextBox_LinkLength.Enabled = False
         End If
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
     End Sub
     Private Sub CheckBox_Attenuation_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_Attenuation.CheckedChanged
@@ -687,7 +703,7 @@ Public Class Form_Threshold_Editor
             TextBox_Attenuation.Enabled = False
         End If
 
-        ComboBox_Presets.SelectedItem = "Custom"
+        SetCustom()
 
     End Sub
     Private Sub CheckBox_IntegratedORL_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_IntegratedORL.CheckedChanged
