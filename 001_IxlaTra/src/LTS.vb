@@ -286,7 +286,7 @@ Public Class LTS
 
     ''' <summary>
     ''' Wraps the image bytes between the image-1 start and end markers, the same framing loadFile
-    ''' extracts. Exceptions from opening or decoding the image propagate to the caller; otherwise
+    ''' extracts. Exceptions from opening or decoding the image or from saving propagate to the caller; otherwise
     ''' True is always returned. reloadFile saves first, so the file on disk is rewritten before it
     ''' is parsed again.
     ''' </summary>
@@ -301,6 +301,7 @@ Public Class LTS
         ' Stored as-is so Image.FromStream can read it back once the 10-byte start marker is
         ' skipped.
         Dim imgRawData As Byte() = CType(imgConverter.ConvertTo(srcImage, GetType(Byte())), Byte())
+        srcImage.Dispose()
 
         ' Place the image file in a special formatting, close to how
         ' the LTS machine formats such image files:
@@ -326,6 +327,7 @@ Public Class LTS
         Dim srcImage As Image = Image.FromFile(path)
         Dim imgConverter As ImageConverter = New ImageConverter()
         Dim imgRawData As Byte() = CType(imgConverter.ConvertTo(srcImage, GetType(Byte())), Byte())
+        srcImage.Dispose()
 
         ' Place the image file in a special formatting, close to how
         ' the LTS machine formats such image files:
@@ -448,7 +450,7 @@ Public Class LTS
     ''' <summary>
     ''' The order instrument, image 1, image 2, header must match loadFile, which ends the
     ''' instrument data at the first image-1, image-2 or header start marker. Exceptions from the
-    ''' write are discarded, so callers get no signal whether it happened.
+    ''' write are shown in a message.
     ''' </summary>
     Public Sub saveFile()
         ' Save LTS file
@@ -472,7 +474,7 @@ Public Class LTS
         Try
             File.WriteAllBytes(LoadedFilePath, fileData)
         Catch ex As Exception
-
+            MessageBox.Show(LoadedFilePath & Environment.NewLine & ex.Message, My.Resources.str_Error, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
 
@@ -684,6 +686,7 @@ Public Class LTS
         If strings.Length <> 13 Then
             HeaderInfo.TestDate = LTS.getDate(LoadedFilePath).ToString("MM/dd/yyyy")
             updateHeaderTextboxes()
+            fileData_Header = fileData_Header.Concat(New Byte() {&H45, &H4E, &H44, &H5F, &H48, &H45, &H41, &H44, &H17, &H1D}).ToArray
             Exit Sub
         End If
 
