@@ -44,6 +44,7 @@ Public Class Macrobend_Analysis
                 If e1.Loss - e2.Loss > 0.25 Then
                     e1.Flags.Macro = True
                     macrobendEventCount = macrobendEventCount + 1
+                    Exit For
                 End If
             Next
             If matchFound Then
