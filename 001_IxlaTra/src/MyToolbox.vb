@@ -35,7 +35,7 @@ Public Class MyToolbox
                 Public Shared Function ToByteArray(ByVal path As String) As Byte()
                     ' Throws when the file is missing or is not a readable image. Nothing here
                     ' catches that, so the caller must.
-                    Dim Bmp As New Drawing.Bitmap(path)
+                    Using Bmp As New Drawing.Bitmap(path)
                     Dim MemoStore As New IO.MemoryStream
                     ' An empty array is never returned, because any failure throws before this
                     ' value is replaced.
@@ -46,6 +46,7 @@ Public Class MyToolbox
                     Output = MemoStore.ToArray()
 
                     Return Output
+                    End Using
                 End Function
             End Class
 
