@@ -277,6 +277,8 @@ Public Class My_Table_Class
             Next
         End If
 
+        g.Dispose()
+
         Resize(left, top)
     End Sub
     ''' <summary>
