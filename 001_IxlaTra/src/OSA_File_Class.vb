@@ -117,7 +117,7 @@ Public Class OSA_File_Class
 
         Dim _BF As New BinaryFormatter
         Try
-            Using _FS As System.IO.FileStream = System.IO.File.OpenWrite(Path)
+            Using _FS As System.IO.FileStream = System.IO.File.Create(Path)
                 _BF.Serialize(_FS, Me)
             End Using
         Catch ex As Exception
@@ -140,6 +140,7 @@ Public Class OSA_File_Class
 
                 'Copying attributes of 'o' to 'us'
                 Me.CopyFrom(c)
+                Me.FilePath = Path
             End Using
 
         Catch ex As Exception
@@ -159,7 +160,7 @@ Public Class OSA_File_Class
         If FilePath = "" Then Return False
 
         'First try to deserialize the file path
-        If Not DeserializeFromFile(newFilePath) Then
+        If Not DeserializeFromFile(FilePath) Then
 
             Dim fileData As Byte()
             Try
@@ -169,11 +170,17 @@ Public Class OSA_File_Class
                 Return False
             End Try
 
-            If ChrW(fileData(0)) = "T" Then
-                Loaded = Load_DWDM(fileData)
-            ElseIf ChrW(fileData(0)) = "N" Then
-                Loaded = Load_CWDM(fileData)
-            End If
+            Try
+                If ChrW(fileData(0)) = "T" Then
+                    Loaded = Load_DWDM(fileData)
+                ElseIf ChrW(fileData(0)) = "N" Then
+                    Loaded = Load_CWDM(fileData)
+                Else
+                    Loaded = False
+                End If
+            Catch ex As Exception
+                Loaded = False
+            End Try
 
         End If 'check for old data format
 
@@ -225,7 +232,7 @@ Public Class OSA_File_Class
         Next
 
         NumChannels = 100
-        For i As Integer = 1 To 99
+        For i As Integer = 1 To 100
             If Pow(i) = -99.99 Then
                 NumChannels = i - 1
                 Exit For
@@ -342,6 +349,7 @@ Public Class OSA_File_Class
         Catch ex As Exception
             Return Date.Now
         End Try
+        If data.Length < 32 Then Return Date.Now
 
         Dim ts As String = ""
         Dim buffer() As Char = New Char() {}
