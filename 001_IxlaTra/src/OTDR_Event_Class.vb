@@ -166,9 +166,8 @@ Public Class OTDR_Event_Class
 
         If Flags.Launch = True Then Exit Sub
 
-        ' The flag is cleared on the events of the graph's primary trace, not on the events of
-        ' ParentTrace.
-        For Each e As OTDR_Event_Class In frmMain.OTDR.Graph.PrimaryTrace.Events.Collection
+        ' The flag is cleared on the events of ParentTrace.
+        For Each e As OTDR_Event_Class In ParentTrace.Events.Collection
             e.Flags.Launch = False
         Next
 
@@ -328,14 +327,14 @@ Public Class OTDR_Event_Class
         frmMain.LoadTelcordiaTraceFromPath(str)
     End Sub
     ''' <summary>
-    ''' This walks the primary trace, matching on Index. It returns Nothing when this event is last
+    ''' This walks the parent trace, matching on Index. It returns Nothing when this event is last
     ''' or is not found.
     ''' </summary>
     Public Function GetNextEvent() As OTDR_Event_Class
         Dim e As OTDR_Event_Class = Nothing
         Dim found As Boolean = False
 
-        For Each e In frmMain.OTDR.Graph.PrimaryTrace.Events.Collection
+        For Each e In ParentTrace.Events.Collection
             If found Then
                 Return e
             Else
@@ -354,7 +353,7 @@ Public Class OTDR_Event_Class
     Public Function GetPriorEvent() As OTDR_Event_Class
         Dim pe As OTDR_Event_Class = Nothing
 
-        For Each e As OTDR_Event_Class In frmMain.OTDR.Graph.PrimaryTrace.Events.Collection
+        For Each e As OTDR_Event_Class In ParentTrace.Events.Collection
             If e.Index = Me.Index Then
                 Return pe
             Else
