@@ -585,9 +585,8 @@ Public Class OTDR_Trace_Class
                 IndexA = DirectCast(Me.Events.Collection(n), OTDR_Event_Class).SpanEndIndex
                 Try
                     ' The level search window ends three entries after the launch event. If that
-                    ' entry is past the end of the collection, IndexB becomes Nothing and the
-                    ' method exits without setting a loss.
-                    IndexB = Me.Events.Collection.Item(n + 3)
+                    ' entry is past the end of the collection, the window ends at the last entry.
+                    IndexB = Me.Events.Collection.Item(Math.Min(n + 3, Me.Events.Collection.Count))
                 Catch ex As Exception
                     IndexB = Nothing
                 End Try
