@@ -21,9 +21,9 @@ Public Class PrintSorter
             ''# Reach end of both String then its equal
             If i1 > dot1.Length - 1 And i2 > dot2.Length - 1 Then Return 0
             ''# Reach end of s1
-            If i1 > dot1.Length - 1 Then Return 1
+            If i1 > dot1.Length - 1 Then Return -1
             ''# Reach end of s2
-            If i2 > dot2.Length - 1 Then Return -1
+            If i2 > dot2.Length - 1 Then Return 1
 
             c1 = dot1(i1)
             c2 = dot2(i2)
@@ -31,9 +31,9 @@ Public Class PrintSorter
             i1 += 1
             i2 += 1
 
-            ' Equal characters, digits included, are passed one at a time. Numbers are compared
-            ' only from the first character that differs.
-            If c1 = c2 Then
+            ' Equal non-digit characters are passed one at a time. Runs of digits are compared
+            ' by numeric value.
+            If c1 = c2 And Not Char.IsDigit(c1) Then
                 ''# Still equal - proceed to next char
                 Continue Do
             ElseIf Char.IsDigit(c1) And Char.IsDigit(c2) Then
@@ -48,9 +48,8 @@ Public Class PrintSorter
                     ''# Store all follow digit for s1
                     If i1 > dot1.Length - 1 Then Exit Do
                     c1 = dot1(i1)
-                    i1 += 1
-
                     If Not Char.IsDigit(c1) Then Exit Do
+                    i1 += 1
 
                     ''# Store c1 into array
                     Array.Resize(digcnt1, digcnt1.Length + 1)
@@ -66,18 +65,25 @@ Public Class PrintSorter
                     ''# Store all follow digit for s2
                     If i2 > dot2.Length - 1 Then Exit Do
                     c2 = dot2(i2)
-                    i2 += 1
-
                     If Not Char.IsDigit(c2) Then Exit Do
+                    i2 += 1
 
                     ''# Store c2 into array
                     Array.Resize(digcnt2, digcnt2.Length + 1)
                     digcnt2(digcnt2.Length - 1) = c2
                 Loop
 
-                ''# Convert digit array to number
-                Integer.TryParse(New String(digcnt1), num1)
-                Integer.TryParse(New String(digcnt2), num2)
+                ''# Compare digit runs by value: fewer significant digits is smaller
+                Dim s1 As String = New String(digcnt1).TrimStart("0"c)
+                Dim s2 As String = New String(digcnt2).TrimStart("0"c)
+                digcnt1 = Nothing
+                digcnt2 = Nothing
+                num1 = s1.Length
+                num2 = s2.Length
+                If num1 = num2 Then
+                    num1 = String.CompareOrdinal(s1, s2)
+                    num2 = 0
+                End If
 
                 ''# Compare
                 If num1 = num2 Then
