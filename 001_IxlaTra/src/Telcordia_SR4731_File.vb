@@ -54,6 +54,10 @@ Public Class Telcordia_SR4731_File
                 ' next chunk when i reaches 200. On a mismatch, Continue Do restarts the scan at
                 ' the mismatched byte itself, so a 'D' there can start a new match.
                 Do
+                    If (Offset - 1) * 200 >= s.Length Then
+                        s.Close()
+                        Return False
+                    End If
                     For i = i To 200 - 1
                         b = Data(i)
                         If b = Asc("D"c) Then Exit For
@@ -286,6 +290,7 @@ Public Class Telcordia_SR4731_File
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            Return False
         End Try
 
         Return True
@@ -698,7 +703,7 @@ Public Class Telcordia_SR4731_File
                     Case 1625
                         Bs = 40.0F
                     Case 1650
-                        Bs = 43.0F
+                        Bs = 40.0F
                 End Select
         End Select
 
@@ -1804,11 +1809,11 @@ Public Class Telcordia_SR4731_File
             If Not (Parent.Custom2Block.Data Is Nothing) Then Length += "TT2".Length + 1 : NumberOfBlocks += 1
             If Not (Parent.Custom3Block.Data Is Nothing) Then Length += "TT3".Length + 1 : NumberOfBlocks += 1
             If Not (Parent.Custom4Block.Data Is Nothing) Then Length += "TT4".Length + 1 : NumberOfBlocks += 1
-            If Not (Parent.CustomScopeImageBlock Is Nothing) Then Length += "TTI_SCOPE".Length + 1 : NumberOfBlocks += 1
-            If Not (Parent.CustomScopeImageBlock2 Is Nothing) Then Length += "TTI_SCOPE2".Length + 1 : NumberOfBlocks += 1
-            If Not (Parent.CustomLTSBlock Is Nothing) Then Length += "TTI_LTS".Length + 1 : NumberOfBlocks += 1
-            If Not (Parent.CustomTrendBlock Is Nothing) Then Length += "TREND".Length + 1 : NumberOfBlocks += 1
-            If Not (Parent.CustomTrendBlock2 Is Nothing) Then Length += "TREND2".Length + 1 : NumberOfBlocks += 1
+            If Not (Parent.CustomScopeImageBlock.Data Is Nothing) Then Length += "TTI_SCOPE".Length + 1 : NumberOfBlocks += 1
+            If Not (Parent.CustomScopeImageBlock2.Data Is Nothing) Then Length += "TTI_SCOPE2".Length + 1 : NumberOfBlocks += 1
+            If Not (Parent.CustomLTSBlock.Data Is Nothing) Then Length += "TTI_LTS".Length + 1 : NumberOfBlocks += 1
+            If Not (Parent.CustomTrendBlock.Data Is Nothing) Then Length += "TREND".Length + 1 : NumberOfBlocks += 1
+            If Not (Parent.CustomTrendBlock2.Data Is Nothing) Then Length += "TREND2".Length + 1 : NumberOfBlocks += 1
 
             Length += 6 * NumberOfBlocks
             Array.Clear(Data, 0, Data.Length)
@@ -3122,22 +3127,26 @@ Public Class Telcordia_SR4731_File
 
             If Data Is Nothing Then Exit Sub
 
-            Length = 114
+            Length = 7 + (LongFilename.Length + 1) + (CompanyName.Length + 1) + (CustomerName.Length + 1) + (JobID.Length + 1)
             ReDim Preserve Data(Length - 1)
 
-            Pack_WriteString("TREND", Data, Index)
+            Pack_WriteString("TREND2", Data, Index)
 
             TempArray = System.Text.Encoding.ASCII.GetBytes(LongFilename)
             Pack_WriteByteArray(TempArray, Data, Index)
+            Pack_WriteByte(0, Data, Index)
 
             TempArray2 = System.Text.Encoding.ASCII.GetBytes(CompanyName)
             Pack_WriteByteArray(TempArray2, Data, Index)
+            Pack_WriteByte(0, Data, Index)
 
             TempArray2 = System.Text.Encoding.ASCII.GetBytes(CustomerName)
             Pack_WriteByteArray(TempArray2, Data, Index)
+            Pack_WriteByte(0, Data, Index)
 
             TempArray2 = System.Text.Encoding.ASCII.GetBytes(JobID)
             Pack_WriteByteArray(TempArray2, Data, Index)
+            Pack_WriteByte(0, Data, Index)
         End Sub
     End Class
 
