@@ -28,6 +28,7 @@ Public Class UploadResourcesUI
         ' On failure ExtractResourceArchive has already shown the error and removed any folder it
         ' created, and the form stays open.
         If ExtractResourceArchive(ZipFilePath) = False Then
+            Button_Go.Enabled = True
             Return
         End If
 
@@ -92,7 +93,12 @@ Public Class UploadResourcesUI
             ResponseByte = CByte(frmMain.SerialPort1.ReadByte())
             ' 75 is the ASCII code of "K", the instrument's acknowledgement.
             If ResponseByte <> 75 Then
+                Try
+                    Directory.Delete(TempDirectoryPath, True)
+                Catch ex As Exception
+                End Try
                 Me.Close()
+                Return
             End If
         Next
 
@@ -190,9 +196,9 @@ Public Class UploadResourcesUI
         'The command file is just a series of lines.  Each line contains a command byte, filename, length, and description
         Dim commandFileLinesArray As String()
         Dim commandFileLineArray As String()
-        ' Lines are split on carriage return only, so a trailing line break leaves an empty last
-        ' entry whose command fails to convert below.
-        commandFileLinesArray = commandFileText.Split(ControlChars.Cr)
+        ' Lines are split on carriage return and line feed, and empty entries such as the one after
+        ' a trailing line break are dropped.
+        commandFileLinesArray = commandFileText.Split(New Char() {ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
 
         'Setup the progress bar
         NumberOfFilesToUpload = commandFileLinesArray.Length
