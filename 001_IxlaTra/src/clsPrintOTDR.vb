@@ -37,8 +37,7 @@ Public Class clsPrintOTDR
     Private PassFailWidthMod As UInt16 = 40
     Public TraceData As String
     ''' <summary>
-    ''' Set True in BeginPrint when the trace text holds an [LTS] tag. Nothing in this class sets it
-    ''' back to False.
+    ''' Set in BeginPrint from whether the trace text holds an [LTS] tag.
     ''' </summary>
     Private HasLTSData As Boolean = False
     Private LinkEventAlreadyDrawn As Boolean = False
@@ -106,7 +105,7 @@ Public Class clsPrintOTDR
         SR.Close()
         ' The tag counts only when it is found after the first character; an index of 0 does not
         ' set the flag.
-        If TraceData.IndexOf("[LTS]") > 0 Then HasLTSData = True
+        HasLTSData = TraceData.IndexOf("[LTS]") > 0
         'Since we are going to be printing the events in the event list set
         'our EventRowPosition to 0
         EventRowPosition = 0
@@ -196,7 +195,7 @@ Public Class clsPrintOTDR
 
         'Check to see if the events have been printed yet. If not
         'then we need to print them.
-        If frmMain.ListView_EventList.Items.Count > 0 And EventRowPosition < frmMain.ListView_EventList.Items.Count Then
+        If frmMain.ListView_EventList.Items.Count > 0 And (EventRowPosition < frmMain.ListView_EventList.Items.Count Or (frmMain.LinkList.Items.Count > 0 And LinkEventAlreadyDrawn = False)) Then
 
             'Draw the Header row of the event table
             e.Graphics.DrawString(frmMain.ListView_EventList.Columns(0).Text, PrintFont, Brushes.Black, CType(e.MarginBounds.Left + (0 * EventWidth), Single), cursor.Y + 2)
@@ -267,6 +266,13 @@ Public Class clsPrintOTDR
             ' LinkEventAlreadyDrawn is cleared in BeginPrint, so the link row prints once per
             ' print run.
             If frmMain.LinkList.Items.Count > 0 And LinkEventAlreadyDrawn = False Then
+                If cursor.Y + BoxHeight > e.MarginBounds.Bottom Then
+                    DrawFooter(e)
+                    NewPage = True
+                    PageNumber += 1
+                    e.HasMorePages = True
+                    Exit Sub
+                End If
                 ' Only the first LinkList item is printed, and it needs subitems 1 to 6.
                 Dim LinkItem As ListViewItem = frmMain.LinkList.Items(0)
                 ' Image index 3 is the same icon PrintEventRow uses for "End" events.
@@ -364,6 +370,8 @@ Public Class clsPrintOTDR
             'Increment the Y cursor location by the height of the schematic image
             '+ 10 more pixels for padding
             cursor.Y += cropImage.Height + 10
+            g.Dispose()
+            cropImage.Dispose()
         Loop
         cursor.Y += frmMain.PictureBox_Schematic.Height
         'After we are done printing the schematic image then we need to print the footer
@@ -400,6 +408,7 @@ Public Class clsPrintOTDR
         'then draw the font in red
         If EventItem.SubItems(2).Text = "N/A" Then
             e.Graphics.DrawString(EventItem.SubItems(2).Text, PrintFont, Brushes.Black, CType(e.MarginBounds.Left + (3 * EventWidth) - PassFailWidthMod, Single), cursor.Y + 2)
+            e.Graphics.DrawRectangle(Pens.Black, e.MarginBounds.Left + (3 * EventWidth) - PassFailWidthMod - EventWidthDiff, cursor.Y, EventWidth, BoxHeight)
         Else
             ' Any text other than "N/A" must be a number followed by exactly three trailing
             ' characters, which are cut off before conversion. Otherwise the conversion throws;
@@ -485,7 +494,7 @@ Public Class clsPrintOTDR
         'how tall of a text box we are going to need. We will assume that the 
         'box for the Company name will have the most lines in it. Therefore we will
         'use it as our base box.
-        BoxHeight = CType(e.Graphics.MeasureString(sText(0), New Font(PrintFont, FontStyle.Regular), e.MarginBounds.Width).Height + 7, Integer)
+        BoxHeight = CType(e.Graphics.MeasureString(sText(0), PrintFont, e.MarginBounds.Width).Height + 7, Integer)
         ' All header rows use the height measured for the company line wrapped to the full margin
         ' width. Text in the narrower cells that needs more lines than that is clipped by its
         ' RectangleF.
@@ -525,11 +534,12 @@ Public Class clsPrintOTDR
                 Dim g As Graphics = Graphics.FromImage(ResizedImage)
 
                 g.DrawImage(ScopeImage, 0, 0, ResizedImage.Width, ResizedImage.Height)
-                Dim smallIm As Image = Image.FromHbitmap(ResizedImage.GetHbitmap)
+                g.Dispose()
 
                 ' Right - 274 puts the 240 px image 26 px from the frame's left edge and 34 px
                 ' from its right.
-                e.Graphics.DrawImage(smallIm, e.MarginBounds.Right - 274, PageCursorY)
+                e.Graphics.DrawImage(ResizedImage, e.MarginBounds.Right - 274, PageCursorY)
+                ResizedImage.Dispose()
                 '******************************************
                 'After we draw the the scope image we need to create a white box that is 10 pixels wide to the right of the scope image. We need to draw
                 'this box because our scope image has a transparent background. Thus, when we write the DrawImage() method for the scope image
@@ -543,9 +553,10 @@ Public Class clsPrintOTDR
                 Dim g As Graphics = Graphics.FromImage(ResizedImage)
 
                 g.DrawImage(ScopeImage, 0, 0, ResizedImage.Width, ResizedImage.Height)
-                Dim smallIm As Image = Image.FromHbitmap(ResizedImage.GetHbitmap)
+                g.Dispose()
 
-                e.Graphics.DrawImage(smallIm, e.MarginBounds.Right - 300, PageCursorY)
+                e.Graphics.DrawImage(ResizedImage, e.MarginBounds.Right - 300, PageCursorY)
+                ResizedImage.Dispose()
                 '******************************************
                 'After we draw the the scope image we need to create a white box that is 10 pixels wide to the right of the scope image. We need to draw
                 'this box because our scope image has a transparent background. Thus, when we write the DrawImage() method for the scope image
@@ -560,7 +571,7 @@ Public Class clsPrintOTDR
             For i As Int16 = 0 To 3
                 ' The first four rows give up 300 px on the right to the scope image frame.
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight))
-                e.Graphics.DrawString(sText(i), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight))
+                e.Graphics.DrawString(sText(i), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight))
                 PageCursorY += BoxHeight
             Next
             'Draw the remaining rows in two columns
@@ -571,9 +582,9 @@ Public Class clsPrintOTDR
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, PageCenterWidth - 150, BoxHeight))
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + PageCenterWidth - 150, PageCursorY, PageCenterWidth - 150, BoxHeight))
 
-                e.Graphics.DrawString(sText(i), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, PageCenterWidth - 150, BoxHeight))
+                e.Graphics.DrawString(sText(i), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, PageCenterWidth - 150, BoxHeight))
                 PageCursorX = PageCursorX + PageCenterWidth - 150
-                e.Graphics.DrawString(sText(i + 1), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + PageCenterWidth - 150, PageCursorY + 3, PageCenterWidth - 150, BoxHeight))
+                e.Graphics.DrawString(sText(i + 1), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + PageCenterWidth - 150, PageCursorY + 3, PageCenterWidth - 150, BoxHeight))
 
                 PageCursorX = e.MarginBounds.Left
                 PageCursorY += BoxHeight
@@ -584,7 +595,7 @@ Public Class clsPrintOTDR
 
             ' The notes box is three rows tall, minus 3 px so it ends above the next element.
             e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight * 3 - 3))
-            e.Graphics.DrawString(frmMain.OTDR.Graph.PrimaryTrace.Header.Notes, New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight * 3 - 3))
+            e.Graphics.DrawString(frmMain.OTDR.Graph.PrimaryTrace.Header.Notes, PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight * 3 - 3))
             PageCursorY += (BoxHeight * 3 - 5)
 
 
@@ -594,7 +605,7 @@ Public Class clsPrintOTDR
             'Draw 2 rows on the left side of page
             For i As Int16 = 0 To 1
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, (e.MarginBounds.Right - e.MarginBounds.Left), BoxHeight))
-                e.Graphics.DrawString(sText(i), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left), BoxHeight))
+                e.Graphics.DrawString(sText(i), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left), BoxHeight))
                 PageCursorY += BoxHeight
             Next
             'Draw the remaining rows in two columns
@@ -604,9 +615,9 @@ Public Class clsPrintOTDR
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, PageCenterWidth, BoxHeight))
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + PageCenterWidth, PageCursorY, PageCenterWidth, BoxHeight))
 
-                e.Graphics.DrawString(sText(i), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, PageCenterWidth, BoxHeight))
+                e.Graphics.DrawString(sText(i), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, PageCenterWidth, BoxHeight))
                 PageCursorX += PageCenterWidth
-                e.Graphics.DrawString(sText(i + 1), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + PageCenterWidth, PageCursorY + 3, PageCenterWidth, BoxHeight))
+                e.Graphics.DrawString(sText(i + 1), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + PageCenterWidth, PageCursorY + 3, PageCenterWidth, BoxHeight))
 
                 PageCursorX = e.MarginBounds.Left
                 PageCursorY += BoxHeight
@@ -615,7 +626,7 @@ Public Class clsPrintOTDR
                 i += 1
             Next
             e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, e.MarginBounds.Right - e.MarginBounds.Left, BoxHeight * 3))
-            e.Graphics.DrawString(frmMain.OTDR.Graph.PrimaryTrace.Header.Notes, New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, e.MarginBounds.Right - e.MarginBounds.Left, BoxHeight * 3))
+            e.Graphics.DrawString(frmMain.OTDR.Graph.PrimaryTrace.Header.Notes, PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, e.MarginBounds.Right - e.MarginBounds.Left, BoxHeight * 3))
             PageCursorY += (BoxHeight * 3 - 5)
 
             'Indent the Cursor
@@ -654,12 +665,12 @@ Public Class clsPrintOTDR
             'how tall of a text box we are going to need. We will assume that the 
             'box for the Company name will have the most lines in it. Therefore we will
             'use it as our base box.
-            BoxHeight = CType(e.Graphics.MeasureString(sText(0), New Font(PrintFont, FontStyle.Regular), e.MarginBounds.Width).Height + 7, Integer)
+            BoxHeight = CType(e.Graphics.MeasureString(sText(0), PrintFont, e.MarginBounds.Width).Height + 7, Integer)
             ' The header boxes start one row above the cursor.
             Dim PageCursorY As Integer = cursor.Y - BoxHeight
 
             'Print just the headers under the Job Name.
-            e.Graphics.DrawString("Job: " + frmMain.OTDR.Graph.PrimaryTrace.Header.JobNumber, New Font(PrintFont, FontStyle.Bold), Brushes.Black, CType(PageCursorX, Single), CType(PageCursorY, Single))
+            e.Graphics.DrawString("Job: " + frmMain.OTDR.Graph.PrimaryTrace.Header.JobNumber, BoldFont, Brushes.Black, CType(PageCursorX, Single), CType(PageCursorY, Single))
             ' Skips two row heights below the job line before the boxed fields start.
             PageCursorY += BoxHeight * 2
 
@@ -692,9 +703,10 @@ Public Class clsPrintOTDR
                     Dim g As Graphics = Graphics.FromImage(ResizedImage)
 
                     g.DrawImage(ScopeImage, 0, 0, ResizedImage.Width, ResizedImage.Height)
-                    Dim smallIm As Image = Image.FromHbitmap(ResizedImage.GetHbitmap)
+                    g.Dispose()
 
-                    e.Graphics.DrawImage(smallIm, e.MarginBounds.Right - 274, PageCursorY)
+                    e.Graphics.DrawImage(ResizedImage, e.MarginBounds.Right - 274, PageCursorY)
+                    ResizedImage.Dispose()
                     '******************************************
                     'After we draw the the scope image we need to create a white box that is 10 pixels wide to the right of the scope image. We need to draw
                     'this box because our scope image has a transparent background. Thus, when we write the DrawImage() method for the scope image
@@ -708,9 +720,10 @@ Public Class clsPrintOTDR
                     Dim g As Graphics = Graphics.FromImage(ResizedImage)
 
                     g.DrawImage(ScopeImage, 0, 0, ResizedImage.Width, ResizedImage.Height)
-                    Dim smallIm As Image = Image.FromHbitmap(ResizedImage.GetHbitmap)
+                    g.Dispose()
 
-                    e.Graphics.DrawImage(smallIm, e.MarginBounds.Right - 300, PageCursorY)
+                    e.Graphics.DrawImage(ResizedImage, e.MarginBounds.Right - 300, PageCursorY)
+                    ResizedImage.Dispose()
                     '******************************************
                     'After we draw the the scope image we need to create a white box that is 10 pixels wide to the right of the scope image. We need to draw
                     'this box because our scope image has a transparent background. Thus, when we write the DrawImage() method for the scope image
@@ -724,7 +737,7 @@ Public Class clsPrintOTDR
                 'Draw the first 4 rows on the left side of page
                 For i As Int16 = 0 To 3
                     e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight))
-                    e.Graphics.DrawString(sText(i), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight))
+                    e.Graphics.DrawString(sText(i), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight))
                     PageCursorY += BoxHeight
                 Next
                 'Draw the remaining rows in two columns
@@ -732,9 +745,9 @@ Public Class clsPrintOTDR
                     e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, PageCenterWidth - 150, BoxHeight))
                     e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + PageCenterWidth - 150, PageCursorY, PageCenterWidth - 150, BoxHeight))
 
-                    e.Graphics.DrawString(sText(i), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, PageCenterWidth - 150, BoxHeight))
+                    e.Graphics.DrawString(sText(i), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, PageCenterWidth - 150, BoxHeight))
                     PageCursorX = PageCursorX + PageCenterWidth - 150
-                    e.Graphics.DrawString(sText(i + 1), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + PageCenterWidth - 150, PageCursorY + 3, PageCenterWidth - 150, BoxHeight))
+                    e.Graphics.DrawString(sText(i + 1), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + PageCenterWidth - 150, PageCursorY + 3, PageCenterWidth - 150, BoxHeight))
 
                     PageCursorX = e.MarginBounds.Left
                     PageCursorY += BoxHeight
@@ -742,7 +755,7 @@ Public Class clsPrintOTDR
                 Next
 
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight * 3 - 3))
-                e.Graphics.DrawString(frmMain.OTDR.Graph.PrimaryTrace.Header.Notes, New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight * 3 - 3))
+                e.Graphics.DrawString(frmMain.OTDR.Graph.PrimaryTrace.Header.Notes, PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left) - 300, BoxHeight * 3 - 3))
                 PageCursorY += (BoxHeight * 3 - 5)
 
 
@@ -752,7 +765,7 @@ Public Class clsPrintOTDR
                 'Draw 2 rows on the left side of page
                 For i As Int16 = 0 To 1
                     e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, (e.MarginBounds.Right - e.MarginBounds.Left), BoxHeight))
-                    e.Graphics.DrawString(sText(i), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left), BoxHeight))
+                    e.Graphics.DrawString(sText(i), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, (e.MarginBounds.Right - e.MarginBounds.Left), BoxHeight))
                     PageCursorY += BoxHeight
                 Next
                 'Draw the remaining rows in two columns
@@ -760,9 +773,9 @@ Public Class clsPrintOTDR
                     e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, PageCenterWidth, BoxHeight))
                     e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + PageCenterWidth, PageCursorY, PageCenterWidth, BoxHeight))
 
-                    e.Graphics.DrawString(sText(i), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, PageCenterWidth, BoxHeight))
+                    e.Graphics.DrawString(sText(i), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, PageCenterWidth, BoxHeight))
                     PageCursorX += PageCenterWidth
-                    e.Graphics.DrawString(sText(i + 1), New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + PageCenterWidth, PageCursorY + 3, PageCenterWidth, BoxHeight))
+                    e.Graphics.DrawString(sText(i + 1), PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + PageCenterWidth, PageCursorY + 3, PageCenterWidth, BoxHeight))
 
                     PageCursorX = e.MarginBounds.Left
                     PageCursorY += BoxHeight
@@ -770,7 +783,7 @@ Public Class clsPrintOTDR
                 Next
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, PageCursorY, e.MarginBounds.Right - e.MarginBounds.Left, BoxHeight * 3))
 
-                e.Graphics.DrawString(frmMain.OTDR.Graph.PrimaryTrace.Header.Notes, New Font(PrintFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, e.MarginBounds.Right - e.MarginBounds.Left, BoxHeight * 3))
+                e.Graphics.DrawString(frmMain.OTDR.Graph.PrimaryTrace.Header.Notes, PrintFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, PageCursorY + 3, e.MarginBounds.Right - e.MarginBounds.Left, BoxHeight * 3))
                 PageCursorY += (BoxHeight * 3 - 5)
 
                 'Indent the Cursor
@@ -958,23 +971,23 @@ Public Class clsPrintOTDR
         Catch
             dAbs1625 = 9999
         End Try
-        ' Ref is computed only when Abs parsed. Example: Rel -3.5 and Abs -20 give "16.5 dBm".
-        If dAbs850 <> 9999 Then
+        ' Ref is computed only when Abs and Rel parsed. Example: Rel -3.5 and Abs -20 give "16.5 dBm".
+        If dAbs850 <> 9999 And dRel850 <> 9999 Then
             Ref850 = (dRel850 - dAbs850).ToString + " dBm"
         End If
-        If dAbs1300 <> 9999 Then
+        If dAbs1300 <> 9999 And dRel1300 <> 9999 Then
             Ref1300 = (dRel1300 - dAbs1300).ToString + " dBm"
         End If
-        If dAbs1310 <> 9999 Then
+        If dAbs1310 <> 9999 And dRel1310 <> 9999 Then
             Ref1310 = (dRel1310 - dAbs1310).ToString + " dBm"
         End If
-        If dAbs1490 <> 9999 Then
+        If dAbs1490 <> 9999 And dRel1490 <> 9999 Then
             Ref1490 = (dRel1490 - dAbs1490).ToString + " dBm"
         End If
-        If dAbs1550 <> 9999 Then
+        If dAbs1550 <> 9999 And dRel1550 <> 9999 Then
             Ref1550 = (dRel1550 - dAbs1550).ToString + " dBm"
         End If
-        If dAbs1625 <> 9999 Then
+        If dAbs1625 <> 9999 And dRel1625 <> 9999 Then
             Ref1625 = (dRel1625 - dAbs1625).ToString + " dBm"
         End If
     End Sub
