@@ -94,6 +94,7 @@ Public Class clsPrintOTDRNew
         printVars.printed.eventTable = False
         printVars.printed.linkEvent = False
         printVars.printed.graph = False
+        printVars.printed.schematic = False
 
     End Sub
 
@@ -169,6 +170,7 @@ Public Class clsPrintOTDRNew
                 printVars.printed.eventTable = False
                 printVars.printed.linkEvent = False
                 printVars.printed.graph = False
+                printVars.printed.schematic = False
 
                 printVars.eventRowPosition = 0
 
