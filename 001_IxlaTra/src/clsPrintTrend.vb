@@ -86,6 +86,8 @@ Public Class clsPrintTrend
         printVars.printed.eventTable = False
         printVars.printed.linkEvent = False
         printVars.printed.graph = False
+        printVars.printed.schematic = False
+        printVars.printed.scopeImages = False
 
     End Sub
 
@@ -163,6 +165,7 @@ Public Class clsPrintTrend
                 ' The schematic flag is cleared here as well, so the next trace gets its own
                 ' schematic.
                 printVars.printed.schematic = False
+                printVars.printed.scopeImages = False
 
                 printVars.eventRowPosition = 0
 
