@@ -240,13 +240,13 @@ End Class
     Public Notes As String
 
     ''' <summary>
-    ''' Customer is not set here, so after New() it stays Nothing while the other fields are empty
-    ''' strings.
+    ''' Every field, Customer included, is set to an empty string.
     ''' </summary>
     Public Sub ClearAll()
         Description = ""
         Company = ""
         TestDate = ""
+        Customer = ""
         Serial = ""
         Model = ""
         OperatorName = ""
@@ -310,25 +310,24 @@ Public Class MySerialPortWrapper
     End Sub
 
     ''' <summary>
-    ''' When WriteIndex reaches Length - 1 it goes back to 0, so the last slot is never written and
-    ''' later bytes overwrite the start without notice.
+    ''' When WriteIndex reaches Length it goes back to 0, so later bytes overwrite the start without
+    ''' notice.
     ''' </summary>
     Public Sub Add(ByVal value As Byte)
         Me.Buffer(WriteIndex) = value
         Me.WriteIndex += 1
-        If Me.WriteIndex >= Me.Buffer.Length - 1 Then Me.WriteIndex = 0 Else
+        If Me.WriteIndex >= Me.Buffer.Length Then Me.WriteIndex = 0 Else
     End Sub
     ''' <summary>
-    ''' On reaching the wrap point the loop stops, so any bytes left in values are dropped rather
-    ''' than written at the start.
+    ''' On reaching the wrap point WriteIndex goes back to 0 and the remaining bytes in values are
+    ''' written at the start.
     ''' </summary>
     Public Sub Add(ByVal values() As Byte)
         For i As Integer = 0 To values.Length - 1
             Me.Buffer(WriteIndex) = values(i)
             Me.WriteIndex += 1
-            If Me.WriteIndex >= Me.Buffer.Length - 1 Then
+            If Me.WriteIndex >= Me.Buffer.Length Then
                 Me.WriteIndex = 0
-                Exit For
             End If
         Next
     End Sub
