@@ -6,9 +6,16 @@ Public Class frmDebug
 
     Private Sub Button_DumpDataflash_Click(sender As Object, e As EventArgs) Handles Button_DumpDataflash.Click
         ' These values come from the TextChanged handlers. Text that is not a decimal number
-        ' throws here.
-        Dim AddressFrom_long As UInteger = Convert.ToUInt32(AddressFrom)
-        Dim AddressTo_long As UInteger = Convert.ToUInt32(AddressTo)
+        ' is reported and the dump does not start.
+        Dim AddressFrom_long As UInteger
+        Dim AddressTo_long As UInteger
+        Try
+            AddressFrom_long = Convert.ToUInt32(AddressFrom)
+            AddressTo_long = Convert.ToUInt32(AddressTo)
+        Catch ex As Exception
+            MessageBox.Show("Addresses must be decimal numbers.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End Try
         Dim RequestedLength As UInteger
         Dim BytesToRead As UInteger
         Dim TotalByteCount As UInteger
@@ -32,7 +39,9 @@ Public Class frmDebug
         End If
         ' The connection manager thread is paused so it does not read the port while the dump
         ' runs. Every path after this must reach the Resume call below.
+        Dim dataflashBlock() As Byte = {}
         frmMain.ConnectionManagerThread.Suspend()
+        Try
         frmMain.SerialPort1.Write(New Byte() {60}, 0, 1)
         System.Threading.Thread.Sleep(1000)
         ' Addresses go out as four bytes, most significant first. For example, 596640 (0x00091AA0)
@@ -49,7 +58,6 @@ Public Class frmDebug
                                         CByte(AddressTo_long >> 16 And 255UL),
                                         CByte(AddressTo_long >> 8 And 255UL),
                                         CByte(AddressTo_long And 255UL)}, 0, 4)
-        Dim dataflashBlock() As Byte = {}
         BytesToRead = 0
         TotalByteCount = 0
         ' This loop has no timeout. It exits only once at least RequestedLength bytes have
@@ -65,7 +73,9 @@ Public Class frmDebug
         Loop
         ' The last read can go past the requested length, so the extra bytes are trimmed here.
         System.Array.Resize(dataflashBlock, CInt(RequestedLength))
-        frmMain.ConnectionManagerThread.Resume()
+        Finally
+            frmMain.ConnectionManagerThread.Resume()
+        End Try
         My.Computer.FileSystem.WriteAllBytes(FilePath, dataflashBlock, False)
         MessageBox.Show("Complete", "Complete", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
     End Sub
@@ -89,8 +99,9 @@ Public Class frmDebug
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Dim testbytes() As Byte
-        Dim testbmp As New Bitmap("c:\scope.bmp")
-        testbytes = testbmp.ToByteArray()
+        Using testbmp As New Bitmap("c:\scope.bmp")
+            testbytes = testbmp.ToByteArray()
+        End Using
         System.IO.File.WriteAllBytes("C:\test.bmp", testbytes)
     End Sub
 End Class
