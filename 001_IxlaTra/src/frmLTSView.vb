@@ -53,7 +53,7 @@ Public Class frmLTSView
         Dim LTS1625Rel As String = GetParam(cfgFile, "[LTS:1625:REL]", "[/LTS:1625:REL]")
 
         ' 9999 marks a reading that was not parsed, and the reference column is only filled when
-        ' the absolute value is not 9999.
+        ' neither the absolute nor the relative value is 9999.
         Dim LTS850AbsValue As Double = 9999
         Dim LTS1300AbsValue As Double = 9999
         Dim LTS1310AbsValue As Double = 9999
@@ -137,37 +137,37 @@ Public Class frmLTSView
         Me.DataGridView1.Rows.Item(0).Cells(1).Value = LTS850Rel
         ' The reference level is relative minus absolute. For example, a relative reading of -20.0
         ' and an absolute reading of -7.5 show as -12.5 dBm.
-        If LTS850AbsValue <> 9999 Then
+        If LTS850AbsValue <> 9999 AndAlso LTS850RelValue <> 9999 Then
             Me.DataGridView1.Rows.Item(0).Cells(2).Value = (LTS850RelValue - LTS850AbsValue).ToString + " dBm"
         End If
 
         Me.DataGridView1.Rows.Item(1).Cells(0).Value = LTS1300Abs
         Me.DataGridView1.Rows.Item(1).Cells(1).Value = LTS1300Rel
-        If LTS1300AbsValue <> 9999 Then
+        If LTS1300AbsValue <> 9999 AndAlso LTS1300RelValue <> 9999 Then
             Me.DataGridView1.Rows.Item(1).Cells(2).Value = (LTS1300RelValue - LTS1300AbsValue).ToString + " dBm"
         End If
 
         Me.DataGridView1.Rows.Item(2).Cells(0).Value = LTS1310Abs
         Me.DataGridView1.Rows.Item(2).Cells(1).Value = LTS1310Rel
-        If LTS1310AbsValue <> 9999 Then
+        If LTS1310AbsValue <> 9999 AndAlso LTS1310RelValue <> 9999 Then
             Me.DataGridView1.Rows.Item(2).Cells(2).Value = (LTS1310RelValue - LTS1310AbsValue).ToString + " dBm"
         End If
 
         Me.DataGridView1.Rows.Item(3).Cells(0).Value = LTS1490Abs
         Me.DataGridView1.Rows.Item(3).Cells(1).Value = LTS1490Rel
-        If LTS1490AbsValue <> 9999 Then
+        If LTS1490AbsValue <> 9999 AndAlso LTS1490RelValue <> 9999 Then
             Me.DataGridView1.Rows.Item(3).Cells(2).Value = (LTS1490RelValue - LTS1490AbsValue).ToString + " dBm"
         End If
 
         Me.DataGridView1.Rows.Item(4).Cells(0).Value = LTS1550Abs
         Me.DataGridView1.Rows.Item(4).Cells(1).Value = LTS1550Rel
-        If LTS1550AbsValue <> 9999 Then
+        If LTS1550AbsValue <> 9999 AndAlso LTS1550RelValue <> 9999 Then
             Me.DataGridView1.Rows.Item(4).Cells(2).Value = (LTS1550RelValue - LTS1550AbsValue).ToString + " dBm"
         End If
 
         Me.DataGridView1.Rows.Item(5).Cells(0).Value = LTS1625Abs
         Me.DataGridView1.Rows.Item(5).Cells(1).Value = LTS1625Rel
-        If LTS1625AbsValue <> 9999 Then
+        If LTS1625AbsValue <> 9999 AndAlso LTS1625RelValue <> 9999 Then
             Me.DataGridView1.Rows.Item(5).Cells(2).Value = (LTS1625RelValue - LTS1625AbsValue).ToString + " dBm"
         End If
 
