@@ -56,6 +56,7 @@ Partial Public Class frmMain
 
         'attributes table
         printVars.cellHeight = e.Graphics.MeasureString(fields(0), printVars.printFont, e.MarginBounds.Width).Height + 7
+        Dim cellFont As New Font(printVars.printFont, FontStyle.Regular)
 
         ' With an image, the right 300 units of the table width are kept for it, and the text
         ' cells shrink by that amount.
@@ -83,9 +84,10 @@ Partial Public Class frmMain
                 Dim resized As New Bitmap(240, 220)
                 Dim g As Graphics = Graphics.FromImage(resized)
                 g.DrawImage(img, 0, 0, resized.Width, resized.Height)
-                Dim resizedImg As Image = Image.FromHbitmap(resized.GetHbitmap)
+                g.Dispose()
 
-                e.Graphics.DrawImage(resizedImg, e.MarginBounds.Right - 274, startY)
+                e.Graphics.DrawImage(resized, e.MarginBounds.Right - 274, startY)
+                resized.Dispose()
                 e.Graphics.FillRectangle(Brushes.White, New Rectangle(e.MarginBounds.Right, startY, 10, 250))
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Right - 300, startY, 300, 228))
             Else
@@ -93,9 +95,10 @@ Partial Public Class frmMain
                 Dim resized As New Bitmap(296, 220)
                 Dim g As Graphics = Graphics.FromImage(resized)
                 g.DrawImage(img, 0, 0, resized.Width, resized.Height)
-                Dim resizedImg As Image = Image.FromHbitmap(resized.GetHbitmap)
+                g.Dispose()
 
-                e.Graphics.DrawImage(resizedImg, e.MarginBounds.Right - 300, startY)
+                e.Graphics.DrawImage(resized, e.MarginBounds.Right - 300, startY)
+                resized.Dispose()
                 e.Graphics.FillRectangle(Brushes.White, New Rectangle(e.MarginBounds.Right, startY, 10, 250))
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Right - 300, startY, 300, 228))
             End If
@@ -103,7 +106,7 @@ Partial Public Class frmMain
             ' Fields 0 to 3 each get a full row, minus the 300-unit image column.
             For i As Short = 0 To 3
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, startY, e.MarginBounds.Right - e.MarginBounds.Left - 300, printVars.cellHeight))
-                e.Graphics.DrawString(fields(i), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, startY + 3, (e.MarginBounds.Right - e.MarginBounds.Left - 300), printVars.cellHeight))
+                e.Graphics.DrawString(fields(i), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, startY + 3, (e.MarginBounds.Right - e.MarginBounds.Left - 300), printVars.cellHeight))
                 startY = startY + printVars.cellHeight
             Next
             ' j is also incremented inside the loop, so it runs 4, 6, 8, 10 and pairs fields (4,5)
@@ -112,9 +115,9 @@ Partial Public Class frmMain
             For j As Short = 4 To 10
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, startY, CInt(offset - 150), printVars.cellHeight))
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + offset - 150, startY, CInt(offset - 150), printVars.cellHeight))
-                e.Graphics.DrawString(fields(j), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, startY + 3, offset - 150, printVars.cellHeight))
+                e.Graphics.DrawString(fields(j), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, startY + 3, offset - 150, printVars.cellHeight))
                 startX = startX + offset - 150
-                e.Graphics.DrawString(fields(j + 1), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + offset - 150 + 2, startY + 3, offset - 150, printVars.cellHeight))
+                e.Graphics.DrawString(fields(j + 1), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + offset - 150 + 2, startY + 3, offset - 150, printVars.cellHeight))
                 startX = e.MarginBounds.Left
                 startY = startY + printVars.cellHeight
                 j = j + 1
@@ -123,7 +126,7 @@ Partial Public Class frmMain
             e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, startY, e.MarginBounds.Right - e.MarginBounds.Left - 300, printVars.cellHeight * 3 - 3))
             ' Notes get one box three cell-heights tall. Text that does not fit is clipped to the
             ' rectangle.
-            e.Graphics.DrawString(OTDR.Graph.PrimaryTrace.Header.Notes, New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, startY + 3, e.MarginBounds.Right - e.MarginBounds.Left - 300, printVars.cellHeight * 3 - 3))
+            e.Graphics.DrawString(OTDR.Graph.PrimaryTrace.Header.Notes, cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, startY + 3, e.MarginBounds.Right - e.MarginBounds.Left - 300, printVars.cellHeight * 3 - 3))
 
             startY = startY + (printVars.cellHeight * 3 - 5)
             printVars.cursor.Y = startY + 23
@@ -134,22 +137,22 @@ Partial Public Class frmMain
             ' half-width pairs, with j stepping 2, 4, 6, 8, 10.
             For i As Short = 0 To 1
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, startY, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight))
-                e.Graphics.DrawString(fields(i), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, startY + 3, (e.MarginBounds.Right - e.MarginBounds.Left), printVars.cellHeight))
+                e.Graphics.DrawString(fields(i), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, startY + 3, (e.MarginBounds.Right - e.MarginBounds.Left), printVars.cellHeight))
                 startY = startY + printVars.cellHeight
             Next
             For j As Short = 2 To 10
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, startY, CInt(offset), printVars.cellHeight))
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + offset, startY, CInt(offset), printVars.cellHeight))
-                e.Graphics.DrawString(fields(j), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, startY + 3, offset, printVars.cellHeight))
+                e.Graphics.DrawString(fields(j), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, startY + 3, offset, printVars.cellHeight))
                 startX = startX + offset
-                e.Graphics.DrawString(fields(j + 1), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + offset + 2, startY + 3, offset, printVars.cellHeight))
+                e.Graphics.DrawString(fields(j + 1), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + offset + 2, startY + 3, offset, printVars.cellHeight))
                 startX = e.MarginBounds.Left
                 startY = startY + printVars.cellHeight
                 j = j + 1
             Next
             ' Make another for notes
             e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, startY, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight * 3))
-            e.Graphics.DrawString(OTDR.Graph.PrimaryTrace.Header.Notes, New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, startY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight * 3))
+            e.Graphics.DrawString(OTDR.Graph.PrimaryTrace.Header.Notes, cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, startY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight * 3))
             ' Advances 5 less than the notes box height. The +30 below leaves the cursor 25 under
             ' the box.
             startY = startY + (printVars.cellHeight * 3 - 5)
@@ -161,6 +164,7 @@ Partial Public Class frmMain
 
 
         ' Marks the header section as drawn in printVars.
+        cellFont.Dispose()
         printVars.printed.header = True
     End Sub
     Public Sub OTDR_PrintOverview(ByVal e As PrintPageEventArgs, ByRef printVars As Struct_PrintVars)
