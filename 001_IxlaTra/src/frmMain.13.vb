@@ -165,7 +165,7 @@ Partial Public Class frmMain
         With STANDARD_1G_LX_OMX
             .Name = "1G-LX OMx"
             .maxLength.SetAndEnable(0.55)
-            .maxLinkLossAt850.SetAndEnable(2.3)
+            .maxLinkLossAt1300.SetAndEnable(2.3)
         End With
 
         STANDARD_10G_S_OM3 = New TestStandardClass
