@@ -542,9 +542,8 @@ Public Sub Tab_Control_Click(ByVal sender As System.Object, ByVal e As System.Wi
 						' This uses a strict greater-than, while unmatched events below use >=. A
 						' difference exactly equal to the threshold is not a fault.
 						If MacroLoss3 > lPassFailThreshMacro Then
-							' There is no Exit For after a fault is added. Every later secondary
-							' event inside the window can add another fault for the same primary
-							' event.
+							' Exit For follows once a fault is added, so each primary event gives
+							' at most one fault.
 							Dim TelcordiaTmpEvent = New TelcordiaKeyEventsBlock.TelcordiaKeyEvent
 							TelcordiaTmpEvent.AttenuationCoefficientLeadInFiber = SOR_Primary.KeyEventsBlock.Events(n).AttenuationCoefficientLeadInFiber
 							TelcordiaTmpEvent.DataPointIndex = SOR_Primary.KeyEventsBlock.Events(n).DataPointIndex
@@ -567,6 +566,7 @@ Public Sub Tab_Control_Click(ByVal sender As System.Object, ByVal e As System.Wi
 							TelcordiaTmpEvent.PassFail = SOR_Primary.KeyEventsBlock.Events(n).PassFail
 							TelcordiaTmpEvent.TwoPointLoss = 0
 							Faults.Add(TelcordiaTmpEvent)
+							Exit For
 						Else
 							'Get out because a macro compare was made
 							Exit For
