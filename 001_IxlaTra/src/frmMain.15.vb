@@ -48,6 +48,7 @@ Partial Public Class frmMain
                             Try
                                 ' We have not attempted to connect to a port yet.. start with port 1, set the baud rate and see what happens
                                 Connection.PortName = Ports.SerialPort.GetPortNames()(0)
+                                SerialPort1.PortName = Connection.PortName
                                 SerialPort1.Open()
                                 SafeBaseStream = SerialPort1.BaseStream()
                             Catch
@@ -543,7 +544,7 @@ Partial Public Class frmMain
             Index = SerialPortData.IndexOf({&H0, &H3, &HB0, &HA0})
         End If
 
-        If Index > -1 Then
+        If Index > 1 Then
             Dim temp As Integer = SerialPortData.Buffer(Index - 2)
             temp <<= 8
             temp = temp Or SerialPortData.Buffer(Index - 1)
@@ -594,6 +595,7 @@ Partial Public Class frmMain
         End Try
         ' Confirm file length - Parse out length of dataflash image
         Do While SerialPortData.GetWriteIndex() < 4
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         Loop
@@ -606,9 +608,10 @@ Partial Public Class frmMain
         DataLength = DataLength Or SerialPortData.Read(3)
         SerialPortData.Remove(0, 4)
 
-        ReDim FileData(DataLength)
+        ReDim FileData(DataLength - 1)
 
         Do While SerialPortData.GetWriteIndex() < DataLength
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         Loop
@@ -678,6 +681,7 @@ Partial Public Class frmMain
         SerialPortData.Clear()
         ' Get file length 
         Do While SerialPortData.GetWriteIndex() < 4
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         Loop
@@ -691,9 +695,12 @@ Partial Public Class frmMain
 
 
         ' Get file itself 
-        SerialPortData.Clear()
+        SerialPortData.Remove(0, 3)
 
         Do While SerialPortData.GetWriteIndex() < FileSize
+            If SerialPort1 Is Nothing Then
+                Exit Sub
+            End If
             GetNewBytes(False)
             My.Application.DoEvents()
         Loop
@@ -745,6 +752,7 @@ Partial Public Class frmMain
 
         For TraceNumber As Integer = 0 To NbrOfTraces - 1
             Do While SerialPortData.GetWriteIndex() < 4
+                If SerialPort1 Is Nothing Then Exit Sub
                 GetNewBytes(False)
                 My.Application.DoEvents()
             Loop
@@ -769,6 +777,7 @@ Partial Public Class frmMain
             ReDim Preserve ScopeInstrumentFile(FileSize - 1)
             ' Get the scope instrument file
             Do While SerialPortData.GetWriteIndex() < FileSize
+                If SerialPort1 Is Nothing Then Exit Sub
                 GetNewBytes(False)
                 My.Application.DoEvents()
             Loop

@@ -52,6 +52,7 @@ Partial Public Class frmMain
             ' The loop returns only when at least one full 8448-byte record past index has
             ' arrived. DoEvents keeps the form responding while GetNewBytes pulls more data.
             Do Until (Me.SerialPortData.GetWriteIndex - index >= 8448)
+                If SerialPort1 Is Nothing Then Exit Sub
                 Me.GetNewBytes(False)
                 My.Application.DoEvents()
             Loop
@@ -227,6 +228,7 @@ Partial Public Class frmMain
 
             ' Waits for one full 54912-byte record at the buffer start.
             Do Until Me.SerialPortData.GetWriteIndex >= 54912
+                If SerialPort1 Is Nothing Then Exit Sub
                 Me.GetNewBytes(False)
                 My.Application.DoEvents()
             Loop
@@ -406,6 +408,7 @@ Partial Public Class frmMain
 
             ' Waits for one full 65120-byte image at the buffer start.
             Do Until Me.SerialPortData.GetWriteIndex >= 65120
+                If SerialPort1 Is Nothing Then Exit Sub
                 Me.GetNewBytes(False)
                 My.Application.DoEvents()
             Loop
@@ -544,6 +547,7 @@ Partial Public Class frmMain
             Me.Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), {"Downloading OSA file " & (i + 1).ToString & " of " & NumFiles.ToString, Me.TSB_ConnectionStatus.Bounds.X, Me.TSB_ConnectionStatus.Bounds.Y + 30})
 
             Do Until (Me.SerialPortData.GetWriteIndex - FileCount >= 1056)
+                If SerialPort1 Is Nothing Then Exit Sub
                 Me.GetNewBytes(False)
                 My.Application.DoEvents()
             Loop
@@ -604,6 +608,7 @@ Partial Public Class frmMain
 
 
             Do Until (Me.SerialPortData.GetWriteIndex - FileCount >= 320)
+                If SerialPort1 Is Nothing Then Exit Sub
                 Me.GetNewBytes(False)
                 My.Application.DoEvents()
             Loop

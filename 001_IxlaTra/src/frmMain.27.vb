@@ -576,6 +576,7 @@ Partial Public Class frmMain
         ' Waits until 240,000 bytes (10,000 × 24) have arrived. A write index of 60,000 shows as
         ' 25%.
         Do Until SerialPortData.GetWriteIndex >= 240000
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             Invoke(New UpdateConnectionToolTip_Delegate(AddressOf UpdateConnectionToolTip), "LTS file download in progress... " & Convert.ToInt16((SerialPortData.WriteIndex / 240000) * 100).ToString() & "%", TSB_ConnectionStatus.Bounds.X - 180, TSB_ConnectionStatus.Bounds.Y + 30)
 

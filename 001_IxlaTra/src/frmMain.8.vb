@@ -401,6 +401,7 @@ Partial Public Class frmMain
         Array.Resize(byteName, length)
 
         While (SerialPortData.GetWriteIndex < length + 4) 'does not have file name and length and length of 4 bytes
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -442,6 +443,7 @@ Partial Public Class frmMain
         Array.Resize(imgBuf, imgLength)
 
         While (SerialPortData.GetWriteIndex < imgLength)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While

@@ -155,6 +155,7 @@ Partial Public Class frmMain
 
         'Get the rest of the data
         While Not (SerialPortData.GetWriteIndex >= BytesToDownload + 4)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -189,6 +190,7 @@ Partial Public Class frmMain
 
         'Get the rest of the data
         While Not (SerialPortData.GetWriteIndex >= BytesLeft)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -264,6 +266,7 @@ Partial Public Class frmMain
 
         'Get the rest of the data
         While Not (SerialPortData.GetWriteIndex >= BytesToDownload + 4)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -298,6 +301,7 @@ Partial Public Class frmMain
 
         'Get the rest of the data
         While Not (SerialPortData.GetWriteIndex >= BytesLeft)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -356,6 +360,7 @@ Partial Public Class frmMain
 
         'Get the rest of the data
         While Not (SerialPortData.GetWriteIndex >= BytesToDownload + 4)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -392,6 +397,7 @@ Partial Public Class frmMain
 
         'Get the rest of the data
         While Not (SerialPortData.GetWriteIndex >= BytesLeft)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -443,6 +449,7 @@ Partial Public Class frmMain
 
         'Get the rest of the data
         While Not (SerialPortData.GetWriteIndex >= BytesToDownload)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -498,6 +505,7 @@ Partial Public Class frmMain
         Array.Resize(FileBytes, BytesToDownload)
 
         While Not (SerialPortData.GetWriteIndex >= BytesToDownload + 4)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -534,6 +542,7 @@ Partial Public Class frmMain
 
         'Get the rest of the data
         While Not (SerialPortData.GetWriteIndex >= BytesLeft)
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
@@ -607,6 +616,7 @@ Partial Public Class frmMain
 
             'Collect the data from the serial buffer.
             While (SerialPortData.GetWriteIndex() - DataPoint) < 156
+                If SerialPort1 Is Nothing Then Exit Sub
                 GetNewBytes(False)
                 My.Application.DoEvents()
             End While
@@ -667,6 +677,7 @@ Partial Public Class frmMain
 
             'Collect the data from the serial buffer.
             While SerialPortData.GetWriteIndex() < 65120
+                If SerialPort1 Is Nothing Then Exit Sub
                 GetNewBytes(False)
                 My.Application.DoEvents()
             End While
@@ -772,6 +783,7 @@ Partial Public Class frmMain
 
         'Collect the data from the serial buffer.
         While SerialPortData.GetWriteIndex() < 1056
+            If SerialPort1 Is Nothing Then Exit Sub
             GetNewBytes(False)
             My.Application.DoEvents()
         End While
