@@ -89,6 +89,7 @@ Partial Public Class frmMain
                 DeleteArray = NameFix.ToString.ToCharArray
 
                 ParenIndex = fnc1.IndexOf(".")
+                If ParenIndex < 0 Then ParenIndex = fnc1.Length
                 fnc1 = fnc1.Insert(ParenIndex, " (")
                 fnc1 = fnc1.Insert(ParenIndex + 2, New String(DeleteArray))
                 fnc1 = fnc1.Insert(ParenIndex + DeleteArray.Length + 2, ")"c)
@@ -275,6 +276,7 @@ Partial Public Class frmMain
                     ' failure loses that image.
                     Continue For
                 End Try
+                Try
                 ' The header is 54 bytes in all, written one by one, and pixel bytes follow
                 ' directly after it.
                 bw.Write(Convert.ToByte(&H42)) 'header stuff
@@ -354,26 +356,27 @@ Partial Public Class frmMain
                     bw.Write(r)
                 Next
 
-                bw.Close()
+                Finally
+                    bw.Close()
+                End Try
             End If
         Next
 
     End Sub
 
     ''' <summary>
-    ''' Maps one raw scope byte to a gray level: 160 to 175 give black, and 240 and above give
+    ''' Maps one raw scope byte to a gray level: 175 and below give black, and 240 and above give
     ''' white.
     ''' </summary>
     Public Function ScopeToRGBConvert(ByVal val As Byte) As Byte
-        If val >= 160 And val <= 175 Then
+        If val <= 175 Then
             Return Convert.ToByte(&H0)
         ElseIf val >= 240 Then
             Return Convert.ToByte(&HFF)
         Else
             ' Only 176 to 239 reach this branch without leaving the Byte range, giving (val - 176)
-            ' * 4. For example, 200 becomes 96 and 239 becomes 252. Values below 160 push the
-            ' subtraction below zero, which throws an OverflowException while integer overflow
-            ' checks are on, as they are by default in Visual Basic.
+            ' * 4. For example, 200 becomes 96 and 239 becomes 252. Values below 176 are taken
+            ' by the first branch.
             val -= 176
             val = val * 4
             Return val
@@ -715,7 +718,7 @@ Partial Public Class frmMain
         Next
         Dim str As String
         str = New String(t)
-        str.Trim()
+        str = str.Trim()
         st.WriteLine("[Name]")
         st.WriteLine(str)
         st.WriteLine("[/Name]")
@@ -804,10 +807,10 @@ Partial Public Class frmMain
         Dim StampDY As Integer = FileData(o + 36)
 
         Dim NewDTS As Date
-        ' The date is built as year/month/day hour:minute and parsed with the current culture. If
+        ' The date is built as year/month/day hour:minute and parsed with that exact layout. If
         ' parsing fails, the current time is written, so the tag always holds a date.
         Try
-            NewDTS = Date.Parse(StampYRS.ToString & "/" & StampMTH.ToString & "/" & StampDY.ToString & " " & StampHRS.ToString & ":" & StampMIN.ToString)
+            NewDTS = Date.ParseExact(StampYRS.ToString & "/" & StampMTH.ToString & "/" & StampDY.ToString & " " & StampHRS.ToString & ":" & StampMIN.ToString, "y/M/d H:m", System.Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             NewDTS = Now
         End Try
@@ -843,7 +846,7 @@ Partial Public Class frmMain
         Next
         Dim strs As String
         strs = New String(tm)
-        strs.Trim()
+        strs = strs.Trim()
         st.WriteLine("[Header_Notes]")
         st.WriteLine(strs)
         st.WriteLine("[/Header_Notes]")
