@@ -365,7 +365,7 @@ Partial Public Class frmMain
             OTDR.Graph.GraphControl.GraphPane.AddCurve(OTDR.Graph.PrimaryTrace.FilePath, OTDR.Graph.PrimaryTrace.ZedGraph.PointList, Color, SymbolType.Default)
             OTDR.Map.GraphControl.GraphPane.AddCurve(OTDR.Graph.PrimaryTrace.FilePath, OTDR.Graph.PrimaryTrace.ZedGraph.PointList, Color, SymbolType.Default)
             OTDR.Graph.PrimaryTrace.ZedGraph.CurveItem = OTDR.Graph.GraphControl.GraphPane.CurveList(OTDR.Graph.PrimaryTrace.FilePath)
-            OTDR.Graph.PrimaryTrace.Map.CurveItem = OTDR.Graph.GraphControl.GraphPane.CurveList(OTDR.Graph.PrimaryTrace.FilePath)
+            OTDR.Graph.PrimaryTrace.Map.CurveItem = OTDR.Map.GraphControl.GraphPane.CurveList(OTDR.Graph.PrimaryTrace.FilePath)
             OTDR.Graph.Cursors(0).AddToGraph()
             OTDR.Graph.Cursors(1).AddToGraph()
             OTDR.MeasurementTab.UpdateFromTrace(OTDR.Graph.PrimaryTrace)
@@ -445,6 +445,7 @@ WellDone:
                 Return True
             End If
         End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
     Public Sub ClearEventList()
