@@ -516,14 +516,14 @@ Partial Public Class frmMain
                 ' The scan runs over every subitem, the first of which is the item's own text.
                 ' Only cells reading Pass or Fail, in any letter case, are rewritten, so the other
                 ' columns are left as they were.
-                If subitem.Text.ToUpper = "PASS" Or subitem.Text.ToUpper = "FAIL" Then
+                If subitem.Text.ToUpper = My.Resources.str_Pass.ToUpper Or subitem.Text.ToUpper = My.Resources.str_Fail.ToUpper Then
                     'update the Pass/Fail
                     If NewTrace.Pass = True Then
                         ' The result comes from the trace just reloaded, so an edit made to the
                         ' file since the row was added shows up here.
-                        subitem.Text = "Pass"
+                        subitem.Text = My.Resources.str_Pass
                     Else
-                        subitem.Text = "Fail"
+                        subitem.Text = My.Resources.str_Fail
                     End If
 
                 End If
