@@ -429,10 +429,10 @@ Partial Class frmMain
 
         'use the absolute peak power to scale the graph surrounding the data.
         OSAFileStream.Seek(&H66, IO.SeekOrigin.Begin)
-        ' Triples are read for channels 1 to 17 only, and every later slot, including 18, gets
+        ' Triples are read for channels 1 to 18, and every later slot gets
         ' -99.99.
         For i = 1 To 88
-            If i > 17 Then
+            If i > 18 Then
                 OSAFileData.Min(i) = -99.99
                 OSAFileData.Max(i) = -99.99
                 OSAFileData.Avg(i) = -99.99
