@@ -240,8 +240,10 @@ Partial Public Class frmMain
         ' Header fields are left-aligned; the table cells from here on are centred.
         oStringFormat.Alignment = StringAlignment.Center
 
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(224, 223, 227)), New Rectangle(Chan_LCol_Left, ytop, dcolw, Row_Height))
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(224, 223, 227)), New Rectangle(Chan_RCol_Left, ytop, dcolw, Row_Height))
+        Dim headBrush As New SolidBrush(Color.FromArgb(224, 223, 227))
+        e.Graphics.FillRectangle(headBrush, New Rectangle(Chan_LCol_Left, ytop, dcolw, Row_Height))
+        e.Graphics.FillRectangle(headBrush, New Rectangle(Chan_RCol_Left, ytop, dcolw, Row_Height))
+        headBrush.Dispose()
 
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(Chan_LCol_Left, ytop, dcolw, Data_Height))
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(Chan_RCol_Left, ytop, dcolw, Data_Height))
@@ -271,23 +273,28 @@ Partial Public Class frmMain
         e.Graphics.DrawString("Power", fsmall, Brushes.Black, New RectangleF(CSng(Chan_LCol_Left + col3), CSng(ytop), CSng(cw4), CSng(Row_Height)), oStringFormat)
         e.Graphics.DrawString("Power", fsmall, Brushes.Black, New RectangleF(CSng(Chan_RCol_Left + col3), CSng(ytop), CSng(cw4), CSng(Row_Height)), oStringFormat)
 
-        ' Each row pairs channel cur on the left with channel cur + NumChannels/2 on the right.
+        ' Each row pairs channel cur on the left with channel cur + Half_Chan on the right, where
+        ' Half_Chan is NumChannels/2 rounded up.
         ' With 40 channels, the left column shows 1–20 and the right shows 21–40. Data is read
         ' from index 1 up to NumChannels.
-        For cur As Integer = 1 To CInt(OSAFileData.NumChannels / 2)
+        Dim Half_Chan As Integer = OSAFileData.NumChannels - OSAFileData.NumChannels \ 2
+        Dim passPen As New Pen(Color.FromArgb(0, 255, 0))
+        For cur As Integer = 1 To Half_Chan
+            Dim rcur As Integer = cur + Half_Chan
+            Dim HasRight As Boolean = rcur <= OSAFileData.NumChannels
             If OSAFileData.ITUChannels Then
                 e.Graphics.DrawString(FormatNumber(OSA_ArbitraryToITUChannelNum(cur), 1, TriState.False, TriState.False, TriState.False), fsmall, Brushes.Black, New RectangleF(CSng(Chan_LCol_Left), CSng(ytop + Row_Height * cur), CSng(cw1), CSng(Row_Height)), oStringFormat)
-                e.Graphics.DrawString(FormatNumber(OSA_ArbitraryToITUChannelNum(cur + OSAFileData.NumChannels / 2), 1, TriState.False, TriState.False, TriState.False), fsmall, Brushes.Black, New RectangleF(CSng(Chan_RCol_Left), CSng(ytop + Row_Height * cur), CSng(cw1), CSng(Row_Height)), oStringFormat)
+                If HasRight Then e.Graphics.DrawString(FormatNumber(OSA_ArbitraryToITUChannelNum(rcur), 1, TriState.False, TriState.False, TriState.False), fsmall, Brushes.Black, New RectangleF(CSng(Chan_RCol_Left), CSng(ytop + Row_Height * cur), CSng(cw1), CSng(Row_Height)), oStringFormat)
             Else
                 e.Graphics.DrawString(CStr(cur), fsmall, Brushes.Black, New RectangleF(CSng(Chan_LCol_Left), CSng(ytop + Row_Height * cur), CSng(cw1), CSng(Row_Height)), oStringFormat)
-                e.Graphics.DrawString(CStr(cur + OSAFileData.NumChannels / 2), fsmall, Brushes.Black, New RectangleF(CSng(Chan_RCol_Left), CSng(ytop + Row_Height * cur), CSng(cw1), CSng(Row_Height)), oStringFormat)
+                If HasRight Then e.Graphics.DrawString(CStr(rcur), fsmall, Brushes.Black, New RectangleF(CSng(Chan_RCol_Left), CSng(ytop + Row_Height * cur), CSng(cw1), CSng(Row_Height)), oStringFormat)
             End If
             ' 299792.458 is the speed of light in km/s. Dividing it by a frequency in THz gives
             ' the wavelength in nm; for example, 193.1 gives 1552.52.
             e.Graphics.DrawString((299792.458 / OSAFileData.Frequency(cur)).ToString("f2"), fsmall, Brushes.Black, New RectangleF(CSng(Chan_LCol_Left + col1), CSng(ytop + Row_Height * cur), cw2, CSng(Row_Height)), oStringFormat)
-            e.Graphics.DrawString((299792.458 / OSAFileData.Frequency(cur + OSAFileData.NumChannels / 2)).ToString("f2"), fsmall, Brushes.Black, New RectangleF(CSng(Chan_RCol_Left + col1), CSng(ytop + Row_Height * cur), cw2, CSng(Row_Height)), oStringFormat)
+            If HasRight Then e.Graphics.DrawString((299792.458 / OSAFileData.Frequency(rcur)).ToString("f2"), fsmall, Brushes.Black, New RectangleF(CSng(Chan_RCol_Left + col1), CSng(ytop + Row_Height * cur), cw2, CSng(Row_Height)), oStringFormat)
             e.Graphics.DrawString(OSAFileData.Frequency(cur).ToString("f2"), fsmall, Brushes.Black, New RectangleF(CSng(Chan_LCol_Left + col2), CSng(ytop + Row_Height * cur), CSng(cw3), CSng(Row_Height)), oStringFormat)
-            e.Graphics.DrawString(OSAFileData.Frequency(cur + OSAFileData.NumChannels / 2).ToString("f2"), fsmall, Brushes.Black, New RectangleF(CSng(Chan_RCol_Left + col2), CSng(ytop + Row_Height * cur), CSng(cw3), CSng(Row_Height)), oStringFormat)
+            If HasRight Then e.Graphics.DrawString(OSAFileData.Frequency(rcur).ToString("f2"), fsmall, Brushes.Black, New RectangleF(CSng(Chan_RCol_Left + col2), CSng(ytop + Row_Height * cur), CSng(cw3), CSng(Row_Height)), oStringFormat)
 
             Dim rect As Rectangle = New Rectangle(Chan_LCol_Left + col3 + 1, ytop + Row_Height * cur + 1, cw4 - 1, Row_Height - 2)
             ' The below-scale test runs first, so a value under the axis minimum is shown grey as
@@ -296,24 +303,29 @@ Partial Public Class frmMain
                 e.Graphics.DrawString("< " + (OSA_Graph.GraphPane.YAxis.Scale.Min).ToString("f2"), fsmall, Brushes.Gray, rect, oStringFormat)
             ElseIf OSAFileData.GraphDataY(cur) > AmpMin And OSAFileData.GraphDataY(cur) < AmpMax Then
                 e.Graphics.DrawString(OSAFileData.GraphDataY(cur).ToString("f2"), fsmall, Brushes.Black, rect, oStringFormat)
-                e.Graphics.DrawRectangle(New Pen(Color.FromArgb(0, 255, 0)), rect)
+                e.Graphics.DrawRectangle(passPen, rect)
             Else
                 e.Graphics.DrawString(OSAFileData.GraphDataY(cur).ToString("f2"), fsmall, Brushes.Black, rect, oStringFormat)
             End If
 
-            rect = New Rectangle(Chan_RCol_Left + col3 + 1, ytop + Row_Height * cur + 1, cw4 - 1, Row_Height - 2)
-            If OSAFileData.GraphDataY(cur + OSAFileData.NumChannels / 2) < OSA_Graph.GraphPane.YAxis.Scale.Min Then
-                e.Graphics.DrawString("< " + (OSA_Graph.GraphPane.YAxis.Scale.Min).ToString("f2"), fsmall, Brushes.Gray, rect, oStringFormat)
-            ElseIf OSAFileData.GraphDataY(cur + OSAFileData.NumChannels / 2) > AmpMin And OSAFileData.GraphDataY(cur + OSAFileData.NumChannels / 2) < AmpMax Then
-                e.Graphics.DrawString(OSAFileData.GraphDataY(cur + OSAFileData.NumChannels / 2).ToString("f2"), fsmall, Brushes.Black, rect, oStringFormat)
-                e.Graphics.DrawRectangle(New Pen(Color.FromArgb(0, 255, 0)), rect)
-                rect = New Rectangle(Chan_RCol_Left + col3 + 2, ytop + Row_Height * cur + 2, cw4 - 3, Row_Height - 4)
-                e.Graphics.DrawRectangle(New Pen(Color.FromArgb(0, 255, 0)), rect)
-            Else
-                e.Graphics.DrawString(OSAFileData.GraphDataY(cur + OSAFileData.NumChannels / 2).ToString("f2"), fsmall, Brushes.Black, rect, oStringFormat)
+            If HasRight Then
+                rect = New Rectangle(Chan_RCol_Left + col3 + 1, ytop + Row_Height * cur + 1, cw4 - 1, Row_Height - 2)
+                If OSAFileData.GraphDataY(rcur) < OSA_Graph.GraphPane.YAxis.Scale.Min Then
+                    e.Graphics.DrawString("< " + (OSA_Graph.GraphPane.YAxis.Scale.Min).ToString("f2"), fsmall, Brushes.Gray, rect, oStringFormat)
+                ElseIf OSAFileData.GraphDataY(rcur) > AmpMin And OSAFileData.GraphDataY(rcur) < AmpMax Then
+                    e.Graphics.DrawString(OSAFileData.GraphDataY(rcur).ToString("f2"), fsmall, Brushes.Black, rect, oStringFormat)
+                    e.Graphics.DrawRectangle(passPen, rect)
+                    rect = New Rectangle(Chan_RCol_Left + col3 + 2, ytop + Row_Height * cur + 2, cw4 - 3, Row_Height - 4)
+                    e.Graphics.DrawRectangle(passPen, rect)
+                Else
+                    e.Graphics.DrawString(OSAFileData.GraphDataY(rcur).ToString("f2"), fsmall, Brushes.Black, rect, oStringFormat)
+                End If
             End If
 
         Next
+        passPen.Dispose()
+        f8.Dispose()
+        fsmall.Dispose()
 
         ' The report is always one page; table rows that run past the bottom margin are not
         ' carried onto another page.

@@ -38,6 +38,7 @@ Partial Public Class frmMain
         e.Graphics.DrawString("Serial: " & OSAFileData.HeaderData.Serial, oFont, Brushes.Black, New RectangleF(x + 168, y + 30, 166, 15))
         e.Graphics.DrawString("Cable ID: " & OSAFileData.HeaderData.CableID, oFont, Brushes.Black, New RectangleF(x + 168, y + 45, 166, 15))
         e.Graphics.DrawString("Notes: " & OSAFileData.HeaderData.Notes, oFont, Brushes.Black, New RectangleF(x + 334, y + 0, 167, 60))
+        oFont.Dispose()
     End Sub
 
     ''' <summary>
@@ -79,7 +80,7 @@ Partial Public Class frmMain
         ' print logo
         If IO.File.Exists(IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo")) Then
             Try
-                Dim myImage As New Bitmap(IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo"))
+                Using myImage As New Bitmap(IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "PriteNor v2", "Logo", "logo"))
                 Dim width As Object = myImage.Width
                 Dim height As Object = myImage.Height
                 ' Scales the logo to 30 units high and keeps its aspect ratio. For example, a 200
@@ -89,6 +90,7 @@ Partial Public Class frmMain
                 width = Convert.ToInt32(height * ratio)
                 ' draw image
                 e.Graphics.DrawImage(myImage, 20, yCurrent, width, height)
+                End Using
             Catch ex As Exception
                 ' A logo file that cannot be loaded falls back to the built-in image instead of
                 ' stopping the print.
@@ -105,7 +107,10 @@ Partial Public Class frmMain
         'print header
         yCurrent += 37
         Dim greenBrush As New SolidBrush(Color.FromArgb(20, 60, 144))
-        e.Graphics.DrawString("OCA Certification Report", New Font("Microsoft Sans Serif", 16, FontStyle.Regular, GraphicsUnit.Point), greenBrush, 20, yCurrent)
+        Dim titleFont As New Font("Microsoft Sans Serif", 16, FontStyle.Regular, GraphicsUnit.Point)
+        e.Graphics.DrawString("OCA Certification Report", titleFont, greenBrush, 20, yCurrent)
+        titleFont.Dispose()
+        greenBrush.Dispose()
 
         ' print readings table
         PopulateExtendedStatsTable()
@@ -149,18 +154,20 @@ Partial Public Class frmMain
                 colHeaderText = "Max Power"
             End If
             currentCell = New Rectangle(ColStartXAry(i), yCurrent, ColWidthAry(i), rowHeight)
-            e.Graphics.FillRectangle(New SolidBrush(Color.LightGray), currentCell)
+            e.Graphics.FillRectangle(Brushes.LightGray, currentCell)
             e.Graphics.DrawRectangle(Pens.Black, currentCell)
             ' use font and color consistent with what the user sees in the grid.
-            e.Graphics.DrawString(colHeaderText, currentFont, New SolidBrush(col.HeaderCell.InheritedStyle.ForeColor), CType(currentCell, RectangleF), oStringFormat)
+            Using textBrush As New SolidBrush(col.HeaderCell.InheritedStyle.ForeColor)
+                e.Graphics.DrawString(colHeaderText, currentFont, textBrush, CType(currentCell, RectangleF), oStringFormat)
+            End Using
             i += 1
         Next
 
         ' print table header notes
         currentCell = New Rectangle(ColStartXAry(6) + ColWidthAry(6), yCurrent, 270, rowHeight)
-        e.Graphics.FillRectangle(New SolidBrush(Color.LightGray), currentCell)
+        e.Graphics.FillRectangle(Brushes.LightGray, currentCell)
         e.Graphics.DrawRectangle(Pens.Black, currentCell)
-        e.Graphics.DrawString("Notes", currentFont, New SolidBrush(Color.Black), CType(currentCell, RectangleF), oStringFormat)
+        e.Graphics.DrawString("Notes", currentFont, Brushes.Black, CType(currentCell, RectangleF), oStringFormat)
 
         ' print table rows
         Dim brush As SolidBrush
@@ -184,12 +191,15 @@ Partial Public Class frmMain
                 End If
                 currentCell = New Rectangle(ColStartXAry(i), yCurrent, ColWidthAry(i), rowHeight)
                 e.Graphics.FillRectangle(brush, currentCell)
+                brush.Dispose()
                 e.Graphics.DrawRectangle(Pens.Black, currentCell)
 
                 ' Moves the text one unit down inside the cell, after the border has been drawn
                 ' with the unshifted rectangle.
                 currentCell.Y += 1
-                e.Graphics.DrawString(cell.Value.ToString, currentFont, New SolidBrush(cell.InheritedStyle.ForeColor), CType(currentCell, RectangleF), oStringFormat)
+                Using textBrush As New SolidBrush(cell.InheritedStyle.ForeColor)
+                    e.Graphics.DrawString(cell.Value.ToString, currentFont, textBrush, CType(currentCell, RectangleF), oStringFormat)
+                End Using
                 i += 1
             Next
 
@@ -201,8 +211,12 @@ Partial Public Class frmMain
             End If
             currentCell = New Rectangle(ColStartXAry(6) + ColWidthAry(6), yCurrent, 270, rowHeight)
             e.Graphics.FillRectangle(brush, currentCell)
+            brush.Dispose()
             e.Graphics.DrawRectangle(Pens.Black, currentCell)
         Next
+        smallFont.Dispose()
+        oFont.Dispose()
+        g.Dispose()
         ' The whole report is one page; rows that run past the bottom of the page are not carried
         ' over.
         e.HasMorePages = False
