@@ -170,7 +170,7 @@ Partial Public Class frmMain
                 If i = -1 Then
                     ' A last line with no CRLF runs to the end of the text, and that end also ends
                     ' the inner loop below.
-                    i = CType(TextBoxToRun.Text.Length, Integer) ' Another story, need to create buffer when the address is negative or zero.
+                    i = CType(ScriptText.Length, Integer) ' Another story, need to create buffer when the address is negative or zero.
                 End If
 
                 ScriptLine = ScriptText.Substring(beginning, i - beginning)
@@ -183,7 +183,7 @@ Partial Public Class frmMain
                     Exit Do
                 End If
 
-                If i = TextBoxToRun.Text.Length Then 'if the script runner finishes the final line of the text box
+                If i = ScriptText.Length Then 'if the script runner finishes the final line of the text box
                     Exit Do
                 End If
 
@@ -203,13 +203,17 @@ Partial Public Class frmMain
 
         ' The buttons and text boxes are unlocked only when the run was the main script box.
         If CType(TextBoxToRun, Object).Equals(TLS_Script_TextBox) Then
-            TLS_Script_TextBox.ReadOnly = False
-            TLS_Sub1_TextBox.ReadOnly = False
-            TLS_Sub2_TextBox.ReadOnly = False
-            TLS_Sub3_TextBox.ReadOnly = False
-            TLS_RunScript_Button.Text = "Run Script"
+            Invoke(New MethodInvoker(AddressOf UnlockScriptControls))
         End If
 
+    End Sub
+
+    Private Sub UnlockScriptControls()
+        TLS_Script_TextBox.ReadOnly = False
+        TLS_Sub1_TextBox.ReadOnly = False
+        TLS_Sub2_TextBox.ReadOnly = False
+        TLS_Sub3_TextBox.ReadOnly = False
+        TLS_RunScript_Button.Text = "Run Script"
     End Sub
 
     Sub RunScript(ByVal TextBoxToRun As System.Windows.Forms.TextBox)
@@ -301,12 +305,12 @@ Partial Public Class frmMain
         Dim TLS_Sub2_String As String = ""
         Dim TLS_Sub3_String As String = ""
 
-        While oneline <> "[script]"
+        While oneline <> "[script]" AndAlso oneline IsNot Nothing
             oneline = reader.ReadLine
         End While
 
         oneline = ""
-        While oneline <> "[sub1]"
+        While oneline <> "[sub1]" AndAlso oneline IsNot Nothing
             ' Blank lines are dropped from the script, sub1 and sub2, which also removes the
             ' separator lines that SaveScripts writes.
             If oneline <> "" Then
@@ -319,7 +323,7 @@ Partial Public Class frmMain
         TLS_Script_TextBox.Text = TLS_Script_String
 
         oneline = ""
-        While oneline <> "[sub2]"
+        While oneline <> "[sub2]" AndAlso oneline IsNot Nothing
             If oneline <> "" Then
                 TLS_Sub1_String = TLS_Sub1_String & oneline
                 TLS_Sub1_String = TLS_Sub1_String & vbCrLf
@@ -330,7 +334,7 @@ Partial Public Class frmMain
         TLS_Sub1_TextBox.Text = TLS_Sub1_String
 
         oneline = ""
-        While oneline <> "[sub3]"
+        While oneline <> "[sub3]" AndAlso oneline IsNot Nothing
             If oneline <> "" Then
                 TLS_Sub2_String = TLS_Sub2_String & oneline
                 TLS_Sub2_String = TLS_Sub2_String & vbCrLf
@@ -343,6 +347,7 @@ Partial Public Class frmMain
         ' Sub3 is taken as the rest of the file, so its lines, blank ones included, are kept as
         ' stored.
         TLS_Sub3_String = reader.ReadToEnd
+        If TLS_Sub3_String.EndsWith(vbCrLf) Then TLS_Sub3_String = TLS_Sub3_String.Substring(0, TLS_Sub3_String.Length - 2)
         TLS_Sub3_TextBox.Text = TLS_Sub3_String
 
         reader.Close()
