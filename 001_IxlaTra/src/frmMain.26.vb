@@ -74,6 +74,7 @@ Partial Public Class frmMain
                     ' 162500 and "wl_1550.125" gives 155012.
                     wl = wl * 100.0
                     Dim wl2 = Convert.ToUInt32(wl)
+                    Dim wlByte As Byte = CByte(wl2)
                     buff(0) = 101
                     SerialPort1.Write(buff, 0, 1)
                     Dim indx As Byte
@@ -85,7 +86,7 @@ Partial Public Class frmMain
                             End If
                         End If
                     End While
-                    buff(0) = wl2
+                    buff(0) = wlByte
                     SerialPort1.Write(buff, 0, 1)  'write character
                     Dim indx2 As Byte
                     While True
@@ -651,7 +652,7 @@ Partial Public Class frmMain
                 Dim sVal As String = (Cell.Value)
                 ' IndexOf(...) > 0 means a unit at position 0 is not counted. Readings are
                 ' expected to have the number before the unit.
-                If (((sVal.IndexOf("dBm") > 0 Or sVal.IndexOf("nW") > 0 Or sVal.IndexOf("uW") > 0) = True) Or (sVal.IndexOf("mW"))) Then
+                If (((sVal.IndexOf("dBm") > 0 Or sVal.IndexOf("nW") > 0 Or sVal.IndexOf("uW") > 0) = True) Or (sVal.IndexOf("mW") > 0)) Then
                     'Switch Text Fields
                     Dim Swap_Text As String
                     'We only want to process items that start with a number or a space
