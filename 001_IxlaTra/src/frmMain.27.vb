@@ -102,6 +102,7 @@ Partial Public Class frmMain
         '0x14 	Data_Valid 	    Byte 	            0x15 
         '0x15 	Fail 	        Byte 	            0x16
 
+        Try
         Dim Header As Char() = Fs.ReadChars(11)
 
         Dim Crc = EndianSwap(Fs.ReadUInt32()) 'CRC
@@ -226,6 +227,7 @@ Partial Public Class frmMain
                     fail = Data_Valid4
             End Select
 
+            Dim absdBm As Double = abval
             ' The unit is picked from the dBm value before conversion, using the same -40 and -20
             ' limits as dBmToWatt. If the conversion ran first, power values would be compared
             ' against dBm limits.
@@ -241,7 +243,7 @@ Partial Public Class frmMain
                     Units1 = "mW"
                 End If
 
-                abval = dBmToWatt(abval)
+                If (abval <> -327.68) And (abval <> 327.68) Then abval = dBmToWatt(abval)
             End If
 
             Dim waveString As String
@@ -288,10 +290,10 @@ Partial Public Class frmMain
                 If Not fail Or (relval = -327.68) Or (relval = 327.68) Then
                     rowString2 = "N/A"
                 Else
-                    If abval - relval >= 0 Then
-                        rowString2 = "+" & Format(abval - relval, "00.00").ToString() + " dB"
+                    If absdBm - relval >= 0 Then
+                        rowString2 = "+" & Format(absdBm - relval, "00.00").ToString() + " dB"
                     Else
-                        rowString2 = Format(abval - relval, "00.00").ToString() + " dB"
+                        rowString2 = Format(absdBm - relval, "00.00").ToString() + " dB"
                     End If
                 End If
             End If
@@ -345,7 +347,9 @@ Partial Public Class frmMain
 
 
         DataGridView1.ResumeLayout()
-        Fs.Close()
+        Finally
+            Fs.Close()
+        End Try
 
 
     End Sub
@@ -370,6 +374,7 @@ Partial Public Class frmMain
         Fs = New BinaryReader(File.Open(node.Name, FileMode.Open))
 
 
+        Try
         ' These records carry no absolute/relative flag and one flag byte each: 11 header
         ' characters, 4 CRC bytes, then four 7-byte records.
         Dim Header As Char() = Fs.ReadChars(11)
@@ -546,7 +551,9 @@ Partial Public Class frmMain
         End If
 
         DataGridView1.ResumeLayout()
-        Fs.Close()
+        Finally
+            Fs.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -847,9 +854,9 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        Dim OutputFileWriter As System.IO.StreamWriter
+        Dim OutputFileWriter As System.IO.StreamWriter = Nothing
 
-        ' Any exception ends the export without a message.
+        ' Any exception ends the export and shows its message.
         Try
 
             OutputFileWriter = My.Computer.FileSystem.OpenTextFileWriter(SaveFileDialog1.FileName, False)
@@ -917,7 +924,9 @@ Partial Public Class frmMain
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, My.Resources.str_Warning)
+        Finally
+            If OutputFileWriter IsNot Nothing Then OutputFileWriter.Close()
         End Try
 
     End Sub
