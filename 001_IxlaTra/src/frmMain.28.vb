@@ -21,6 +21,8 @@ Partial Public Class frmMain
                 PaletteToRGB = Color.FromArgb(255, 0, 0, 0)
             Case 1 'black
                 PaletteToRGB = Color.FromArgb(255, 0, 0, 0)
+            Case 2 'black
+                PaletteToRGB = Color.FromArgb(255, 0, 0, 0)
             Case 3 'black
                 PaletteToRGB = Color.FromArgb(255, 0, 0, 0)
             Case 4 'black
@@ -218,6 +220,8 @@ Partial Public Class frmMain
             Case 100 'black
                 PaletteToRGB = Color.FromArgb(255, 0, 0, 0)
             Case 101 'black
+                PaletteToRGB = Color.FromArgb(255, 0, 0, 0)
+            Case 102 'black
                 PaletteToRGB = Color.FromArgb(255, 0, 0, 0)
             Case 103 'black
                 PaletteToRGB = Color.FromArgb(255, 0, 0, 0)
