@@ -106,7 +106,7 @@ Partial Public Class frmMain
 		If (SerialPort1 IsNot Nothing) And (SafeBaseStream IsNot Nothing) Then
 			If SerialPort1.IsOpen = True Then
 				SerialPort1.Close()
-			Else
+			ElseIf SafeBaseStream IsNot Nothing Then
 				GC.SuppressFinalize(SafeBaseStream)
 			End If
 			SerialPort1 = Nothing

@@ -352,7 +352,7 @@ Partial Public Class frmMain
             If SerialPort1 IsNot Nothing Then
                 If SerialPort1.IsOpen = True Then
                     SerialPort1.Close()
-                Else
+                ElseIf SafeBaseStream IsNot Nothing Then
                     ' Free up the serial port pin object allocated to becaue of error..
                     GC.SuppressFinalize(SafeBaseStream)
                 End If
@@ -632,7 +632,7 @@ Partial Public Class frmMain
         If SerialPort1 IsNot Nothing Then
             If SerialPort1.IsOpen = True Then
                 SerialPort1.Close()
-            Else
+            ElseIf SafeBaseStream IsNot Nothing Then
                 ' Free up the serial port pin object allocated to becaue of error..
                 GC.SuppressFinalize(SafeBaseStream)
             End If

@@ -607,7 +607,7 @@ Partial Public Class frmMain
                 If SerialPort1 IsNot Nothing Then
                     If SerialPort1.IsOpen Then
                         SerialPort1.Close()
-                    Else
+                    ElseIf SafeBaseStream IsNot Nothing Then
                         ' When the port is already closed, the stream captured at Open has its
                         ' finalizer suppressed instead of closing the port.
                         GC.SuppressFinalize(SafeBaseStream)

@@ -50,7 +50,7 @@ Partial Public Class frmMain
             If SerialPort1 IsNot Nothing Then
                 If SerialPort1.IsOpen = True Then
                     SerialPort1.Close()
-                Else
+                ElseIf SafeBaseStream IsNot Nothing Then
                     GC.SuppressFinalize(SafeBaseStream)
                 End If
                 ' From here on SerialPort1 is Nothing until a new port is assigned.
@@ -190,6 +190,7 @@ Partial Public Class frmMain
                 NewChar(i) = ChrW(rand.Next(97, 122))
             Next
             Dim Index As Integer = NewFilename.IndexOf(".")
+            If Index < 0 Then Index = NewFilename.Length
             NewFilename = NewFilename.Insert(Index, "_")
             NewFilename = NewFilename.Insert(Index + 1, NewChar)
             ReturnFilename = StartFiles & "\" & NewFilename & ".TRC"
@@ -263,12 +264,14 @@ Partial Public Class frmMain
             End If
 
             Dim RxBytes As Integer
-            RxCount = SerialPort1.BaseStream.Position
-            CommStatus = SerialPort1.BaseStream.ReadByte
-            SerialPort1.BaseStream.Position = RxCount
-            CommStatus = SerialPort1.BaseStream.ReadByte
-            SerialPort1.BaseStream.Position = RxCount
-            CommStatus = SerialPort1.BaseStream.ReadByte
+            If SerialPort1.BaseStream.CanSeek Then
+                RxCount = SerialPort1.BaseStream.Position
+                CommStatus = SerialPort1.BaseStream.ReadByte
+                SerialPort1.BaseStream.Position = RxCount
+                CommStatus = SerialPort1.BaseStream.ReadByte
+                SerialPort1.BaseStream.Position = RxCount
+                CommStatus = SerialPort1.BaseStream.ReadByte
+            End If
 
             RxBytes = SerialPort1.BytesToRead
 
@@ -303,7 +306,7 @@ Partial Public Class frmMain
             If SerialPort1 IsNot Nothing Then
                 If SerialPort1.IsOpen = True Then
                     SerialPort1.Close()
-                Else
+                ElseIf SafeBaseStream IsNot Nothing Then
                     GC.SuppressFinalize(SafeBaseStream)
                 End If
                 SerialPort1 = Nothing
@@ -386,6 +389,7 @@ Partial Public Class frmMain
                     NewChar(i) = ChrW(rand.Next(97, 122))
                 Next
                 Index = NewFilename.IndexOf(".")
+                If Index < 0 Then Index = NewFilename.Length
                 NewFilename = NewFilename.Insert(Index, "_")
                 NewFilename = NewFilename.Insert(Index + 1, NewChar)
                 ReturnFilename = StartFiles & "\" & NewFilename & ".TRC"
@@ -411,7 +415,12 @@ Partial Public Class frmMain
                     ' no header in between.
                     Array.Resize(File2, 8448)
 
+                    Dim FileTimeOut = Now().AddSeconds(3)
                     While SerialPort1.BytesToRead < 8448
+                        If Now() > FileTimeOut Then
+                            MessageBox.Show("File transfer failed. Please restart the instrument and try again.", "Warning", MessageBoxButtons.OK)
+                            Exit Sub
+                        End If
                     End While
                     SerialPort1.Read(File2, 0, 8448)
 
@@ -439,6 +448,7 @@ Partial Public Class frmMain
                             NewChar(j) = ChrW(rand.Next(97, 122))
                         Next
                         Index2 = NewFilename.IndexOf(".")
+                        If Index2 < 0 Then Index2 = NewFilename.Length
                         NewFilename = NewFilename.Insert(Index2, "_")
                         NewFilename = NewFilename.Insert(Index2 + 1, NewChar)
                         ReturnFilename = StartFiles & "\" & NewFilename & ".TRC"
@@ -557,6 +567,7 @@ Partial Public Class frmMain
                     End While
 
 
+                    Try
                     OLDLTS(X).Measurement(Y) = DecodeStupidOldLTSFormatBytes().Measurement(0)
                     If OLDLTS(X).Measurement(Y).Valid = True Then
                         ' conveniently, ASCII digits convert easily
@@ -573,6 +584,11 @@ Partial Public Class frmMain
                         ' An invalid reading takes a single byte here instead of five.
                         Temp = SerialPort1.ReadByte
                     End If
+                    Catch ex As Exception
+                        MessageBox.Show("Please make sure the COM port is set correctly, the USB cable is connected to the LTS-1500, and that it is turned on.", "Transfer Failed", MessageBoxButtons.OK)
+                        ConnectionManagerThread.Resume()
+                        Exit Sub
+                    End Try
 
                 Next Y
             Next X
