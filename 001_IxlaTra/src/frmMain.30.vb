@@ -115,9 +115,9 @@ Partial Public Class frmMain
         ' The connection manager is paused so it cannot take bytes off the port during the
         ' transfer. Every exit from this sub must resume it.
         ConnectionManagerThread.Suspend()
+        Try
 
         If SerialPort1.IsOpen = False Then
-            ConnectionManagerThread.Resume()
             Exit Sub
         End If
         ' Sends &HF3 every 250 ms until the first reply byte is &H4B. Any other reply is flushed
@@ -188,7 +188,9 @@ Partial Public Class frmMain
             MessageBox.Show("CRC check failed. Try again.", "Failure", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
 
-        ConnectionManagerThread.Resume()
+        Finally
+            ConnectionManagerThread.Resume()
+        End Try
     End Sub
 
     Private Sub frmMain_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
@@ -387,7 +389,7 @@ Partial Public Class frmMain
                 Try
                     MyList.Add((ctr1) * KmPerPoint * (1.499 / LoadTrace.IOR), item / 1000)
                 Catch ex As Exception
-                    MyList.Add(MyList(MyList.Count - 1).X, MyList(MyList.Count - 1).Y)
+                    If MyList.Count > 0 Then MyList.Add(MyList(MyList.Count - 1).X, MyList(MyList.Count - 1).Y)
                 End Try
                 ctr1 += 1
             End If
