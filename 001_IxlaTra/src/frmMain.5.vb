@@ -336,10 +336,12 @@ Partial Public Class frmMain
             ' Any of these curves may be absent, in which case the colour change is skipped rather
             ' than stopping the selection.
             Try
-                OTDR.Graph.GraphControl.GraphPane.CurveList("SpliceCurve1").Color = Color.DarkBlue
-                OTDR.Graph.GraphControl.GraphPane.CurveList("SpliceCurve2").Color = Color.DarkBlue
-                OTDR.Graph.GraphControl.GraphPane.CurveList("LSACurve1").Color = Color.DarkBlue
-                OTDR.Graph.GraphControl.GraphPane.CurveList("LSACurve2").Color = Color.DarkBlue
+                OTDR.Graph.Cursors(0).SpliceZones(0).MyCurve.Color = Color.DarkBlue
+                OTDR.Graph.Cursors(0).SpliceZones(1).MyCurve.Color = Color.DarkBlue
+                Dim c As CurveItem = OTDR.Graph.GraphControl.GraphPane.CurveList("LSACurve1")
+                If c IsNot Nothing Then c.Color = Color.DarkBlue
+                c = OTDR.Graph.GraphControl.GraphPane.CurveList("LSACurve2")
+                If c IsNot Nothing Then c.Color = Color.DarkBlue
             Catch
             End Try
             ' The horizontal scrollbar value is a point index, so it is set from whichever cursor
@@ -351,15 +353,9 @@ Partial Public Class frmMain
             HScrollBar1.Value = CInt(OTDR.Graph.Cursors(1).Index)
             ' A curve lookup by label returns Nothing when no such curve exists, so each one is
             ' checked before it is recoloured.
-            Dim c As CurveItem = OTDR.Graph.GraphControl.GraphPane.CurveList("SpliceCurve1")
-            If c IsNot Nothing Then
-                c.Color = Color.DarkRed
-            End If
-            c = OTDR.Graph.GraphControl.GraphPane.CurveList("SpliceCurve2")
-            If c IsNot Nothing Then
-                c.Color = Color.DarkRed
-            End If
-            c = OTDR.Graph.GraphControl.GraphPane.CurveList("LSACurve1")
+            OTDR.Graph.Cursors(1).SpliceZones(0).MyCurve.Color = Color.DarkRed
+            OTDR.Graph.Cursors(1).SpliceZones(1).MyCurve.Color = Color.DarkRed
+            Dim c As CurveItem = OTDR.Graph.GraphControl.GraphPane.CurveList("LSACurve1")
             If c IsNot Nothing Then
                 c.Color = Color.DarkRed
             End If
@@ -483,7 +479,7 @@ Partial Public Class frmMain
 
 
                     End If
-                    ListView_FileList_MouseDoubleClick_LoadTelcordiaTrace()
+                    If ListView_FileList_MouseDoubleClick_LoadTelcordiaTrace() = False Then Return
                     ' The list item takes the colour of its curve, which is found by the file path
                     ' label.
                     selectedItem.ForeColor = OTDR.Graph.GraphControl.GraphPane.CurveList(p).Color
@@ -577,7 +573,7 @@ Partial Public Class frmMain
         OTDR.Map.GraphControl.GraphPane.AddCurve(_t.FilePath, _t.ZedGraph.PointList, traceColor, SymbolType.Default)
 
         _t.ZedGraph.CurveItem = OTDR.Graph.GraphControl.GraphPane.CurveList(_t.FilePath)
-        _t.Map.CurveItem = OTDR.Graph.GraphControl.GraphPane.CurveList(_t.FilePath)
+        _t.Map.CurveItem = OTDR.Map.GraphControl.GraphPane.CurveList(_t.FilePath)
 
         ' Only the first loaded trace becomes primary. A second load leaves the primary unchanged.
         If OTDR.Graph.LoadedTraces.Count = 1 Then
@@ -616,7 +612,7 @@ Partial Public Class frmMain
         Dim selectedItem As ListViewItem
         selectedItem = ListView_FileList.SelectedItems(0)
         If selectedItem Is Nothing Then Return False
-        LoadTelcordiaTraceFromPath(selectedItem.Name)
+        Return LoadTelcordiaTraceFromPath(selectedItem.Name)
     End Function
 
     ''' <summary>

@@ -19,6 +19,7 @@ Partial Public Class frmMain
         Else
             LoadTelcordiaTraceFromPath(tracePath)
         End If
+        If OTDR.Graph.PrimaryTrace Is Nothing Then Exit Sub
         ' A trace with no events is left as loaded, with nothing marked.
         If OTDR.Graph.PrimaryTrace.Events.Collection.Count = 0 Then Exit Sub
 

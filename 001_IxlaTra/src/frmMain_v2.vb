@@ -577,6 +577,7 @@ Partial Public Class frmMain
         Else
             LoadTelcordiaTraceFromPath(tracePath)
         End If
+        If OTDR.Graph.PrimaryTrace Is Nothing Then Exit Sub
 
         If Not OTDR.Graph.PrimaryTrace.Events.Collection.Count = 0 Then
             Dim e As OTDR_Event_Class = OTDR.Graph.PrimaryTrace.Events.Collection(1)
@@ -595,6 +596,7 @@ Partial Public Class frmMain
         Else
             LoadTelcordiaTraceFromPath(tracePath)
         End If
+        If OTDR.Graph.PrimaryTrace Is Nothing Then Exit Sub
 
         ' An empty event list, or a first event that is not a span, leaves the trace unchanged.
         If OTDR.Graph.PrimaryTrace.Events.Collection.Count = 0 Then Exit Sub
