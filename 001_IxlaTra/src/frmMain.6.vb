@@ -33,34 +33,38 @@ Partial Public Class frmMain
     Public Sub UpdateConnectionToolTip(ByVal Text As String, ByVal x As Integer, ByVal y As Integer)
         Dim graphics As Graphics
         Dim size, usedsize As SizeF
+        Dim measureFont As New Font("Ariel", 8, FontStyle.Regular)
         graphics = CreateGraphics()
-        size = graphics.MeasureString(Text, New Font("Ariel", 8, FontStyle.Regular))
+        size = graphics.MeasureString(Text, measureFont)
         'Multiple lines?
         Dim lines As String() = Text.Split(vbCrLf)
         If lines.Length > 0 Then
             Dim w As Object = 0
             For I As Integer = 0 To lines.Length - 1
-                usedsize = graphics.MeasureString(lines(I), New Font("Ariel", 8, FontStyle.Regular))
+                usedsize = graphics.MeasureString(lines(I), measureFont)
                 If usedsize.Width > w Then w = usedsize.Width
             Next
             ' Only the width is replaced by the widest single line, while the height still comes
             ' from measuring the whole text.
             size.Width = w
         End If
+        graphics.Dispose()
+        measureFont.Dispose()
         ToolTip_Connection.Show(Text, Me, New Point(TSB_ConnectionStatus.Bounds.X - size.Width, y), 5000)
     End Sub
 
     Public Sub UpdateConnectionToolTip2(ByVal Text As String, ByVal x As Integer, ByVal y As Integer, ByVal time As Integer)
         Dim graphics As Graphics
         Dim size, usedsize As SizeF
+        Dim measureFont As New Font("Ariel", 8, FontStyle.Regular)
         graphics = CreateGraphics()
-        size = graphics.MeasureString(Text, New Font("Ariel", 8, FontStyle.Regular))
+        size = graphics.MeasureString(Text, measureFont)
         'Multiple lines?
         Dim lines As String() = Text.Split(vbCrLf)
         If lines.Length > 0 Then
             Dim w As Object = 0
             For I As Integer = 0 To lines.Length - 1
-                usedsize = graphics.MeasureString(lines(I), New Font("Ariel", 8, FontStyle.Regular))
+                usedsize = graphics.MeasureString(lines(I), measureFont)
                 If usedsize.Width > w Then w = usedsize.Width
             Next
             size.Width = w
@@ -72,6 +76,8 @@ Partial Public Class frmMain
         End If
         ' X is the connection button's left edge minus the text width, so the tooltip ends at that
         ' edge. For example, a button at 800 and a widest line of 120 puts the tooltip at 680.
+        graphics.Dispose()
+        measureFont.Dispose()
         ToolTip_Connection.Show(Text, Me, New Point(TSB_ConnectionStatus.Bounds.X - size.Width, y), time)
     End Sub
 
@@ -184,9 +190,7 @@ Partial Public Class frmMain
                 Dim Frm As New frmOSAVI
                 Frm.Show()
             ElseIf Connection.InstrumentModel = "TLS (Tunable Source)" Then
-                'TLS (Tunable Source)
-                Dim Frm As New frmTLSVI
-                Frm.Show()
+                'TLS (Tunable Source): panel is opened by the model list above
             ElseIf Connection.InstrumentModel = "FTE 7000-A (OTDR)" Then
                 'FTE 7000-A
                 Dim Frm As New frmOTR700VI
@@ -220,17 +224,13 @@ Partial Public Class frmMain
                 Dim Frm As New frmOTR700VI
                 Frm.Show()
             ElseIf Connection.InstrumentModel = "PPC NT2-210019" Then
-                'PPC NT2-210019
-                Dim Frm As New frmOTR700VI
-                Frm.Show()
+                'PPC NT2-210019: panel is opened by the model list above
             ElseIf Connection.InstrumentModel = "FTE-8100 (OSA)" Then
                 'FTE-8100 (OSA)
                 Dim Frm As New frm8100VI
                 Frm.Show()
             ElseIf Connection.InstrumentModel = "FIS OSR-80 (OSA)" Then
-                'FIS OSR-80 (OSA)
-                Dim Frm As New frm8100VI
-                Frm.Show()
+                'FIS OSR-80 (OSA): panel is opened by the model list above
             ElseIf Connection.InstrumentModel = "OFT DWDM-2 (OSA)" Then
                 'OFT DWDM-2 (OSA)
                 Dim Frm As New frm8100VI
@@ -357,7 +357,7 @@ Partial Public Class frmMain
 
             ' The primary trace curve is looked up by its file path, so the curve label must equal
             ' PrimaryTrace.FilePath.
-            For i As Int16 = 0 To OTDR.Graph.GraphControl.GraphPane.CurveList(OTDR.Graph.PrimaryTrace.FilePath).Points.Count - 1
+            For i As Integer = 0 To OTDR.Graph.GraphControl.GraphPane.CurveList(OTDR.Graph.PrimaryTrace.FilePath).Points.Count - 1
                 OTDR.Graph.GraphControl.GraphPane.CurveList(OTDR.Graph.PrimaryTrace.FilePath).Points(i).Y += DeltaOffset
             Next
             For Each Curve As CurveItem In OTDR.Graph.GraphControl.GraphPane.CurveList
@@ -533,7 +533,9 @@ Partial Public Class frmMain
             Exit Sub
         End If
         'Close the connection if it exists.
-        SerialPort1.Write(New Byte() {100}, 0, 1)
+        If SerialPort1 IsNot Nothing AndAlso SerialPort1.IsOpen Then
+            SerialPort1.Write(New Byte() {100}, 0, 1)
+        End If
         Disconnect(False)
 
 
