@@ -152,22 +152,28 @@ Partial Public Class frmMain
 		insetY += 40
 
 		insetX = e.MarginBounds.Left
-		Dim heightStandardized As Integer = img1.Width
-		heightStandardized = img1.Height
-		' Images are scaled to a fixed 300x228 box regardless of their source size or aspect
-		' ratio.
-		e.Graphics.DrawImage(img1, insetX, insetY, 300, 228)
-		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(insetX, insetY, 300, 228))
+		Dim heightStandardized As Integer
+		If img1 IsNot Nothing Then
+			heightStandardized = img1.Width
+			heightStandardized = img1.Height
+			' Images are scaled to a fixed 300x228 box regardless of their source size or aspect
+			' ratio.
+			e.Graphics.DrawImage(img1, insetX, insetY, 300, 228)
+			e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(insetX, insetY, 300, 228))
+		End If
 
 		' The second image is aligned to the right margin.
 		insetX = e.MarginBounds.Right - 300
-		heightStandardized = img2.Width
-		heightStandardized = img2.Height
-		e.Graphics.DrawImage(img2, insetX, insetY, 300, 228)
-		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(insetX, insetY, 300, 228))
+		If img2 IsNot Nothing Then
+			heightStandardized = img2.Width
+			heightStandardized = img2.Height
+			e.Graphics.DrawImage(img2, insetX, insetY, 300, 228)
+			e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(insetX, insetY, 300, 228))
+		End If
 
 		' 258 is the 228 image height plus a 30 gap.
 		insetY += 258
+		brush.Dispose()
 		printVars.cursor.Y = insetY
 
 		printVars.printed.scopeImages = True
@@ -292,6 +298,8 @@ Partial Public Class frmMain
 				height = My.Resources.trendPrintFooterS.Size.Height
 
 				e.Graphics.DrawImage(My.Resources.trendPrintFooterS, e.MarginBounds.Left, e.MarginBounds.Top, width, height)
+			Finally
+				If bitmap IsNot Nothing Then bitmap.Dispose()
 			End Try
 		Else
 			width = My.Resources.trendPrintFooterS.Size.Width
@@ -320,76 +328,81 @@ Partial Public Class frmMain
 		InputStringFormat.Alignment = StringAlignment.Near
 		InputStringFormat.LineAlignment = StringAlignment.Center
 		InputStringFormat.Trimming = StringTrimming.EllipsisWord
+		Dim boldFont As New System.Drawing.Font(printVars.printFont, FontStyle.Bold)
+		Dim regularFont As New System.Drawing.Font(printVars.printFont, FontStyle.Regular)
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left, insetY, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight))
-		e.Graphics.DrawString(My.Resources.str_File & ": " & System.IO.Path.GetFileName(printVars.trace.FilePath), New System.Drawing.Font(printVars.printFont, FontStyle.Bold), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(My.Resources.str_File & ": " & System.IO.Path.GetFileName(printVars.trace.FilePath), boldFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), InputStringFormat)
 		insetY += printVars.cellHeight
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left, insetY, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight))
 		' This full-width cell is split by the right-half cell drawn next, so company and customer
 		' share one row.
-		e.Graphics.DrawString(headerPropertyList_OTDR(0), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(0), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), InputStringFormat)
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left + eachColumnWidth, insetY, eachColumnWidth, printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(1), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(1), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), InputStringFormat)
 		insetY += printVars.cellHeight
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left, insetY, CInt(eachColumnWidth), printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(2), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(2), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left + eachColumnWidth, insetY, eachColumnWidth, printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(3), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(3), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 		insetY += printVars.cellHeight
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left, insetY, CInt(eachColumnWidth), printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(4), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(4), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left + eachColumnWidth, insetY, eachColumnWidth, printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(5), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(5), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 		insetY += printVars.cellHeight
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left, insetY, CInt(eachColumnWidth), printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(6), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(6), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left + eachColumnWidth, insetY, eachColumnWidth, printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(7), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(7), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 		insetY += printVars.cellHeight
 
 		' The version row has three cells: a quarter, a quarter, and the right half for the test
 		' standard.
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left, insetY, CInt(col3width), printVars.cellHeight))
-		e.Graphics.DrawString(l1, New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, col3width, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(l1, regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, col3width, printVars.cellHeight - 6), InputStringFormat)
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left + col3width, insetY, col3width, printVars.cellHeight))
-		e.Graphics.DrawString(l2, New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + col3width + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(l2, regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + col3width + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left + eachColumnWidth, insetY, eachColumnWidth, printVars.cellHeight))
-		e.Graphics.DrawString(l3, New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(l3, regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 
 		insetY += printVars.cellHeight
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left, insetY, CInt(eachColumnWidth), printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(8), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(8), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left + eachColumnWidth, insetY, eachColumnWidth, printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(9), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(9), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 		insetY += printVars.cellHeight
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left, insetY, CInt(eachColumnWidth), printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(10), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(10), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left + eachColumnWidth, insetY, eachColumnWidth, printVars.cellHeight))
-		e.Graphics.DrawString(headerPropertyList_OTDR(11), New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
+		e.Graphics.DrawString(headerPropertyList_OTDR(11), regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + eachColumnWidth + 2, insetY + 3, eachColumnWidth, printVars.cellHeight - 6), InputStringFormat)
 		insetY += printVars.cellHeight
 
 		' The notes box is three rows tall. Longer notes are clipped to it.
 		e.Graphics.DrawRectangle(System.Drawing.Pens.Black, New System.Drawing.Rectangle(e.MarginBounds.Left, insetY, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight * 3))
-		e.Graphics.DrawString(OTDR.Graph.PrimaryTrace.Header.Notes, New System.Drawing.Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left, insetY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight * 3))
+		e.Graphics.DrawString(OTDR.Graph.PrimaryTrace.Header.Notes, regularFont, Brushes.Black, New RectangleF(e.MarginBounds.Left, insetY + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight * 3))
 		' The cursor ends 5 short of the box bottom plus a 30 gap, which is where the next section
 		' starts.
 		insetY += printVars.cellHeight * 3 - 5
 
 		insetY += 30
+		regularFont.Dispose()
+		boldFont.Dispose()
+		brush.Dispose()
 		printVars.cursor.Y = insetY
 		printVars.printed.header = True
 	End Sub
