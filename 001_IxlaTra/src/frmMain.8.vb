@@ -197,6 +197,10 @@ Partial Public Class frmMain
         e.Graphics.DrawString(relP, myFont2, Brushes.Black, New RectangleF(x2 + 2, y6 + 3, cellWidth, cellHeight - 5), sF)
         e.Graphics.DrawString(ref, myFont2, Brushes.Black, New RectangleF(x3 + 2, y6 + 3, cellWidth, cellHeight - 5), sF)
 
+        myFont.Dispose()
+        myFont2.Dispose()
+        brush.Dispose()
+
     End Sub
     Public Sub LTS_PrintImages_Trend(ByVal e As System.Drawing.Printing.PrintPageEventArgs, ByRef printVars As Struct_PrintVars_LTS)
         Dim connectorImg1 As Image = printVars.file.getImage1()
@@ -212,6 +216,7 @@ Partial Public Class frmMain
         'Write the title
         Dim subT As New SolidBrush(Color.FromArgb(20, 60, 144))
         e.Graphics.DrawString("Connector Images", printVars.subtitleFont, subT, printVars.cursor.X, printVars.cursor.Y)
+        subT.Dispose()
 
         'Set the cursor under the title
         printVars.cursor.Y += 30
@@ -257,7 +262,7 @@ Partial Public Class frmMain
 
         If System.IO.File.Exists(strFileName) = True Then
             Try
-                Dim bm As Bitmap = New Bitmap(strFileName)
+                Using bm As Bitmap = New Bitmap(strFileName)
 
                 Dim theWidth As Object = bm.Width
                 Dim theHeight As Object = bm.Height
@@ -268,6 +273,7 @@ Partial Public Class frmMain
                 theWidth = Convert.ToInt32(30 * theRatio)
 
                 e.Graphics.DrawImage(bm, e.MarginBounds.Left, e.MarginBounds.Top, theWidth, theHeight)
+                End Using
             Catch ex As Exception
                 Dim footerWidth As Object = My.Resources.trendPrintFooterS.Size.Width
                 Dim footerHeight As Object = My.Resources.trendPrintFooterS.Size.Height
@@ -316,6 +322,7 @@ Partial Public Class frmMain
 
         Dim brush As New SolidBrush(Color.FromArgb(20, 60, 144))
         e.Graphics.DrawString("PM Certification Report - " & Path.GetFileName(printVars.file.LoadedFilePath), printVars.subtitleFont, brush, x, y)
+        brush.Dispose()
 
         y += 30
 
@@ -330,42 +337,43 @@ Partial Public Class frmMain
         'First Row (1 cell)
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, y, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight))
 
-        e.Graphics.DrawString(tablecontent(0), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), sF)
+        Dim cellFont As New Font(printVars.printFont, FontStyle.Regular)
+        e.Graphics.DrawString(tablecontent(0), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), sF)
         y += printVars.cellHeight 'Set up for next row
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, y, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight))
 
-        e.Graphics.DrawString(tablecontent(1), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), sF)
+        e.Graphics.DrawString(tablecontent(1), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight - 6), sF)
         y += printVars.cellHeight 'Set up for next row
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, y, cellSeparator, printVars.cellHeight))
-        e.Graphics.DrawString(tablecontent(2), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
+        e.Graphics.DrawString(tablecontent(2), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
 
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + cellSeparator, y, cellSeparator, printVars.cellHeight))
-        e.Graphics.DrawString(tablecontent(3), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF((e.MarginBounds.Left + cellSeparator) + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
-        y += printVars.cellHeight 'Set up for next row
-
-        e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, y, cellSeparator, printVars.cellHeight))
-        e.Graphics.DrawString(tablecontent(5), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
-
-        e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + cellSeparator, y, cellSeparator, printVars.cellHeight))
-        e.Graphics.DrawString(tablecontent(7), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF((e.MarginBounds.Left + cellSeparator) + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
+        e.Graphics.DrawString(tablecontent(3), cellFont, Brushes.Black, New RectangleF((e.MarginBounds.Left + cellSeparator) + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
         y += printVars.cellHeight 'Set up for next row
 
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, y, cellSeparator, printVars.cellHeight))
-        e.Graphics.DrawString(tablecontent(8), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
+        e.Graphics.DrawString(tablecontent(5), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
 
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + cellSeparator, y, cellSeparator, printVars.cellHeight))
-        e.Graphics.DrawString(tablecontent(9), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF((e.MarginBounds.Left + cellSeparator) + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
+        e.Graphics.DrawString(tablecontent(7), cellFont, Brushes.Black, New RectangleF((e.MarginBounds.Left + cellSeparator) + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
         y += printVars.cellHeight 'Set up for next row
 
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, y, cellSeparator, printVars.cellHeight))
-        e.Graphics.DrawString(tablecontent(10), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
+        e.Graphics.DrawString(tablecontent(8), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
 
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + cellSeparator, y, cellSeparator, printVars.cellHeight))
-        e.Graphics.DrawString(tablecontent(11), New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF((e.MarginBounds.Left + cellSeparator) + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
+        e.Graphics.DrawString(tablecontent(9), cellFont, Brushes.Black, New RectangleF((e.MarginBounds.Left + cellSeparator) + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
+        y += printVars.cellHeight 'Set up for next row
+
+        e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, y, cellSeparator, printVars.cellHeight))
+        e.Graphics.DrawString(tablecontent(10), cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
+
+        e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left + cellSeparator, y, cellSeparator, printVars.cellHeight))
+        e.Graphics.DrawString(tablecontent(11), cellFont, Brushes.Black, New RectangleF((e.MarginBounds.Left + cellSeparator) + 2, y + 3, cellSeparator, printVars.cellHeight - 6), sF)
         y += printVars.cellHeight 'Set up for next row
 
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(e.MarginBounds.Left, y, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight * 4))
-        e.Graphics.DrawString(notes, New Font(printVars.printFont, FontStyle.Regular), Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight * 4))
+        e.Graphics.DrawString(notes, cellFont, Brushes.Black, New RectangleF(e.MarginBounds.Left + 2, y + 3, e.MarginBounds.Right - e.MarginBounds.Left, printVars.cellHeight * 4))
         y += printVars.cellHeight * 4
 
         y += 30 'sets the cursor below where report generated on
@@ -375,6 +383,7 @@ Partial Public Class frmMain
 
         'set that this has been printed
         printVars.printed.header = True
+        cellFont.Dispose()
     End Sub
 
 #End Region
