@@ -156,8 +156,8 @@ Partial Public Class frmMain
     ''' kernel32 Sleep blocks the calling thread outright. Called on the UI thread, it stops the
     ''' form from painting and handling input until it returns.
     ''' </summary>
-    Public Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Long)
-    Private Declare Sub keybd_event Lib "user32" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Long, ByVal dwExtraInfo As Long)
+    Public Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Integer)
+    Private Declare Sub keybd_event Lib "user32" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Integer, ByVal dwExtraInfo As Integer)
 
     ''' <summary>
     ''' The ConnectionManagerThread rules apply here too: the form is reached only through Invoke,
