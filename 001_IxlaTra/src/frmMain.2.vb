@@ -264,7 +264,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region " GRAPH Variables "
-    Private MouseWheelControls As String = My.Resources.str_Zoom
+    Private MouseWheelControls As String = "Zoom"
 
     Private ScopeImageStream As New IO.MemoryStream
 

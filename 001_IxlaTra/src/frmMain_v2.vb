@@ -26,7 +26,7 @@ Partial Public Class frmMain
 
             ' Each middle click advances the wheel mode: ZoomX, then ZoomY, then Cursor; any other
             ' value returns to Zoom.
-            If MouseWheelControls = My.Resources.str_Zoom Then
+            If MouseWheelControls = "Zoom" Then
                 MouseWheelControls = "ZoomX"
                 ToolTip_MouseWheelMode.ToolTipTitle = My.Resources.str_Mouse_Wheel_Control
                 ToolTip_MouseWheelMode.Show(My.Resources.str_Zoom & " X", Me, p, 1000)
@@ -376,7 +376,7 @@ Partial Public Class frmMain
                     OTDR.ScopeTab.SetImage(OpenFileDialog1.FileName)
                     OTDR.Graph.PrimaryTrace.ScopeImage = OTDR.ScopeTab.ScopeImage.Image
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, My.Resources.str_Error, MessageBoxButtons.OK)
                 End Try
             End If
         ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
@@ -401,7 +401,7 @@ Partial Public Class frmMain
                     OTDR.ScopeTab.SetImage2(OpenFileDialog1.FileName)
                     OTDR.Graph.PrimaryTrace.ScopeImage2 = OTDR.ScopeTab.ScopeImage2.Image
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, My.Resources.str_Error, MessageBoxButtons.OK)
                 End Try
             End If
         ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
