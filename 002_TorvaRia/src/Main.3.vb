@@ -326,13 +326,14 @@ Partial Public Class Main
             NextCommand.CommandCode = CommandSequence(0).CommandCode
             NextCommand.CommandArgs(0) = CommandSequence(0).CommandArgs(0)
             NextCommand.CommandArgs(1) = CommandSequence(0).CommandArgs(1)
+            NextCommand.CommandArgs(2) = CommandSequence(0).CommandArgs(2)
             ' Shifts entries 1 to 20 down one slot, so CommandSequence needs at least 21 elements.
-            ' Only CommandCode and the first two arguments move; any later argument stays behind
-            ' in its slot.
+            ' CommandCode and the first three arguments move with each entry.
             For i = 0 To 19
                 CommandSequence(i).CommandCode = CommandSequence(i + 1).CommandCode
                 CommandSequence(i).CommandArgs(0) = CommandSequence(i + 1).CommandArgs(0)
                 CommandSequence(i).CommandArgs(1) = CommandSequence(i + 1).CommandArgs(1)
+                CommandSequence(i).CommandArgs(2) = CommandSequence(i + 1).CommandArgs(2)
             Next i
             ' A zero code in slot 20 marks the queue's end, and at the head it stops further
             ' advancing.
