@@ -31,7 +31,7 @@ Partial Public Class Main
 
         ' 240 points match the Graph X range 0..240. 128 matches the Map axes 0..128.
         Array.Resize(OTDR.TraceData, 240 * 1)
-        Array.Resize(OTDR.DualTraceData, 240 * 1)
+        Array.Resize(OTDR.DualTraceData, 512)
         Array.Resize(OTDR.MapData, 128)
         Array.Resize(OTDR.DualmapData, 128)
         Array.Resize(OTDR.Measurements.LSALine, 2)
@@ -75,6 +75,7 @@ Partial Public Class Main
             ' COMThreadRequestClose, or closing never finishes. The port is closed only after the
             ' thread has stopped.
             While COMThread.ThreadState <> Threading.ThreadState.Stopped
+                Application.DoEvents()
             End While
         End If
 
@@ -476,6 +477,7 @@ Partial Public Class Main
         ' The output file is created before any byte arrives, so it exists even if the transfer
         ' stalls. SaveFileDialog1.FileName must already be set.
         Dim filestream As New BinaryWriter(System.IO.File.Open(SaveFileDialog1.FileName, IO.FileMode.Create, IO.FileAccess.Write))
+        Try
 
         While (SerialPort1.BytesToRead < 4)
             Sleep(1)
@@ -497,7 +499,9 @@ Partial Public Class Main
         Array.Resize(filedata, filesize)
         SerialPort1.Read(filedata, 0, filesize)
         filestream.Write(filedata, 0, filesize)
+        Finally
         filestream.Close()
+        End Try
 
     End Sub
 
@@ -507,6 +511,7 @@ Partial Public Class Main
         Dim FileInterface As New BinaryReader(System.IO.File.Open(OpenFileDialog1.FileName, IO.FileMode.Open))
         ' data(1056) has 1057 elements. Only the first 1056 are written per block.
         Dim data(1056) As Byte
+        Try
 
         Graph.Invoke(New ResetEnableProgressBar_Delegate(AddressOf ResetEnableProgressBar))
         ' The checksum byte from CalculateFileCRC goes out before any image data.
@@ -530,13 +535,16 @@ Partial Public Class Main
         ' by SendFirmwareImage.
         Graph.Invoke(New SwitchProgressBar_Delegate(AddressOf SwitchProgressBar))
 
+        Finally
         FileInterface.Close()
+        End Try
     End Sub
 
     Private Sub SendFirmwareImage()
         Dim PacketCount As Integer = 0
         Dim FileCount As Integer = 0
         Dim FileInterface As New BinaryReader(System.IO.File.Open(OpenFileDialog1.FileName, IO.FileMode.Open))
+        Try
 
         Graph.Invoke(New ResetEnableProgressBar_Delegate(AddressOf ResetEnableProgressBar))
 
@@ -558,7 +566,9 @@ Partial Public Class Main
 
         Graph.Invoke(New DisableProgressBar_Delegate(AddressOf DisableProgressBar))
 
+        Finally
         FileInterface.Close()
+        End Try
     End Sub
 
     Private Sub ClockUpdateTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClockUpdateTimer.Tick
