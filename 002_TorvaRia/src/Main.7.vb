@@ -56,12 +56,14 @@ Partial Public Class Main
   ''' The image is always written as JPEG, whatever extension Path carries.
   ''' </summary>
   Public Sub SaveScreenshot(ByVal Path As String)
-    Dim bm As New Bitmap(Width, Height, Imaging.PixelFormat.Format32bppArgb)
-    Dim gr As Graphics = Graphics.FromImage(bm)
-    ' This copies whatever is on screen at the form's bounds, so any window covering the form ends
-    ' up in the image.
-    gr.CopyFromScreen(Left, Top, 0, 0, Size, CopyPixelOperation.SourceCopy)
-    bm.Save(Path, Imaging.ImageFormat.Jpeg)
+    Using bm As New Bitmap(Width, Height, Imaging.PixelFormat.Format32bppArgb)
+      Using gr As Graphics = Graphics.FromImage(bm)
+        ' This copies whatever is on screen at the form's bounds, so any window covering the form ends
+        ' up in the image.
+        gr.CopyFromScreen(Left, Top, 0, 0, Size, CopyPixelOperation.SourceCopy)
+      End Using
+      bm.Save(Path, Imaging.ImageFormat.Jpeg)
+    End Using
   End Sub
 
 #Region " TYPES "
