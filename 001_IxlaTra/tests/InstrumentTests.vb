@@ -180,6 +180,8 @@ Public Class InstrumentTests
             Assert.Equal(New Size(240, 228), bmp.Size)
             Assert.Equal(0, Enumerable.Range(0, 240 * 228).Count(Function(i) bmp.GetPixel(i Mod 240, i \ 240).G <> app.Form.ScopeToRGBConvert(gray(i))))
         End Using
+        ' A byte under the scope's black (160) is black too.
+        Assert.Equal(0, CInt(app.Form.ScopeToRGBConvert(100)))
         inst.Link.Command("scp")
         ProgramHarness.WaitFor(Function() inst.Logged.Contains("pushed scp") AndAlso File.Exists(Landed("SCOPE2.bmp")), 60)
         ' Unplugged, the program asks again about the scope (the model stays until another connects): No.
@@ -248,22 +250,19 @@ Public Class InstrumentTests
         app.Run(Sub() debug.Close())
     End Sub
 
-    <Fact>
-    Public Sub FileTransferListsProjectsAndFilesAndFetchesTheChosenOnes()
-        Plug("7000a", "FTE-7000-A (OTDR)")
+    ''' <summary>Features > File Transfer, once the browser has read what the instrument stores.</summary>
+    Private Function OpenFileTransfer() As File_Selection_Interface
         app.Run(Sub() app.Form.Menu_Features_FileTransfer_Click(Nothing, EventArgs.Empty))
         Dim browser As File_Selection_Interface = app.Run(Function() IxlaTra.My.MyProject.Forms.File_Selection_Interface)
         ProgramHarness.WaitFor(Function() app.Run(Function() browser.Button_TransferFiles.Enabled), 30)
-        Dim rows As String = app.Run(Function() String.Join(",", browser.ListView_FileTransfer_ProjectsOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text)) & "|" &
-                                         String.Join(",", browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & ":" & i.SubItems(2).Text & ":" & i.SubItems(3).Text)))
-        Assert.Equal("[DEFAULT],RING-NORTH,CAMPUS|" & String.Join(",", inst.Link.Files.Select(Function(f) f.Type & ":" & inst.Link.Projects(f.Project) & ":" & f.Name)), rows)
-        app.Run(Sub() browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files"))
-        ' The project, name and date columns are wide enough for their text.
-        Dim cut As String = app.Run(Function() String.Join(",", From i In browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem), c In {2, 3, 4}
-                                                                Where TextRenderer.MeasureText(i.SubItems(c).Text, i.ListView.Font).Width > i.ListView.Columns(c).Width Select i.SubItems(c).Text))
-        Assert.Equal("", cut)
+        Return browser
+    End Function
+
+    ''' <summary>Checks every file on the Files tab and transfers them into dir; waits until the browser closes and the instrument leaves its file mode.</summary>
+    Private Sub TransferEveryFile(browser As File_Selection_Interface)
         Dim leaves As Integer = Times("got 0x04")
         app.Run(Sub()
+                    browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files")
                     browser.TextBox_FileTransfer_SavePath.Text = dir
                     For Each i As ListViewItem In browser.ListView_FileTransfer_FilesOnInstrument.Items
                         i.Checked = True
@@ -272,6 +271,21 @@ Public Class InstrumentTests
                 End Sub)
         ProgramHarness.WaitFor(Function() app.Run(Function() Not browser.Visible), 60)
         ProgramHarness.WaitFor(Function() Times("got 0x04") > leaves)
+    End Sub
+
+    <Fact>
+    Public Sub FileTransferListsProjectsAndFilesAndFetchesTheChosenOnes()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim browser As File_Selection_Interface = OpenFileTransfer()
+        Dim rows As String = app.Run(Function() String.Join(",", browser.ListView_FileTransfer_ProjectsOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text)) & "|" &
+                                         String.Join(",", browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & ":" & i.SubItems(2).Text & ":" & i.SubItems(3).Text)))
+        Assert.Equal("[DEFAULT],RING-NORTH,CAMPUS|" & String.Join(",", inst.Link.Files.Select(Function(f) f.Type & ":" & inst.Link.Projects(f.Project) & ":" & f.Name)), rows)
+        app.Run(Sub() browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files"))
+        ' The project, name and date columns are wide enough for their text.
+        Dim cut As String = app.Run(Function() String.Join(",", From i In browser.ListView_FileTransfer_FilesOnInstrument.Items.Cast(Of ListViewItem), c In {2, 3, 4}
+                                                                Where TextRenderer.MeasureText(i.SubItems(c).Text, i.ListView.Font).Width > i.ListView.Columns(c).Width Select i.SubItems(c).Text))
+        Assert.Equal("", cut)
+        TransferEveryFile(browser)
         Dim stored As Byte() = inst.Link.Files.First(Function(f) f.Name = "RING1550").Data
         Assert.Equal(stored.Skip(41).Take(stored.Length - 44), File.ReadAllBytes(Landed("RING1550.sor")))
         Assert.Equal(inst.Link.Files.First(Function(f) f.Name = "CAMP-LOSS").Data, File.ReadAllBytes(Landed("CAMP-LOSS.lts")))
@@ -279,6 +293,34 @@ Public Class InstrumentTests
             Dim gray As Byte() = inst.Link.Gray(240, 200, 102, 0, 255)
             Assert.InRange(Enumerable.Range(0, 48000).Max(Function(i) Math.Abs(bmp.GetPixel(i Mod 240, i \ 240).G - gray(i))), 0, 3)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub FileTransferFetchesAFileWhoseNameFillsAllSixteenBytes()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim stored = inst.Link.Files.First(Function(f) f.Name = "CAMP-LOSS")
+        stored.Name = "CAMP-LOSS-123456"
+        Dim browser As File_Selection_Interface = OpenFileTransfer()
+        TransferEveryFile(browser)
+        Assert.Equal(stored.Data, File.ReadAllBytes(Landed("CAMP-LOSS-123456.lts")))
+    End Sub
+
+    <Fact>
+    Public Sub ATraceNamedWithoutADotLandsBesideTheOneBefore()
+        Plug("7500", "FTE-7500 (OTDR)")
+        Dim record As Byte() = inst.Link.TraceRecord(1310, 0)
+        Array.Clear(record, 8128, 15)
+        IxlaTraLink.Ascii("NODOT").CopyTo(record, 8128)
+        Dim push As New List(Of Byte) From {&HFF}
+        push.AddRange(IxlaTraLink.Ascii("START"))
+        push.AddRange({0, 1, 0, 1})
+        push.AddRange(record)
+        push.Add(&HFF)
+        For Each name In {"NODOT.TRC", "NODOT (0).TRC"}
+            inst.Link.Send(push.ToArray(), 10)
+            ProgramHarness.WaitFor(Function() File.Exists(Landed(name)), 60)
+        Next
+        Assert.True(ShowsConnected())
     End Sub
 
     <Fact>

@@ -103,6 +103,10 @@ Public Class OsaLtsTests
         app.DoubleClickFile("DWDM_1.osa")
         Assert.Equal(OsaWriter.DwdmPowers(2)(0), app.Run(Function() app.Form.OSA_Graph.GraphPane.CurveList(0).Points(1).Y), 2)
         Assert.Equal(0, app.Run(Function() app.Form.OSAFileData.NumChannels))
+        ' Nor does a file cut short.
+        File.WriteAllBytes(Path.Combine(dir, "DWDM_1.osa"), File.ReadAllBytes(Path.Combine(dir, "DWDM_2.osa")).Take(50).ToArray())
+        app.DoubleClickFile("DWDM_1.osa")
+        Assert.Equal(OsaWriter.DwdmPowers(2)(0), app.Run(Function() app.Form.OSA_Graph.GraphPane.CurveList(0).Points(1).Y), 2)
     End Sub
 
     <Fact>
@@ -127,28 +131,43 @@ Public Class OsaLtsTests
         Assert.Equal("44.0|194.40", app.Run(Function() f.Stats.Rows(0).Cells(1).Value & "|" & f.Stats.Rows(1).Cells(1).Value))
     End Sub
 
+    ''' <summary>Opens the OSA toolbar's Header editor, edits it (saving or closing it) and waits until it is closed.</summary>
+    Private Sub EditHeader(edit As Action(Of frmOSAHeader))
+        app.Answer(Sub(h) edit(CType(h, frmOSAHeader)))
+        app.ClickToolBarButton(app.Form.MainToolStrip.Items(3))
+        ProgramHarness.WaitFor(Function() app.Run(Function() Not Application.OpenForms.OfType(Of frmOSAHeader).Any()))
+    End Sub
+
     <Fact>
     Public Sub TheHeaderEditorSavesTheHeaderIntoTheFile()
         OpenTab(1)
         app.DoubleClickFile("CWDM_1.osa")
         Dim f As frmMain = app.Form
-        app.Answer(Sub(h)
-                   CType(h, frmOSAHeader).txtCustomer.Text = "Harbour Telecom"
-                   CType(h, frmOSAHeader).txtFiberID.Text = "F-17"
-                   CType(h, frmOSAHeader).SaveChanges.PerformClick()
-               End Sub)
-        app.ClickToolBarButton(app.Form.MainToolStrip.Items(3))
-        ProgramHarness.WaitFor(Function() app.Run(Function() Not Application.OpenForms.OfType(Of frmOSAHeader).Any()))
+        EditHeader(Sub(h)
+                       h.txtCustomer.Text = "Harbour Telecom"
+                       h.txtFiberID.Text = "F-17"
+                       h.SaveChanges.PerformClick()
+                   End Sub)
         app.DoubleClickFile("CWDM_2.osa")
         app.DoubleClickFile("CWDM_1.osa")
         Assert.Equal("Harbour Telecom F-17", app.Run(Function() f.OSAFileData.HeaderData.Customer & " " & f.OSAFileData.HeaderData.FiberID))
         Assert.Equal("14 Ch's. (5-18)", Label("NumChannels"))
-        app.Answer(Sub(h)
-                   Assert.Equal("Harbour Telecom", CType(h, frmOSAHeader).txtCustomer.Text)
-                   h.Close()
-               End Sub)
-        app.ClickToolBarButton(app.Form.MainToolStrip.Items(3))
-        ProgramHarness.WaitFor(Function() app.Run(Function() Not Application.OpenForms.OfType(Of frmOSAHeader).Any()))
+        EditHeader(Sub(h)
+                       Assert.Equal("Harbour Telecom", h.txtCustomer.Text)
+                       h.Close()
+                   End Sub)
+        ' A copy of the saved file keeps its own header: the copy's is saved into the copy.
+        File.Copy(Path.Combine(dir, "CWDM_1.osa"), Path.Combine(dir, "CWDM_9.osa"))
+        OpenTab(1)
+        app.DoubleClickFile("CWDM_9.osa")
+        EditHeader(Sub(h)
+                       h.txtCustomer.Text = "Bay Networks"
+                       h.SaveChanges.PerformClick()
+                   End Sub)
+        app.DoubleClickFile("CWDM_1.osa")
+        Assert.Equal("Harbour Telecom", app.Run(Function() f.OSAFileData.HeaderData.Customer))
+        app.DoubleClickFile("CWDM_9.osa")
+        Assert.Equal("Bay Networks", app.Run(Function() f.OSAFileData.HeaderData.Customer))
     End Sub
 
     <Fact>
@@ -228,6 +247,28 @@ Public Class OsaLtsTests
         saved.loadFile(Path.Combine(dir, "LTS_1.lts"))
         Assert.Equal("Harbour Telecom CBL-99 160", saved.HeaderInfo.Customer & " " & saved.HeaderInfo.CableID & " " & saved.getImage1().Width)
         Assert.Equal(LtsWriter.Absolute(1, 1625), saved.measurements(3).value)
+    End Sub
+
+    <Fact>
+    Public Sub AHeaderTheLtsTabCannotReadIsKeptWhenTheFileIsSaved()
+        Dim head As New List(Of Byte)(LtsWriter.Lts(9, New Date(2026, 11, 20), False, False))
+        head.AddRange({&H48, &H45, &H41, &H44, &HB, &HD, &H11, &H13, &H17, &H1D})
+        head.AddRange(System.Text.Encoding.ASCII.GetBytes("Other" & vbNullChar & "layout" & vbNullChar))
+        Dim endMark() As Byte = {&H45, &H4E, &H44, &H5F, &H48, &H45, &H41, &H44, &H17, &H1D}
+        head.AddRange(endMark)
+        Dim lts As String = Path.Combine(dir, "LTS_9.lts")
+        File.WriteAllBytes(lts, head.ToArray())
+        Dim bmp As String = Path.Combine(dir, "face.bmp")
+        Using b As New Bitmap(New MemoryStream(LtsWriter.EndFace(4)))
+            b.Save(bmp, Imaging.ImageFormat.Bmp)
+        End Using
+        OpenTab(2)
+        app.DoubleClickFile("LTS_9.lts")
+        ' Image 2 attached, then removed: each saves the file, and the header stays as it was.
+        app.Answer(ProgramHarness.Choose(bmp))
+        app.Run(Sub() app.Form.Button_LTS_Image2_SelectClear.PerformClick())
+        app.Run(Sub() app.Form.Button_LTS_Image2_SelectClear.PerformClick())
+        Assert.Equal(head, File.ReadAllBytes(lts))
     End Sub
 
     <Fact>

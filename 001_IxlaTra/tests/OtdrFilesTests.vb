@@ -502,13 +502,55 @@ Public Class OtdrFilesTests
     End Sub
 
     <Fact>
-    Public Sub ScopeImagesAndLtsMeasurementAreStoredInTheTrace()
+    Public Sub TheEditorsKeepAnEditMadeAfterAPresetAndClearAnUntickedLimit()
+        OpenFolder(dir, 6)
+        app.DoubleClickFile("campus_850.sor")
+        Dim r = app.Run(Function() app.Form.OTDR.ThresholdTab.Tables(0).rect)
+        Dim openEditor = Sub() app.Run(Sub() app.Form.OTDR.ThresholdTab.MouseClick(Nothing, New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)))
+        ' A limit typed after a preset is picked stays, and the preset turns into Custom.
+        openEditor()
+        Assert.Equal("0.47|Custom", app.Run(Function()
+                                                Dim te = IxlaTra.My.MyProject.Forms.Form_Threshold_Editor
+                                                te.ComboBox_Presets.SelectedItem = "1G-SX OM1"
+                                                te.TextBox_SpliceLoss.Text = "0.47"
+                                                Dim shown = te.TextBox_SpliceLoss.Text & "|" & CStr(te.ComboBox_Presets.SelectedItem)
+                                                te.Close()
+                                                Return shown
+                                            End Function))
+        ' An attenuation limit saved, then unticked and saved again, is gone from the file.
+        For Each ticked In {True, False}
+            openEditor()
+            app.Run(Sub()
+                        Dim te = IxlaTra.My.MyProject.Forms.Form_Threshold_Editor
+                        te.CheckBox_Attenuation.Checked = ticked
+                        If ticked Then te.TextBox_Attenuation.Text = "3.5"
+                        te.Button_Save.PerformClick()
+                    End Sub)
+            Assert.Equal(ticked, Reopen("campus_850.sor").TrendData.AttenuationEnabled)
+        Next
+        ' With no trace loaded, the header editor's Save closes it and writes nothing.
+        app.Run(Sub() app.Form.ClearTraces())
+        app.Run(Sub()
+                    Dim he = IxlaTra.My.MyProject.Forms.Form_TelcordiaHeaderEditor
+                    he.Show()
+                    he.btnSaveChanges.PerformClick()
+                End Sub)
+        Assert.False(app.Run(Function() Application.OpenForms.OfType(Of Form_TelcordiaHeaderEditor).Any()))
+    End Sub
+
+    ''' <summary>A 64 x 48 connector end-face picture, endface.bmp in the folder.</summary>
+    Private Sub WriteEndFace()
         Using bmp As New Bitmap(64, 48)
             Using g = Graphics.FromImage(bmp)
                 g.Clear(Color.Gray) : g.FillEllipse(Brushes.White, 12, 4, 40, 40)
             End Using
             bmp.Save(Path_("endface.bmp"), Imaging.ImageFormat.Bmp)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ScopeImagesAndLtsMeasurementAreStoredInTheTrace()
+        WriteEndFace()
         ' A loss test set result: tag, version, four records (wavelength, absolute and reference in 0.01 dB, relative flag).
         Dim lts As New List(Of Byte)(System.Text.Encoding.ASCII.GetBytes("7000_A_LTS")) From {0, 0, 0, 0, 1}
         For Each m In {({1310, -1234, -300}), ({1550, -1111, -250}), ({0, 0, 0}), ({0, 0, 0})}
@@ -534,6 +576,26 @@ Public Class OtdrFilesTests
         Handler("PictureBox_Scope_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
         app.DoubleClickFile("feeder_1310.sor")
         Assert.Null(Reopen("feeder_1310.sor").ScopeImage)
+    End Sub
+
+    <Fact>
+    Public Sub AReportPrintsWithOneConnectorImage()
+        WriteEndFace()
+        Dim start = Now.AddSeconds(-1)
+        OpenFolder(dir, 6)
+        ' A report (the image resized for its header) and a certification's trend report.
+        For Each name In {"feeder_1310.sor", "drop_1550.sor"}
+            app.Run(Sub() app.Form.ClearTraces())
+            app.DoubleClickFile(name)
+            Dim chosen = app.Answer(ProgramHarness.Choose(Path_("endface.bmp")))
+            Handler("PictureBox_Scope_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+            chosen()
+            Assert.Null(app.Run(Function() app.Form.OTDR.ScopeTab.ScopeImage2.Image))
+            Dim printed = app.Answer(ProgramHarness.Result(DialogResult.OK))
+            app.Run(Sub() app.Form.Menu_File_Print_Click(Nothing, Nothing))
+            printed()
+        Next
+        Assert.Equal(2, PdfPages(start, 2).Count)
     End Sub
 
     ''' <summary>The page counts of the PDFs cups-pdf (~/PDF) has written since a time, oldest first.</summary>
@@ -741,6 +803,16 @@ Public Class OtdrFilesTests
     End Sub
 
     <Fact>
+    Public Sub TheLongWavelengthMultimodeStandardLimitsTheLinkLossAt1300nm()
+        Dim t As New OTDR_Trace_Class With {.WavelengthInPicometers = 1300000}
+        t.TestStandard = app.Run(Function() app.Form.STANDARD_1G_LX_OMX)
+        t.Link.DistanceInKilometers = 0.3
+        t.Link.Loss = 2.5
+        app.Run(Sub() t.DeterminePassFail())
+        Assert.False(t.Link.LossPass)
+    End Sub
+
+    <Fact>
     Public Sub LaunchLevelSearchSkipsThePulseAndWantsABackscatterSlopeForTheWavelength()
         ' 10 m per point, 100 ns: the first window is points 10 to 24. A 10 dB/km fall up to point 30
         ' (a reflection's tail), then 0.35 dB/km backscatter.
@@ -804,13 +876,18 @@ Public Class OtdrFilesTests
         File.WriteAllBytes(Path_("junk.sor"), Enumerable.Range(0, 3000).Select(Function(i) CByte(i Mod 251)).ToArray())
         good(30) = 255 : good(31) = 127
         File.WriteAllBytes(Path_("badlength.sor"), good)
-        For Each n In {"cut.sor", "junk.sor", "badlength.sor"}
+        File.WriteAllBytes(Path_("empty.sor"), {})
+        For Each n In {"cut.sor", "junk.sor", "badlength.sor", "empty.sor"}
             Assert.False(app.Run(Function() New OTDR_Trace_Class(Path_(n)).Load()), n)
             Assert.False(app.Run(Function() app.Form.LoadTelcordiaTraceFromPath(Path_(n))), n)
         Next
         Assert.Null(Primary())
         OpenFolder(dir, 7)
         Assert.DoesNotContain("cut.sor", app.Run(Function() app.Form.ListView_FileList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToList()))
+        ' A listed file that is damaged afterwards opens nothing.
+        File.WriteAllBytes(Path_("copy.sor"), File.ReadAllBytes(Path_("junk.sor")))
+        app.DoubleClickFile("copy.sor")
+        Assert.Null(Primary())
     End Sub
 #End Region
 
