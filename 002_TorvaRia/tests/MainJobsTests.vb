@@ -1,6 +1,6 @@
 Public Class MainJobsTests
 
-    ' Payloads as the readers in Main.7.vb lay them out.
+    ' Payloads as the readers in Main.PacketReaders.vb lay them out.
     Private Shared Function Parameters(range As Integer, pulse As Integer, total As Integer, lossMode As Byte) As Byte()
         Return Harness.Cat(Harness.U16(range, pulse, 1310, 2, &H3D84, 60, total), CByte(1), lossMode, CByte(1), Harness.U16(40))
     End Function

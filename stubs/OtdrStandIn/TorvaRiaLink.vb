@@ -1,7 +1,7 @@
 ' Stands in for the OTDR's remote front-panel link, as TorvaRia (002) expects it: the instrument polls
 ' with 0x01, reads the PC's one-command reply (code + argument bytes), applies it to the simulated
 ' OTDR of Fiber.vb, and pushes ID (0x05), full (0x64), graph (0x67), measurement (0x68), parameter
-' (0x69) and event (0x6A) packets, laid out as TorvaRia's packet readers (Main.7.vb) read them:
+' (0x69) and event (0x6A) packets, laid out as TorvaRia's packet readers (Main.PacketReaders.vb) read them:
 ' big-endian, signed values with 8000h added, losses in 1/1000 dB, distances in mm.
 
 Public Class TorvaRiaLink
