@@ -170,7 +170,7 @@ Partial Public Class frmMain
                 If i = -1 Then
                     ' A last line with no CRLF runs to the end of the text, and that end also ends
                     ' the inner loop below.
-                    i = CType(ScriptText.Length, Integer) ' Another story, need to create buffer when the address is negative or zero.
+                    i = ScriptText.Length ' Another story, need to create buffer when the address is negative or zero.
                 End If
 
                 ScriptLine = ScriptText.Substring(beginning, i - beginning)
