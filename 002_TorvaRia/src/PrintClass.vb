@@ -41,11 +41,13 @@ Public Class PrintClass
     ReqPrintHeight = DefaultPageSettings.PaperSize.Height - MarginTop - MarginBottom
     ReqPrintWidth = DefaultPageSettings.PaperSize.Width - MarginLeft - MarginRight
 
-    ' RotateFlip rotates ImageToPrint itself, so the caller's image stays rotated afterwards.
-    ImageToPrint.RotateFlip(RotateFlipType.Rotate90FlipNone)
+    ' A copy is turned, so the caller's image stays as it is for the next print.
+    Using Turned As Image = CType(ImageToPrint.Clone(), Image)
+      Turned.RotateFlip(RotateFlipType.Rotate90FlipNone)
 
-    ' The image is stretched to fill the area inside the margins.
-    e.Graphics.DrawImage(ImageToPrint, MarginLeft, MarginTop, ReqPrintWidth, ReqPrintHeight)
+      ' The image is stretched to fill the area inside the margins.
+      e.Graphics.DrawImage(Turned, MarginLeft, MarginTop, ReqPrintWidth, ReqPrintHeight)
+    End Using
 
     e.HasMorePages = False
 
