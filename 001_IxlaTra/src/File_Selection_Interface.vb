@@ -561,7 +561,10 @@ Public Class File_Selection_Interface
             Exit Sub
         End If
 
-        Connect()
+        If Connect() = False Then
+            Me.Close()
+            Exit Sub
+        End If
 
 
         ' Projects must be read before files, because each file row looks up its project name in
@@ -586,15 +589,17 @@ Public Class File_Selection_Interface
         Me.Cursor = Cursors.Default
     End Sub
     ''' <summary>
-    ''' Sends 0xF3 every 250 ms until a byte 75 comes back, discarding any other reply. The inner
-    ''' wait has no timeout.
+    ''' Sends 0xF3 every 250 ms until a byte 75 comes back, discarding any other reply. Without the
+    ''' 75 within 5 seconds (an instrument off or silent) it returns False.
     ''' </summary>
-    Private Sub Connect()
+    Private Function Connect() As Boolean
         Dim r As Byte
+        Dim TimeOut As DateTime = Now.AddSeconds(5)
         While True
             System.Threading.Thread.Sleep(250)
             frmMain.SerialPort1.Write({&HF3}, 0, 1)
             While True
+                If Now > TimeOut Then Return False
                 If frmMain.SerialPort1.BytesToRead > 0 Then
                     Exit While
                 End If
@@ -610,7 +615,8 @@ Public Class File_Selection_Interface
         ' as the next reply.
         System.Threading.Thread.Sleep(250)
         frmMain.SerialPort1.DiscardInBuffer()
-    End Sub
+        Return True
+    End Function
     Private Function Get_Files() As Boolean
         Dim b As Byte
         Dim fadd As UInt32

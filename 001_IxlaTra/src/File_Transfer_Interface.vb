@@ -230,6 +230,11 @@ Public Class File_Transfer_Interface
     End Sub
 
     Private Sub AddErrorMessage(ByVal s As String)
+        ' The worker logs too: the box is changed on the window's thread.
+        If InvokeRequired Then
+            Invoke(New Action(Of String)(AddressOf AddErrorMessage), s)
+            Return
+        End If
         If TextBox_Errors.Text = My.Resources.str_No_warnings_or_errors_so_far Then
             TextBox_Errors.Text = ""
         End If
@@ -273,11 +278,14 @@ Public Class File_Transfer_Interface
     End Function
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
+        ' A transfer the worker broke off with an exception is logged as an error.
+        If e.Error IsNot Nothing Then AddErrorMessage(e.Error.Message)
         If Not (TextBox_Errors.Text = My.Resources.str_No_warnings_or_errors_so_far) Then
             ' The button becomes "Continue" so the log stays readable. Button_Cancel_Click uses
-            ' the button text to decide whether to close.
+            ' the button text to decide whether to close; a cancel had disabled it.
             MessageBox.Show(My.Resources.str_Errors_occurred_during_transfer__See_error_log, My.Resources.str_Error, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Button_Cancel.Text = My.Resources.str_Continue
+            Button_Cancel.Enabled = True
         Else
             CloseForm()
         End If

@@ -473,8 +473,9 @@ Public Class Form_Threshold_Editor
 
         Else
 
-            ' Custom values are written only to trend files. For other files on the custom path,
-            ' only the resets above reach the saved file, and TestStandard is left as it was.
+            ' Trend files keep custom values in their trend data. Other files keep them in the
+            ' trace's thresholds, which the dialog shows for them, and TestStandard is left as it
+            ' was.
             If t.TrendData.TrendFile Then
 
                 t.TestStandard = Nothing
@@ -516,6 +517,17 @@ Public Class Form_Threshold_Editor
                     t.TrendData.SystemORLEnabled = True
                     t.TrendData.SystemORLMax = Single.Parse(TextBox_SystemORL.Text)
                 End If
+
+            Else
+
+                If CheckBox_SpliceLoss.Checked Then t.Thresholds.SpliceLoss.Value = Single.Parse(TextBox_SpliceLoss.Text)
+                If CheckBox_ConnectorLoss.Checked Then t.Thresholds.ConnectorLoss.Value = Single.Parse(TextBox_ConnectorLoss.Text)
+                If CheckBox_Reflectance.Checked Then
+                    t.Thresholds.Reflectance.Enabled = True
+                    t.Thresholds.Reflectance.Value = Double.Parse(TextBox_Reflectance.Text)
+                End If
+                If CheckBox_LinkLoss.Checked Then t.Thresholds.LinkLoss.Value = Single.Parse(TextBox_LinkLoss.Text)
+                If CheckBox_SystemORL.Checked Then t.Thresholds.SystemORL.Value = Single.Parse(TextBox_SystemORL.Text)
 
             End If
 

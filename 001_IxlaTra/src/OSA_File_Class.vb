@@ -129,7 +129,8 @@ Public Class OSA_File_Class
 
 
     Public Function DeserializeFromFile(Path As String) As Boolean
-        Dim bf As New BinaryFormatter
+        ' The binder lets only this class and its header out of the file, never a type it names.
+        Dim bf As New BinaryFormatter With {.Binder = New OsaFileBinder}
 
         Try
             'Read data in binary format from file
@@ -150,6 +151,20 @@ Public Class OSA_File_Class
         Return True
     End Function
 
+
+    ''' <summary>
+    ''' Binds the two types a saved OSA file holds, OSA_File_Class and HeaderClass, and refuses any
+    ''' other.
+    ''' </summary>
+    Private Class OsaFileBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            For Each t As Type In {GetType(OSA_File_Class), GetType(HeaderClass)}
+                If typeName = t.FullName Then Return t
+            Next
+            Throw New System.Runtime.Serialization.SerializationException("Not an OSA file type: " & typeName)
+        End Function
+    End Class
 
     Public Function Load(Optional newFilePath As String = "") As Boolean
         'Load will attempt to load other formats of graph data

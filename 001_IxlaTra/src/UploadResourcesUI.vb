@@ -83,14 +83,16 @@ Public Class UploadResourcesUI
 
             'Wait for the response
             Response = frmMain.SerialPort1.BytesToRead()
-            ' DoEvents keeps the window repainting while this thread polls the port.
-            While Response = 0
+            ' DoEvents keeps the window repainting while this thread polls the port. An instrument
+            ' that has not answered within 10 seconds is taken as a wrong response.
+            Dim TimeOut As DateTime = Now.AddSeconds(10)
+            While Response = 0 And Now < TimeOut
                 System.Windows.Forms.Application.DoEvents()
                 Response = frmMain.SerialPort1.BytesToRead()
             End While
 
             'Check that the response is valid
-            ResponseByte = CByte(frmMain.SerialPort1.ReadByte())
+            ResponseByte = If(Response = 0, 0, CByte(frmMain.SerialPort1.ReadByte()))
             ' 75 is the ASCII code of "K", the instrument's acknowledgement.
             If ResponseByte <> 75 Then
                 Try

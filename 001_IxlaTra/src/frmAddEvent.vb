@@ -19,13 +19,10 @@ Public Class frmAddEvent
                 Exit Sub
             End Try
             Dim CoreIndex As Integer
-            ' The event goes at the active cursor, and cursor 1 is used whenever cursor 0 is
-            ' inactive.
-            If frmMain.OTDR.Graph.Cursors(0).Active = True Then
-                CoreIndex = frmMain.OTDR.Graph.Cursors(0).Index
-            Else
-                CoreIndex = frmMain.OTDR.Graph.Cursors(1).Index
-            End If
+            ' The event goes at the trace point nearest the location, in the unit shown (the box
+            ' starts at the active cursor's distance). SnapIndex gives the first point past it.
+            CoreIndex = frmMain.SnapIndex(tmpLocation)
+            If CoreIndex > 0 AndAlso tmpLocation - frmMain.OTDR.Graph.PrimaryTraceCurve(CoreIndex - 1).X < frmMain.OTDR.Graph.PrimaryTraceCurve(CoreIndex).X - tmpLocation Then CoreIndex -= 1
             ' SelectedIndex is passed as the event type, so reordering the combo items changes
             ' which type is stored.
             frmMain.OTDR.Graph.PrimaryTrace.Events.AddEvent(cmbEventType.SelectedIndex, CoreIndex)

@@ -60,10 +60,17 @@ Public Class frmDebug
                                         CByte(AddressTo_long And 255UL)}, 0, 4)
         BytesToRead = 0
         TotalByteCount = 0
-        ' This loop has no timeout. It exits only once at least RequestedLength bytes have
-        ' arrived.
+        ' The loop exits once at least RequestedLength bytes have arrived, or with a message when
+        ' no byte has come for 5 seconds (the dump is then not saved).
+        Dim TimeOut As DateTime = Now.AddSeconds(5)
         Do
             BytesToRead = CUInt(frmMain.SerialPort1.BytesToRead)
+            If BytesToRead > 0 Then TimeOut = Now.AddSeconds(5)
+            If Now > TimeOut Then
+                MessageBox.Show("The instrument stopped sending after " & TotalByteCount & " of " & RequestedLength & " bytes.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+            If BytesToRead = 0 Then Continue Do ' Mono's Read waits for a byte even when asked for none
             System.Array.Resize(dataflashBlock, CInt(BytesToRead + TotalByteCount))
             frmMain.SerialPort1.Read(dataflashBlock, CInt(TotalByteCount), CInt(BytesToRead))
             TotalByteCount = TotalByteCount + BytesToRead

@@ -695,11 +695,12 @@ Partial Public Class frmMain
                 ScopeFileData(Cnt) = B
                 Cnt += 1
             End While
-            SerialPortData.Remove(0, 65120)
+            ' Remove takes an inclusive end: the file's 65120 bytes are 0 to 65119.
+            SerialPortData.Remove(0, 65119)
 
             'Write the scope file to the disk.
             Try
-                fs = New IO.BinaryWriter(New IO.FileStream(SaveFolder & "\" & FileName, IO.FileMode.Create))
+                fs = New IO.BinaryWriter(New IO.FileStream(IO.Path.Combine(SaveFolder, FileName), IO.FileMode.Create))
             Catch ex As Exception
                 MessageBox.Show("Scope file could not be saved, system message follows:" &
                                vbCrLf & vbCrLf & ex.Message,

@@ -33,10 +33,7 @@ Partial Public Class frmMain
         OSA_Graph.Refresh()
     End Sub
 
-    Public Sub OSA_TreeViewAfterSelect()
-        Dim sPath As String
-
-        sPath = ""
+    Public Sub OSA_TreeViewAfterSelect(ByVal sPath As String)
         If System.IO.Directory.Exists(sPath) Then Exit Sub
 
         If System.IO.File.Exists(sPath) Then
@@ -97,7 +94,7 @@ Partial Public Class frmMain
                     'new 2-Bin header
                     fsStream.Close()
 
-                    OSA_TreeViewAfterSelect_New()
+                    OSA_TreeViewAfterSelect_New(sPath)
                     Exit Sub
                 End If
             End If

@@ -518,8 +518,7 @@ Partial Class frmMain
         OSA_Graph.Refresh()
     End Sub
 
-    Public Sub OSA_TreeViewAfterSelect_New()
-        Dim FullPath As String = ""
+    Public Sub OSA_TreeViewAfterSelect_New(ByVal FullPath As String)
         Dim i As Integer
 
         If IO.Directory.Exists(FullPath) = True Then Exit Sub

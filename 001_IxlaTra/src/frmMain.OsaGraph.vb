@@ -94,6 +94,8 @@ Partial Public Class frmMain
         PassArea.IsClippedToChartRect = True
         PassArea.Tag = "Pass"
 
+        ' The graph's objects are this pass band and the labels below, added anew for each file.
+        OSA_Graph.GraphPane.GraphObjList.Clear()
         OSA_Graph.GraphPane.GraphObjList.Add(PassArea)
 
         'Add Floating Text Labels to Graph
@@ -488,9 +490,10 @@ Partial Public Class frmMain
         ' 96-channel layout. A file too short to hold it reads as -1 and stays on this path.
         If MaxIndex > 1010100 Then
             ' File.Open without a share argument opens with FileShare.None, so this handle has to
-            ' be closed before the newer loader opens the same file again.
+            ' be closed before the newer loader opens the same file again; it is read and shown
+            ' as the tree view shows a file of that layout.
             FileStreamInput.Close()
-            Call Load8100OSAFile_Newer(FilePath)
+            OSA_TreeViewAfterSelect_New(FilePath)
             Return
         End If
 
@@ -601,13 +604,12 @@ Partial Public Class frmMain
         PlotBars = OSA_Graph.GraphPane.AddHiLowBar("Bars", OSAFileData.GraphDataX, OSAFileData.GraphDataY, OSAFileData.GraphDataZ, Color.Black)
         PlotBars.Bar.Fill = New Fill(Color.LightGray, Color.Black)
 
+        ' InitializeOSAGraph sizes the tables, the span box and the X axis from NumChannels. It
+        ' also resets the Y axis to -50..0 and the toolbar boxes to their defaults, so the span,
+        ' the Y range and the box texts must be set after it.
+        InitializeOSAGraph()
         OSA_Graph.GraphPane.XAxis.Scale.Min = CustomScaleMin
         OSA_Graph.GraphPane.XAxis.Scale.Max = CustomScaleMax
-
-        ' InitializeOSAGraph sizes the tables, the span box and the X axis from NumChannels. It
-        ' also resets the Y axis to -50..0 and the toolbar boxes to their defaults, so the Y range
-        ' and the box texts must be set after it.
-        InitializeOSAGraph()
         If HighPowerFlag = &H1 Then
             OSA_Graph.GraphPane.YAxis.Scale.Min = -30
             OSA_Graph.GraphPane.YAxis.Scale.Max = 20

@@ -96,9 +96,10 @@ Partial Public Class frmMain
 
         lefth = Vert - lefty
 
-        ' CDbl throws if a pass-limit box is empty or not numeric, and that aborts the page.
-        Dim AmpMin As Object = CDbl(PassMinTextBox.Text)
-        Dim AmpMax As Object = CDbl(PassMaxTextBox.Text)
+        ' A pass-limit box that is empty or not numeric gives the limit of the pass band drawn,
+        ' which keeps the last valid entry.
+        Dim AmpMin As Object = If(IsNumeric(PassMinTextBox.Text), CDbl(PassMinTextBox.Text), PassArea.Location.Y - PassArea.Location.Height)
+        Dim AmpMax As Object = If(IsNumeric(PassMaxTextBox.Text), CDbl(PassMaxTextBox.Text), PassArea.Location.Y)
 
         Dim f8 As New Font("Times New Roman", 10, FontStyle.Regular, GraphicsUnit.Point)
         Dim fsmall As New Font("Ariel", 6, FontStyle.Regular, GraphicsUnit.Point)

@@ -23,7 +23,7 @@ Partial Public Class frmMain
 		Dim OutputStream As New StreamWriter(NewFilePath, False) With {.NewLine = vbCrLf} ' the reader (MyGetParam) skips CR LF after each key
 		Dim Counter_1 As UInt16
 		Dim Counter_2 As UInt16
-		Dim NameBuffer(15) As Byte 'probably should be one bigger, last char=char(0)
+		Dim NameBuffer(18) As Byte ' the 16 name bytes and 3 zeros, for a full stop in the last places
 		Dim Name As String
 		Dim PulseWidth As String
 		Dim Converter As New System.Text.ASCIIEncoding
@@ -41,9 +41,9 @@ Partial Public Class frmMain
 		Next
 		' All 16 bytes are decoded, so any zero padding stays in Name as NUL characters and is
 		' written to the file that way.
-		Name = Converter.GetString(NameBuffer)
-		' FiberName takes the three bytes after the first byte 46, the ASCII full stop. With no
-		' full stop in the name it stays "Error".
+		Name = Converter.GetString(NameBuffer, 0, 16)
+		' FiberName takes the three bytes after the first byte 46, the ASCII full stop, zeros past
+		' the name's end. With no full stop in the name it stays "Error".
 		For Counter_1 = 0 To 15
 			If NameBuffer(Counter_1) = 46 Then FiberName = ChrW(NameBuffer(Counter_1 + 1)) & ChrW(NameBuffer(Counter_1 + 2)) & ChrW(NameBuffer(Counter_1 + 3)) : Exit For
 		Next
@@ -74,10 +74,10 @@ Partial Public Class frmMain
 		Trace.Year = FileData(8160)
 		Dim TimeDate As DateTime
 		Try
-			' The text is built in month/day/year order and parsed with the current culture. On a
-			' machine using day/month order, day and month can swap or the parse can fail. Year is
-			' a single byte, 0 to 255. Any failure stamps the file with the current time instead.
-			TimeDate = DateTime.Parse(Trace.Month.ToString & "/" & Trace.Day.ToString & "/" & Trace.Year.ToString & " " & Trace.Hour.ToString & ":" & Trace.Minute.ToString)
+			' The text is built in month/day/year order and parsed in that order (the invariant
+			' culture's) whatever the machine's culture. Year is a single byte, 0 to 255. Any
+			' failure stamps the file with the current time instead.
+			TimeDate = DateTime.Parse(Trace.Month.ToString & "/" & Trace.Day.ToString & "/" & Trace.Year.ToString & " " & Trace.Hour.ToString & ":" & Trace.Minute.ToString, Globalization.CultureInfo.InvariantCulture)
 		Catch ex As Exception
 			TimeDate = Now
 		End Try

@@ -241,7 +241,7 @@ Partial Public Class frmMain
         e.Graphics.DrawString("< " + printVars.trace.Thresholds.LinkLoss.Value.ToString + " dB", printVars.printFont, Brushes.Black, x5 + 5, printVars.cursor.Y + 3)
         e.Graphics.DrawString("> " + printVars.trace.Thresholds.SystemORL.Value.ToString + " dB", printVars.printFont, Brushes.Black, x5 + 5, printVars.cursor.Y + 23)
         e.Graphics.DrawString("< " + printVars.trace.Thresholds.SpliceLoss.Value.ToString + " dB", printVars.printFont, Brushes.Black, x5 + 5, printVars.cursor.Y + 43)
-        e.Graphics.DrawString("< -" + printVars.trace.Thresholds.SystemORL.Value.ToString + " dB", printVars.printFont, Brushes.Black, x5 + 5, printVars.cursor.Y + 63)
+        e.Graphics.DrawString("< " + printVars.trace.Thresholds.Reflectance.Value.ToString + " dB", printVars.printFont, Brushes.Black, x5 + 5, printVars.cursor.Y + 63)
 
         ' Steps past the 80-tall table plus a 20-unit gap.
         printVars.cursor.Y += 100

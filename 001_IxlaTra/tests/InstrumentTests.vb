@@ -95,6 +95,12 @@ Public Class InstrumentTests
         Return Path.Combine(dir, name)
     End Function
 
+    ''' <summary>The instrument stops answering (off, or hung) with its cable still in.</summary>
+    Private Sub Silence()
+        inst.Link.Stopping = True
+        Thread.Sleep(300)
+    End Sub
+
     <Fact>
     Public Sub ConnectsIdentifiesTheModelAndDisconnectsOnTheIconClick()
         Plug("7000a", "FTE-7000-A (OTDR)")
@@ -228,6 +234,20 @@ Public Class InstrumentTests
         Assert.Equal(Enumerable.Range(first, 1000).Select(Function(a) inst.Link.Dataflash(a)), dump)
         Assert.Equal(&HFF, dump(0))
         Assert.Equal(inst.Link.Files(0).Data(0), dump(100))
+        ' An instrument that stops sending: the dump ends with an error and saves nothing.
+        Silence()
+        debug = OpenDebugConsole()
+        Dim caption As String = Nothing
+        app.Answer(ProgramHarness.Choose(Path.Combine(dir, "cut.bin")), Sub(f)
+                                                                           caption = f.Text
+                                                                           f.DialogResult = DialogResult.OK
+                                                                       End Sub)
+        app.Run(Sub()
+                    debug.Button_DumpDataflash.PerformClick()
+                    debug.Close()
+                End Sub)
+        Assert.Equal("Error", caption)
+        Assert.False(File.Exists(Path.Combine(dir, "cut.bin")))
     End Sub
 
     <Fact>
@@ -293,6 +313,32 @@ Public Class InstrumentTests
             Dim gray As Byte() = inst.Link.Gray(240, 200, 102, 0, 255)
             Assert.InRange(Enumerable.Range(0, 48000).Max(Function(i) Math.Abs(bmp.GetPixel(i Mod 240, i \ 240).G - gray(i))), 0, 3)
         End Using
+        ' With the instrument silent the browser's handshake gives up and the browser closes.
+        Silence()
+        app.Run(Sub() app.Form.Menu_Features_FileTransfer_Click(Nothing, EventArgs.Empty))
+        ProgramHarness.WaitFor(Function() app.Run(Function() Not Application.OpenForms.OfType(Of File_Selection_Interface).Any()), 30)
+    End Sub
+
+    <Fact>
+    Public Sub AFileTransferThatBreaksOffIsReportedAndCanBeLeftAfterACancel()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        ' The instrument has nothing at the first file's address.
+        inst.Link.Files(0).Data = {}
+        Dim browser As File_Selection_Interface = OpenFileTransfer()
+        Dim transfer As File_Transfer_Interface = app.Run(Function() IxlaTra.My.MyProject.Forms.File_Transfer_Interface)
+        ' The user cancels as the first file starts.
+        app.Run(Sub() AddHandler transfer.BackgroundWorker1.ProgressChanged, Sub() If transfer.Button_Cancel.Enabled Then transfer.Button_Cancel.PerformClick())
+        app.Run(Sub()
+                    browser.TabControl1.SelectedTab = browser.TabControl1.TabPages.Cast(Of TabPage).First(Function(t) t.Text = "Files")
+                    browser.TextBox_FileTransfer_SavePath.Text = dir
+                    browser.ListView_FileTransfer_FilesOnInstrument.Items(0).Checked = True
+                    browser.Button_TransferFiles.PerformClick()
+                End Sub)
+        Dim shown = app.Answer(ProgramHarness.Result(DialogResult.OK))
+        Assert.Equal(IxlaTra.My.Resources.Resources.str_Errors_occurred_during_transfer__See_error_log, shown())
+        Assert.Equal(IxlaTra.My.Resources.Resources.str_Continue & " True", app.Run(Function() transfer.Button_Cancel.Text & " " & transfer.Button_Cancel.Enabled))
+        app.Run(Sub() transfer.Button_Cancel.PerformClick())
+        ProgramHarness.WaitFor(Function() app.Run(Function() Not browser.Visible))
     End Sub
 
     <Fact>
@@ -321,6 +367,46 @@ Public Class InstrumentTests
             ProgramHarness.WaitFor(Function() File.Exists(Landed(name)), 60)
         Next
         Assert.True(ShowsConnected())
+        ' A full stop in the name's last places: the fiber ID takes what follows it.
+        Array.Clear(record, 8128, 16)
+        IxlaTraLink.Ascii("ABCDEFGHIJKLM.1").CopyTo(record, 8128)
+        push.RemoveRange(10, record.Length)
+        push.InsertRange(10, record)
+        inst.Link.Send(push.ToArray(), 10)
+        ProgramHarness.WaitFor(Function() File.Exists(Landed("ABCDEFGHIJKLM.1.sor")) OrElse OpenDialogs() <> "", 60)
+        Assert.Equal("", OpenDialogs())
+        Assert.Contains("[Header_FiberID]" & vbCrLf & "1" & ChrW(0) & ChrW(0) & vbCrLf, File.ReadAllText(Landed("ABCDEFGHIJKLM.1.TRC")))
+    End Sub
+
+    <Fact>
+    Public Sub ATraceRecordsDateIsReadMonthFirstOnADayFirstMachine()
+        Dim record(8447) As Byte
+        record(8156) = 10 : record(8157) = 5 : record(8158) = 1 : record(8159) = 20 : record(8160) = 24
+        Dim culture As Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            app.Form.SaveOTDRFileFromOVXInstrumentFile(Landed("DATED.TRC"), record)
+            Assert.Contains("[TimeStamp]" & vbCrLf & New Date(2024, 1, 20, 10, 5, 0).ToString() & vbCrLf, File.ReadAllText(Landed("DATED.TRC")))
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReceivesTheScopeImagesA7800Sends()
+        Plug("7000a", "FTE-7000-A (OTDR)")
+        Dim images = {inst.Link.Gray(296, 220, 1, 0, 255), inst.Link.Gray(296, 220, 2, 0, 255)}
+        ' The marker and the byte after it, the image count, then 65120 grey bytes an image.
+        Dim push As New List(Of Byte)(IxlaTraLink.Ascii("7800_SCP"))
+        push.AddRange({0, 2})
+        push.AddRange(images(0).Concat(images(1)))
+        inst.Link.Send(push.ToArray(), 10)
+        ProgramHarness.WaitFor(Function() File.Exists(Landed("SCOPE2.bmp")) AndAlso New FileInfo(Landed("SCOPE2.bmp")).Length > 195360, 60)
+        Thread.Sleep(500)
+        For k As Integer = 0 To 1
+            Dim bmp As Byte() = File.ReadAllBytes(Landed("SCOPE" & (k + 1) & ".bmp"))
+            Assert.Equal(images(k).SelectMany(Function(b) {b, b, b}), bmp.Skip(bmp.Length - 195360))
+        Next
     End Sub
 
     <Fact>
@@ -344,6 +430,13 @@ Public Class InstrumentTests
         Assert.Equal(21, inst.Link.Received(0).Key)
         Assert.Equal(logo, inst.Link.Received(0).Value)
         Assert.Equal("22:Northwind OTDR", inst.Link.Received(1).Key & ":" & System.Text.Encoding.ASCII.GetString(inst.Link.Received(1).Value))
+        ' An instrument that does not acknowledge: the upload gives up and its window closes.
+        Silence()
+        app.Run(Sub() app.Form.Menu_Help_LoadResourceFiles_Click(Nothing, EventArgs.Empty))
+        upload = app.Run(Function() IxlaTra.My.MyProject.Forms.UploadResourcesUI)
+        app.Answer(ProgramHarness.Choose(Path.Combine(dir, "res.zip")))
+        app.Run(Sub() upload.Button_Go.PerformClick())
+        Assert.False(app.Run(Function() upload.Visible))
     End Sub
 
     <Fact>

@@ -91,6 +91,8 @@ Public Class OsaLtsTests
         Assert.Equal("Total = N/A or LOW", Label("TotalPower"))
         Assert.Equal("5|1351|221.90|" & String.Join("|", {c(4) - 0.25, c(4), c(4) + 0.15, c(4) - 0.04}.Select(Function(v) v.ToString("f2"))), Cells(f.StatsExpanded, 4))
         Assert.Equal("Avg = " & (c.Skip(4).Sum() / 14).ToString("f2"), Label("Average"))
+        ' The second file's graph has one pass band and one set of labels, as the first had.
+        Assert.Equal(9, app.Run(Function() f.OSA_Graph.GraphPane.GraphObjList.Count))
     End Sub
 
     <Fact>

@@ -324,17 +324,30 @@ Public Class OtdrFilesTests
         Assert.Equal(eof0 * 1.4682 / 1.5, Reopen("feeder_1310.sor").EOF.DistanceInKilometers, 2)
     End Sub
 
+    ''' <summary>
+    ''' Add Event (frmAddEvent, a splice) with the active cursor moved to an index as a jump to an
+    ''' event moves it; with a second index, that point's distance is typed as the location.
+    ''' </summary>
+    Private Sub AddSplice(cursorIndex As Integer, Optional locationIndex As Integer = -1)
+        app.Run(Sub()
+                    app.Form.MoveToIndex(cursorIndex)
+                    app.Form.OTDR.Graph.Refresh()
+                End Sub)
+        Handler("Button_AddEvent_Click", Nothing, EventArgs.Empty)
+        app.Run(Sub()
+                    Dim dialog As frmAddEvent = IxlaTra.My.MyProject.Forms.frmAddEvent
+                    dialog.cmbEventType.SelectedIndex = 1
+                    If locationIndex >= 0 Then dialog.Location.Text = app.Form.OTDR.Graph.PrimaryTraceCurve(locationIndex).X.ToString("f4")
+                    dialog.OK_Button.PerformClick()
+                End Sub)
+    End Sub
+
     <Fact>
     Public Sub EventEditsAreWrittenToTheFileAndShownOnReopen()
         OpenFolder(dir, 6)
         app.DoubleClickFile("drop_1550.sor")
         ' Add Event at the active cursor (frmAddEvent, a splice).
-        app.Run(Sub() app.Form.MoveToIndex(350))
-        Handler("Button_AddEvent_Click", Nothing, EventArgs.Empty)
-        app.Run(Sub()
-                    IxlaTra.My.MyProject.Forms.frmAddEvent.cmbEventType.SelectedIndex = 1
-                    IxlaTra.My.MyProject.Forms.frmAddEvent.OK_Button.PerformClick()
-                End Sub)
+        AddSplice(350)
         Assert.Equal({74, 239, 350, 434, 629}, Events(Reopen("drop_1550.sor")).Select(Function(e) e.Index))
         Assert.Equal(5, Events(Primary()).Count)
         SelectEventRow("Event 3")
@@ -364,6 +377,11 @@ Public Class OtdrFilesTests
         Dim recalculated = Events(Primary())(1).Loss
         app.Run(Sub() app.Form.ClearTraces())
         Assert.Equal(recalculated, Events(Reopen("drop_1550.sor"))(1).Loss, 3)
+
+        ' Add Event at a location typed in, away from the cursor: the event goes there.
+        app.DoubleClickFile("drop_1550.sor")
+        AddSplice(100, 500)
+        Assert.Equal({74, 239, 434, 500, 629}, Events(Reopen("drop_1550.sor")).Select(Function(e) e.Index).OrderBy(Function(i) i))
     End Sub
 
     <Fact>
@@ -464,6 +482,19 @@ Public Class OtdrFilesTests
         app.Run(Sub() app.Form.Menu_Settings_AnalysisMode_Certification_Click(Nothing, Nothing))
         WaitForList(6)
         Assert.EndsWith("|Pass", Row("feeder_1310.sor"))
+
+        ' A file without certification limits keeps a custom limit in its thresholds, and its others.
+        app.DoubleClickFile("feeder_1550.sor")
+        app.Run(Sub()
+                    Dim r = app.Form.OTDR.ThresholdTab.Tables(0).rect
+                    app.Form.OTDR.ThresholdTab.MouseClick(Nothing, New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0))
+                    Dim te = IxlaTra.My.MyProject.Forms.Form_Threshold_Editor
+                    te.ComboBox_Presets.SelectedIndex = 0
+                    te.TextBox_LinkLoss.Text = "9.5"
+                    te.Button_Save.PerformClick()
+                End Sub)
+        Dim feeder = Reopen("feeder_1550.sor")
+        Assert.Equal({9.5, -40.0, 0.3}, {feeder.Thresholds.LinkLoss.Value, feeder.Thresholds.Reflectance.Value, Math.Round(feeder.Thresholds.SpliceLoss.Value, 3)})
     End Sub
 
     <Fact>
