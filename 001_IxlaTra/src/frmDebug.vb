@@ -65,12 +65,14 @@ Public Class frmDebug
         Dim TimeOut As DateTime = Now.AddSeconds(5)
         Do
             BytesToRead = CUInt(frmMain.SerialPort1.BytesToRead)
-            If BytesToRead > 0 Then TimeOut = Now.AddSeconds(5)
-            If Now > TimeOut Then
-                MessageBox.Show("The instrument stopped sending after " & TotalByteCount & " of " & RequestedLength & " bytes.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Exit Sub
+            If BytesToRead = 0 Then
+                If Now > TimeOut Then
+                    MessageBox.Show("The instrument stopped sending after " & TotalByteCount & " of " & RequestedLength & " bytes.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Exit Sub
+                End If
+                Continue Do ' Mono's Read waits for a byte even when asked for none
             End If
-            If BytesToRead = 0 Then Continue Do ' Mono's Read waits for a byte even when asked for none
+            TimeOut = Now.AddSeconds(5)
             System.Array.Resize(dataflashBlock, CInt(BytesToRead + TotalByteCount))
             frmMain.SerialPort1.Read(dataflashBlock, CInt(TotalByteCount), CInt(BytesToRead))
             TotalByteCount = TotalByteCount + BytesToRead

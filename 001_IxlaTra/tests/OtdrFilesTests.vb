@@ -423,6 +423,15 @@ Public Class OtdrFilesTests
         Assert.Equal("1G-SX OM1", Reopen("drop_1310.sor").TestStandard.Name)
     End Sub
 
+    ''' <summary>On the UI thread: a click on the Thresholds tables opens the editor, set to Custom.</summary>
+    Private Function OpenThresholdEditor() As Form_Threshold_Editor
+        Dim r = app.Form.OTDR.ThresholdTab.Tables(0).rect
+        app.Form.OTDR.ThresholdTab.MouseClick(Nothing, New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0))
+        Dim te = IxlaTra.My.MyProject.Forms.Form_Threshold_Editor
+        te.ComboBox_Presets.SelectedIndex = 0
+        Return te
+    End Function
+
     <Fact>
     Public Sub ThresholdAndHeaderEditorsWriteFiles_AnalysisModeRejudgesTheList()
         OpenFolder(dir, 6)
@@ -430,10 +439,7 @@ Public Class OtdrFilesTests
         Assert.False(Events(Primary())(1).Flags.Pass.Overall)
         ' A click on the Thresholds tables opens the editor; a custom splice limit of 0.6 dB.
         app.Run(Sub()
-                    Dim r = app.Form.OTDR.ThresholdTab.Tables(0).rect
-                    app.Form.OTDR.ThresholdTab.MouseClick(Nothing, New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0))
-                    Dim te = IxlaTra.My.MyProject.Forms.Form_Threshold_Editor
-                    te.ComboBox_Presets.SelectedIndex = 0
+                    Dim te = OpenThresholdEditor()
                     te.CheckBox_SpliceLoss.Checked = True
                     te.TextBox_SpliceLoss.Text = "0.6"
                     te.Button_Save.PerformClick()
@@ -486,10 +492,7 @@ Public Class OtdrFilesTests
         ' A file without certification limits keeps a custom limit in its thresholds, and its others.
         app.DoubleClickFile("feeder_1550.sor")
         app.Run(Sub()
-                    Dim r = app.Form.OTDR.ThresholdTab.Tables(0).rect
-                    app.Form.OTDR.ThresholdTab.MouseClick(Nothing, New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0))
-                    Dim te = IxlaTra.My.MyProject.Forms.Form_Threshold_Editor
-                    te.ComboBox_Presets.SelectedIndex = 0
+                    Dim te = OpenThresholdEditor()
                     te.TextBox_LinkLoss.Text = "9.5"
                     te.Button_Save.PerformClick()
                 End Sub)
